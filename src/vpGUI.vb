@@ -1,0 +1,41 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports vpwidget, GUIBase
+
+Public Class vpGUI
+    Inherits wizardgui
+    Protected vp As wc
+
+    Public Overrides Sub init()
+        mySheet = globals.sheet
+        If vp IsNot Nothing Then
+            vp.mygraph = New graphV()
+            With vp
+                .fontP = vplib.Globals.bfont
+                .br = New SolidBrush(Color.Black)
+            End With
+        End If
+        MyBase.init()
+    End Sub
+
+    Public Overrides Sub activate()
+        yoff = myFont.Height + 5
+    End Sub
+
+    Public Overrides Function updateDynamic() As Boolean
+        Return 1
+    End Function
+
+    Public Overrides Sub updateParameter(ByVal name As String, ByVal value As Object)
+        If name = "title" Then
+            title = vpwidget.globals.d.cfg.unesc(CStr(value))
+            Exit Sub
+        End If
+        MyBase.updateParameter(name, value)
+    End Sub
+
+    Public Overrides Function drawDynamic(ByVal g As Graphics) As Boolean
+        vp._PaintF(g)
+    End Function
+
+End Class
