@@ -44,7 +44,7 @@ Public NotInheritable Class About
         AboutBox1_Load(Nothing, Nothing)
     End Sub
 
-    Public Sub focus()
+    Public Sub focus() Implements hform.focus
 
     End Sub
 End Class

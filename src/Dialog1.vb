@@ -19,7 +19,7 @@ Public Class Dialog1
 
         Dim li As New List(Of compilerC)
 
-        For Each ends As compilerC In globals.extd.devices.Values
+        For Each ends As compilerC In vpwidget.globals.extd.devices.Values
             ListBox1.Items.Add(ends.tostr())
             li.Add(ends)
         Next
@@ -32,9 +32,9 @@ Public Class Dialog1
 
     Private Sub addB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles addB.Click
 
-        globals.extd.switchdevice("", "Default")
+        vpwidget.globals.extd.switchdevice("", "Default")
         ' This applies to whatever globals.d is once switchdevice returns.
-        globals.d.nick = newNick.Text
+        vpwidget.globals.d.nick = newNick.Text
         Button1_Click(Nothing, Nothing)
 
     End Sub
@@ -46,13 +46,13 @@ Public Class Dialog1
 
     Private Sub removeB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles removeB.Click
         ' Throws if nothing is selected (index -1) or if the list was never filled.
-        globals.extd.devices.Remove(DirectCast(ListBox1.Tag, List(Of compilerC))(ListBox1.SelectedIndex).nick)
+        vpwidget.globals.extd.devices.Remove(DirectCast(ListBox1.Tag, List(Of compilerC))(ListBox1.SelectedIndex).nick)
         ' Refill so the items and Tag match the remaining devices.
         Button1_Click(Nothing, Nothing)
     End Sub
     Private Sub makeactiveB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles makeactiveB.Click
 
-        globals.d = DirectCast(ListBox1.Tag, List(Of compilerC))(ListBox1.SelectedIndex)
+        vpwidget.globals.d = DirectCast(ListBox1.Tag, List(Of compilerC))(ListBox1.SelectedIndex)
         Button1_Click(Nothing, Nothing)
     End Sub
 

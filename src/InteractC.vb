@@ -247,7 +247,7 @@ Public Class InteractC : Implements hform
             ' The first block goes near the middle of the sheet. Each later block is attached to
             ' the one made before it, so the blocks form one chain in script order.
             If cur Is Nothing Then
-                selected.Add(action.createmoveattach(mlib.find(op)(True, dom), New Point(100, 100), New Point(sheet.Width \ 2 - sheet.X, sheet.Height \ 2 - sheet.Y)))
+                selected.Add(action.createmoveattach(mlib.find(op)(True, dom, False), New Point(100, 100), New Point(sheet.Width \ 2 - sheet.X, sheet.Height \ 2 - sheet.Y)))
             Else
                 drag.createfromlib(mlib.find(op), New Point(100, 100))
                 action.attachblock2(selected(0), cur)

@@ -575,6 +575,133 @@ Public Class dragC
         If did AndAlso curTab.web IsNot Nothing Then curTab.web.joins += 1
     End Sub
 
+    ' a copy of library block b on the sheet at p, made the dragged and selected block
+    Public Sub createfromlib(ByVal b As blockC, ByVal p As Point)
+        Dim doc As New XmlDocument
+        Dim x As XmlElement = doc.CreateElement("chain")
+        b.getXmlforkids(x, Nothing, doc, False, False)
+        Dim a As New addblockAct
+        a.addblock(x, New Point(0, 0), New Point(0, 0)).finish(False, False)
+        a.b.loc = p
+        a.b.sd = p
+        a.b.islib = False
+        fgndItems.Clear()
+        fgndItems.Add(a.b)
+        clickedB = a.b
+        destB = a.b
+        selOnly(a.b)
+    End Sub
+
+    ' a press: decides what a following move or release does (mode)
+    Public Sub mousedown(ByVal p As Point, ByVal bt As MouseButtons)
+        mousedownPt = p
+        downOffsetPt = p
+        offset = New Point(0, 0)
+        ctrlkeydown = (Control.ModifierKeys And Keys.Control) = Keys.Control
+        altkeydown = (Control.ModifierKeys And Keys.Alt) = Keys.Alt
+        If clickedParam IsNot Nothing Then sheet.textboxGotEnter(Nothing, Nothing)
+        clickedB = Nothing
+        If p.Y < drw.drawr.Y And p.X > libx Then
+            mode = If(bt = MouseButtons.Right, modeE.startrightdrag, modeE.click)
+            Return
+        End If
+        If p.X < libx Then
+            Dim lb As blockC = Nothing
+            If bt = MouseButtons.Left AndAlso mlib.find(p, lb) Then
+                clickedB = lb
+                copy(True)
+                ' the copy starts where the library block is shown
+                For Each b As blockC In fgndItems
+                    b.islib = False
+                    b.loc = New Point(lb.bx - sheet.X, lb.by + sheet.libScrollY - sheet.Y)
+                    b.sd = b.loc
+                Next
+                mode = modeE.draglib
+            Else
+                mode = modeE.click
+            End If
+            Return
+        End If
+        Dim cb As blockC = findBlock(p)
+        If cb Is Nothing Then
+            mode = If(bt = MouseButtons.Right, modeE.startrightdrag, modeE.dragsheet)
+            lassostart = New Point(p.X - sheet.X, p.Y - sheet.Y)
+            beforelasso.Clear()
+            If ctrlkeydown Then beforelasso.AddRange(selected)
+            Return
+        End If
+        clickedB = cb
+        If bt = MouseButtons.Right Then
+            If Not selected.Contains(cb) Then selOnly(cb)
+            mode = modeE.rightsheet
+            Return
+        End If
+        If cb.cgui IsNot Nothing Then
+            draggedB = cb
+            mode = If(extd.idem, modeE.draggui, modeE.clickguiparam)
+            Return
+        End If
+        If clickedOnIfCase(p, True) Then mode = modeE.click : Return
+        Dim c2 As blockC = Nothing, idx As Integer
+        Dim pr As param = cb.processCursor(p.X, p.Y, c2, Nothing, idx)
+        If pr IsNot Nothing AndAlso extd.idem Then
+            downparam = pr
+            mode = modeE.clickparam
+        Else
+            mode = modeE.startDrag
+        End If
+        selmore(cb)
+    End Sub
+
+    ' the start of a drag of the clicked block: a copy with ctrl held, else the blocks themselves
+    Private Sub startdrag()
+        If Not extd.idem Then mode = modeE.nada : Return
+        If ctrlkeydown Then
+            copy(False)
+        Else
+            detach(altkeydown)
+        End If
+        For Each b As blockC In fgndItems
+            b.sd = b.loc
+            b.raise()
+        Next
+        mode = modeE.drag
+    End Sub
+
+    ' mouse move: hover, or the drag that the press started
+    Public Sub move(ByVal p As Point)
+        Select Case mode
+            Case modeE.startDrag, modeE.clickparam
+                If Not clicked(p) Then startdrag() : dodrag(p)
+            Case modeE.drag
+                dodrag(p)
+            Case modeE.draglib
+                If Not clicked(p) Then mode = modeE.drag : dodrag(p)
+            Case modeE.startrightdrag
+                If Not clicked(p) AndAlso p.X > libx Then mode = modeE.lasso : updLasso(New Point(p.X - sheet.X, p.Y - sheet.Y))
+            Case modeE.lasso
+                updLasso(New Point(p.X - sheet.X, p.Y - sheet.Y))
+            Case modeE.dragsheet
+                With mm
+                    .scrollH.Value = Math.Max(.scrollH.Minimum, Math.Min(.scrollH.Maximum, .scrollH.Value - (p.X - mousedownPt.X)))
+                    .scrollV.Value = Math.Max(.scrollV.Minimum, Math.Min(.scrollV.Maximum, .scrollV.Value - (p.Y - mousedownPt.Y)))
+                End With
+                mousedownPt = p
+                sheet.doscroll()
+                Return
+            Case modeE.draggui
+                If Not clicked(p) Then
+                    draggedB.loc = New Point(draggedB.bx + p.X - mousedownPt.X, draggedB.by + p.Y - mousedownPt.Y)
+                    mousedownPt = p
+                    curTab.changed()
+                End If
+            Case Else
+                sheet.updcurs(sheet.getHoverCursor(p), "move")
+                Return
+        End Select
+        sheet.dorefresh("drag", False)
+    End Sub
+
     Public Enum modeE
         ''' <summary>
         ''' Numbering starts at 1, so an unset mode of 0 matches no Case in mouseup or draw.

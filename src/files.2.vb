@@ -650,8 +650,8 @@ Module files
                             val = 0
                             ' After "%%", each character is taken as a base-4 digit, most
                             ' significant first.
-                            For Each d In sb.Substring(2)
-                                val = val * 4 + vali(d)
+                            For Each d2 As Char In sb.Substring(2)
+                                val = val * 4 + vali(d2)
                             Next
 
                         Else
@@ -711,7 +711,7 @@ Module files
 
         End Try
         Dim gu As gui, xmlfi As String
-        Dim tA() As Type
+        Dim tA() As Type, stype As Type
 
         For Each fi In flist
 

@@ -189,9 +189,9 @@ Public Class fexeC
         gui = Nothing
         Dim msg As String
 
-        For Each tb In globals.gettop()
+        For Each tb2 As blockC In globals.gettop()
             ' If several background blocks exist, the last one found is used.
-            If tb.nameArg = "background" Then gui = tb
+            If tb2.nameArg = "background" Then gui = tb2
         Next
         If gui Is Nothing Then
             extd.msg("You must have one Interface/Background block to save as EXE", "Error")

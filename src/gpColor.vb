@@ -53,7 +53,7 @@ Public Class uiColor
         HScrollBar1.Value = c.R
         HScrollBar2.Value = c.G
         HScrollBar3.Value = c.B
-        If globals.d.name = "Aseba" Then
+        If vpwidget.globals.d.name = "Aseba" Then
             colorT.Text = String.Format("{0},{1},{2}", c.R, c.G, c.B)
         Else
             colorT.Text = ((c.R * 256 + c.G) * 256 + c.B).ToString
@@ -89,7 +89,7 @@ Public Class uiColor
         finish()
     End Sub
     Public Shared Function decode(ByRef c As Color, ByVal t As String) As String
-        If globals.d.name = "Aseba" Then
+        If vpwidget.globals.d.name = "Aseba" Then
             Dim m As Match
             m = Regex.Match(t, "(\d+),(\d+),(\d+)")
             If Not m.Success Then
@@ -97,11 +97,11 @@ Public Class uiColor
                 ' Text without three comma-separated numbers falls back to black.
                 t = "0,0,0"
             Else
-                c = Color.FromArgb(globals.vali(m.Groups(1).Value), globals.vali(m.Groups(2).Value), globals.vali(m.Groups(3).Value))
+                c = Color.FromArgb(vpwidget.globals.vali(m.Groups(1).Value), vpwidget.globals.vali(m.Groups(2).Value), vpwidget.globals.vali(m.Groups(3).Value))
             End If
             Return t
         Else
-            Dim n As Integer = globals.vali(t)
+            Dim n As Integer = vpwidget.globals.vali(t)
             ' The number packs red, green and blue as (R*256+G)*256+B, so 16711680 gives
             ' (255,0,0). Mod 256 keeps each part in 0..255.
             c = Color.FromArgb((n \ 65536) Mod 256, (n \ 256) Mod 256, n Mod 256)

@@ -11,12 +11,12 @@ Public Class uiComment
     Private bus As Boolean
     Private mtb As editcomment
 
-    Public Sub close()
+    Public Sub close() Implements hform.close
         MyBase.Close()
         RaiseEvent hclose()
     End Sub
 
-    Public Sub load()
+    Public Sub load() Implements hform.load
         Call uiComment_Load(Nothing, Nothing)
     End Sub
 
@@ -34,6 +34,19 @@ Public Class uiComment
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
         Me.close()
+    End Sub
+
+    ' Puts the comment editor above the buttons and fills it with the parameter's text.
+    Private Sub uiComment_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mtb Is Nothing Then
+            mtb = New editcomment
+            mtb.Location = New Point(8, 8)
+            mtb.Size = New Size(ClientSize.Width - 16, TableLayoutPanel1.Top - 16)
+            mtb.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
+            Controls.Add(mtb)
+        End If
+        Dim gp As gpComment = TryCast(Tag, gpComment)
+        mtb.init(If(gp IsNot Nothing, gp.value, Name), curTab.dir)
     End Sub
 
     Public Sub focus() Implements hform.focus

@@ -10,12 +10,12 @@ Public Class uiDance
     ''' </summary>
     Public Shared moveP As danceS
 
-    Public Sub close()
+    Public Sub close() Implements hform.close
         MyBase.Close()
         RaiseEvent hclose()
     End Sub
 
-    Public Sub load()
+    Public Sub load() Implements hform.load
         Call uiLoad(Nothing, Nothing)
     End Sub
 

@@ -115,8 +115,8 @@ Public Class gpSim
     Private Sub drawbot(ByVal g As Graphics)
         Dim radius = 7
         ' draw lines
-        For Each d In diteml
-            d.draw(g, xm, ym)
+        For Each d2 In diteml
+            d2.draw(g, xm, ym)
         Next
         ' Heading line is 2*radius long, in radians. For example, dt=0 gives xdel 7 and ydel 0, a
         ' 14-pixel horizontal line.

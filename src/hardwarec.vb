@@ -71,13 +71,13 @@ Public Class hardwarec
     'for propeller, the platforms are stored as fields in the xml
     If extd.idem Then
       Dim customL As New Dictionary(Of String, String)
-      For Each d In (New DirectoryInfo(pcmb(extd.appdir, "hardware"))).GetDirectories
-        Dim f = Path.Combine(d.FullName, "device.xml")
+      For Each d2 As DirectoryInfo In (New DirectoryInfo(pcmb(extd.appdir, "hardware"))).GetDirectories
+        Dim f = Path.Combine(d2.FullName, "device.xml")
         If (Not File.Exists(f)) Then Continue For
 
         Try
           Dim platform As String = "Propeller"
-          Dim sdev = d.Name
+          Dim sdev = d2.Name
           dom.Load(f)
           Dim hardwareNode = dom.GetElementsByTagName("hardware")(0)
 
@@ -192,7 +192,7 @@ Public Class hardwarec
     For Each dt In importDL
       Dim dir = pcmb(pcmb(extd.appdir, "hardware"), dt)
       filedated("*" & dir) = Directory.GetLastWriteTime(dir)
-      trace("---looking for import files in:" & dir & "---")
+      vpwidget.globals.trace("---looking for import files in:" & dir & "---")
       Dim d As New System.IO.DirectoryInfo(dir)
       For Each fi In d.GetFiles("*")
         Dim n = fi.Name

@@ -273,7 +273,7 @@ Public Class main
     ''' <summary>
     ''' Sets the window caption.
     ''' </summary>
-    Sub settitle(ByVal t As String)
+    Sub settitle(ByVal t As String) Implements vpwidget.mform.settitle
         Me.Text = t
     End Sub
     Public Sub sethw()

@@ -392,12 +392,12 @@ Partial Public Class param
       b = New blockC
       Dim xdoc As New Xml.XmlDocument
       ' The definition block is copied by writing its XML into the new block.
-      With b : .l = bd.b.l : .this(True, xdoc, False) = bd.b.this(True, xdoc, False) : End With
+      With b : .l = bd.b.l : .xml(True, xdoc, False) = bd.b.xml(True, xdoc, False) : End With
       t = bd.c
     End If
     If pp Is Nothing Then pp = New parse
     b.myContainer = myBlock
-    pp.parseParamsFile(b, 0, fp, t, True)
+    pp.parseParamsFile(b, 0, fp, t, True, 0, New String() {fp}, False)
     If b.shape = blockC.shapeE.none Then b.shape = blockC.shapeE.rrect
     iblock.Add(b) : blksadd(b)
     ' The text gathered since the previous block becomes the gap before this one. The result is

@@ -295,7 +295,7 @@ Partial Public Class sheetC
         Dim children As XmlNodeList = xx.ChildNodes
         Dim b As New Point(0, 0)
 
-        Dim txt As String = fhandlerC.get_text12b(children, b, codegen)
+        Dim txt As String = fhandlerC.text12b(children, b, codegen)
         Dim c As DataFormats.Format = DataFormats.GetFormat("12blocks")
         Dim obj As IDataObject = New DataObject()
         ' The clipboard gets both the block XML under the private "12blocks" format and a
@@ -319,7 +319,7 @@ Partial Public Class sheetC
             r = p.FirstChild
         ElseIf iData.GetDataPresent("Text") Then
             Dim s As String = CType(iData.GetData("Text"), String)
-            fhandlerC.set_text12b(Nothing, pt, codegen, s)
+            fhandlerC.text12b(Nothing, pt, codegen) = s
         End If
         Return r
     End Function
@@ -460,7 +460,7 @@ Partial Public Class sheetC
                                     For Each a As blockC In selr
                                         If a.collapsed Then expand(a, True, False) : a.selecttail()
                                     Next
-                                    drag.detach()
+                                    drag.detach(True)
                                     ' Removed blocks are animated from their current spot to the
                                     ' library edge (libx, 0) before removal.
                                     For Each a As blockC In selected

@@ -137,18 +137,24 @@ Public Class singleexe : Implements vpwidget.mform
         End Try
     End Sub
 
-    Public Function dothis(ByVal x As Integer) As Integer
+    Public Function dothis(ByVal x As Integer) As Integer Implements vpwidget.mform.dothis
         If (x = 2000) Then Return 0
     End Function
 
-    Public Sub poke(ByVal item As String, ByVal valu As String)
+    Public Sub poke(ByVal item As String, ByVal valu As String) Implements vpwidget.mform.poke
         globals.srv.poke(item, valu)
     End Sub
 
-    Public Function request(ByVal item As String) As String
+    Public Function request(ByVal item As String) As String Implements vpwidget.mform.request
         Return globals.srv.request(item)
     End Function
 
-    Public Function setv(ByVal varp As Integer, ByVal v As Double) As Boolean
+    Public Function setv(ByVal varp As Integer, ByVal v As Double) As Boolean Implements vpwidget.mform.setv
     End Function
+    ' The player shows only the program's sheet: there is no text view to switch to.
+    Public Sub showtxt() Implements vpwidget.mform.showtxt
+    End Sub
+    Public Sub showblks() Implements vpwidget.mform.showblks
+        globals.sheet.dorefresh("showblks", False)
+    End Sub
 End Class

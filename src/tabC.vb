@@ -297,7 +297,7 @@ Main:
     ''' Closes the first tab unless it is exc. Ends by closing the main window only when no tabs
     ''' remain and exc is Nothing.
     ''' </summary>
-    Public Shared Sub closeall(exc As tabC)
+    Public Shared Sub closeall(Optional exc As tabC = Nothing)
         excc = exc
         closeal = True
         Tracer("closeF" & globals.tabL.Count, 0)

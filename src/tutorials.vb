@@ -14,7 +14,7 @@ Public Class tutorials
 
     Public selected As String
     Private updatecb As Boolean
-    Sub load()
+    Sub load() Implements hform.load
     End Sub
 
 

@@ -17,7 +17,7 @@ Sub close() Implements hform.close
     mscore.stopt()
 End Sub
 
-Sub load()
+Sub load() Implements hform.load
     uiScore_Load(Nothing,Nothing)
 End Sub
 #End Region
@@ -157,6 +157,34 @@ End Sub
     End Sub
 #End Region
 
+    ' Draws the white keys, then the black keys over them, and lists them for findkey with the
+    ' black keys first (i is the key's x offset, plus 1000 for a black key).
+    Private Sub keyboardP_Paint(sender As Object, e As PaintEventArgs)
+        If keyw <= 0 Then Return
+        Dim g As Graphics = e.Graphics
+        Dim whites As New List(Of keS)
+        Dim n As Integer = keyboardP.Width \ keyw
+        blackk.Clear()
+        For k As Integer = 0 To n - 1
+            Dim kk As New keS
+            kk.i = k * keyw
+            kk.r = New Rectangle(kk.i, 0, keyw, whiteh)
+            g.FillRectangle(If(sel = kk.i, If(md2, Brushes.Gray, Brushes.LightBlue), Brushes.White), kk.r)
+            g.DrawRectangle(Pens.Black, kk.r)
+            whites.Add(kk)
+        Next
+        For k As Integer = 0 To n - 2
+            Dim c As Char = keys(k Mod 7)
+            If c = "E"c Or c = "B"c Then Continue For
+            Dim kk As New keS
+            kk.i = 1000 + k * keyw
+            kk.r = New Rectangle(k * keyw + blackind, 0, blackw, blackh)
+            g.FillRectangle(If(sel = kk.i, If(md2, Brushes.Gray, Brushes.Blue), Brushes.Black), kk.r)
+            blackk.Add(kk)
+        Next
+        blackk.AddRange(whites)
+    End Sub
+
     Private Sub uiScore_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         duration.SelectedIndex = 1
         keyw = 40
@@ -253,11 +281,11 @@ End Sub
                         nn=0
                     Case "a"c to "g"c
                         addnote(nn,sh,nt)
-                        nn=globals.asc(ch) - globals.asc("a"c)
+                        nn=vpwidget.globals.asc(ch) - vpwidget.globals.asc("a"c)
                         sh=" "c
                     Case "A"c To "G"c
                         addnote(nn,sh,nt)
-                        nn=globals.asc(ch) - globals.asc("A"c) + 7
+                        nn=vpwidget.globals.asc(ch) - vpwidget.globals.asc("A"c) + 7
                         sh=" "c
                     Case Else
                         addnote(nn,sh,nt)
@@ -312,7 +340,7 @@ End Sub
             ' while this thread plays.
             Dim arr() as noteC=notes.ToArray
             For Each t As noteC In arr
-                If Not globals.extd.running Then Exit Sub
+                If Not vpwidget.globals.extd.running Then Exit Sub
                 If t.freq = -1 Then
                     Threading.Thread.Sleep(t.ms())
                     Continue For

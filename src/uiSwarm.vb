@@ -46,11 +46,11 @@ Public Class uiSwarm
         ' Only drawing after this point is clipped to the worksheet area. The first box and name
         ' are already drawn.
         g.SetClip(globals.drw.wsheetclip)
-        For Each d In m.devToVar
+        For Each d2 In m.devToVar
             x += s.dist
-            g.DrawString(d.Key, vplib.Globals.bbfont, Brushes.Black, x, y)
-            g.DrawRectangle(Pens.Black, x, y, s.dist - 5, (d.Value.Count + 1) * s.ht)
-            For Each v In d.Value
+            g.DrawString(d2.Key, vplib.Globals.bbfont, Brushes.Black, x, y)
+            g.DrawRectangle(Pens.Black, x, y, s.dist - 5, (d2.Value.Count + 1) * s.ht)
+            For Each v In d2.Value
                 ' y is never reset per device, so each device's rows continue below the previous
                 ' device's rows.
                 y += s.ht

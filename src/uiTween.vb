@@ -349,12 +349,12 @@ Public Class uiTween
     ''' <summary>
     ''' hclose is raised only after the form has closed.
     ''' </summary>
-    Public Sub close()
+    Public Sub close() Implements vpwidget.hform.close
         MyBase.Close()
         RaiseEvent hclose()
     End Sub
 
-    Public Sub load()
+    Public Sub load() Implements vpwidget.hform.load
         getmt(0)
     End Sub
 

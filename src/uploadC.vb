@@ -51,4 +51,26 @@ Public Class uploadC
     End If
 
   End Sub
+  ' Shares the current program under the name typed in.
+  Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    globals.pifo.name = TextBox1.Text
+    updateinfo()
+    globals.pifo.pack(TextBox1.Text)
+    vpwidget.ProgressD.Run(vplib.Globals.md, "Sharing " & TextBox1.Text, 60000, AddressOf globals.pifo.doUpload, "", AddressOf uploadDone)
+    Me.DialogResult = System.Windows.Forms.DialogResult.OK
+    Me.Close()
+  End Sub
+  ' Shares every program file (.12b) of the current directory.
+  Sub dirupload()
+    For Each f As String In System.IO.Directory.GetFiles(globals.curTab.dir, "*.12b")
+      Dim q As New System.Collections.Specialized.NameValueCollection()
+      Dim l As New List(Of vpwidget.ExtData.fileitem)
+      q("mode") = "3"
+      q("author") = vplib.Reg.getname()
+      q("name") = System.IO.Path.GetFileNameWithoutExtension(f)
+      q("fname") = System.IO.Path.GetFileName(f)
+      l.Add(New vpwidget.ExtData.fileitem("12B", f))
+      vpwidget.globals.extd.HttpUploadFile("http://programshare.example/12bshare/index.php", q, l)
+    Next
+  End Sub
 End Class

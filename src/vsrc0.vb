@@ -186,6 +186,10 @@ Public Class vsrc0
         edittabs.SelectedTab = tp
     End Sub
 
+    ' The file's text; the encoding is taken from its byte order mark (UTF-8 when it has none).
+    Private Function gettext(ByVal fn As String) As String
+        Return System.IO.File.ReadAllText(fn)
+    End Function
     Private Function gett(ByVal fn As String, ByVal newd As docD) As String
         ' Loading text must not mark the document as changed, so sechanged is detached while the
         ' text is replaced.

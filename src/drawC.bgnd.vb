@@ -1,0 +1,35 @@
+Partial Public Class drawC
+    ''' <summary>
+    ''' Rebuilds the background image: the palette (its blocks, then the tab buttons), the sheet's
+    ''' blocks and the tab strip. Sets the drawing areas and clips from the sheet's size.
+    ''' </summary>
+    Public Sub updateBgnd()
+        Dim s As sheetC = sheet
+        If s Is Nothing Then Return
+        drawr = New Rectangle(libx, 18, Math.Max(1, s.Width - libx), Math.Max(1, s.Height - 18))
+        wsheetclip = drawr
+        libclip = New Rectangle(0, 0, libx, s.Height)
+        sheetlibclip = New Rectangle(0, 0, s.Width, s.Height)
+        Using g As Graphics = Graphics.FromImage(gfxBgnd)
+            g.Clear(Color.White)
+            g.SetClip(libclip)
+            g.FillRectangle(Brushes.WhiteSmoke, libclip)
+            If mlib.curblocks IsNot Nothing Then
+                For Each b As blockC In mlib.curblocks
+                    If b.hideFromLib OrElse b.rmFromLib Then Continue For
+                    b.draw(g, 0, s.libScrollY)
+                Next
+            End If
+            If mlib.buttonL IsNot Nothing Then
+                For Each t In mlib.buttonL
+                    mlib.drawbutton(g, t, If(t.name = mlib.curTab, 1, 0))
+                Next
+            End If
+            g.SetClip(wsheetclip)
+            drag.drawbgnd(g)
+            g.ResetClip()
+            g.DrawLine(Pens.Gray, libx, 0, libx, s.Height)
+            tabC.draw(g)
+        End Using
+    End Sub
+End Class
