@@ -17,6 +17,17 @@ Public Class blibrary
     Public buttonL As List(Of tabc) 'just those tabs that have a corresponding button 
     Private mtab As tabc
 
+    Sub New()
+        tabL = New Dictionary(Of String, tabc)
+        families = New Dictionary(Of String, List(Of blockC))
+        curblocks = New List(Of blockC)
+        objL = New Dictionary(Of String, objC)
+        enumD = New Dictionary(Of String, enumc)
+        log = New List(Of String)
+        buttonL = New List(Of tabc)
+        mtab = New tabc("", "", Color.Gray)
+    End Sub
+
     Sub devl(s As String)
         Me.mtab.name = s
     End Sub

@@ -7,7 +7,7 @@ Partial Public Class main
 
     ''' <summary>
     ''' Startup of the editor window: device data, toolbar, library, then the menus are wired to
-    ''' doCmd. runOnce follows on the first Activated.
+    ''' doCmd. runOnce follows on the first Activated (or Shown).
     ''' </summary>
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         globals.load12(Me)
@@ -33,6 +33,17 @@ Partial Public Class main
 
         savetimer.IsBackground = True
         savetimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Without a window manager (as under Xvfb) Activated may never come, and a mouse move over the
+    ''' sheet can come before a posted runOnce. So if no activation came first, Shown runs it at once.
+    ''' </summary>
+    Private Sub main_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+        If first Then
+            first = False
+            runOnce()
+        End If
     End Sub
 
     ''' <summary>
@@ -84,10 +95,8 @@ Partial Public Class main
                     doautosave()
                 Case "Undo"
                     action.undo(True)
-                    sheet.doUrefresh("undo")
                 Case "Redo"
                     action.redo(True)
-                    sheet.doUrefresh("redo")
                 Case "Cut", "Copy", "Paste", "Delete", "Select All"
                     sheet.doCmd(cmd)
                 Case "Find"
