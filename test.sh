@@ -14,7 +14,7 @@ runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.ex
 export MONO_IOMAP=all HOME="$(mktemp -d)"
 out=$(mktemp)
 set +e
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/blocks.tests.dll -noshadow 2>&1 | tee "$out"
+xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/blocks.tests.dll -noshadow -noappdomain 2>&1 | tee "$out"
 rc=${PIPESTATUS[0]}
 set -e
 line=$(grep -E "Total: [0-9]+" "$out" | tail -1)

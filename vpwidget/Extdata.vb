@@ -51,7 +51,7 @@ Namespace vpwidget
         Public Sub New()
             mono = Type.GetType("Mono.Runtime") IsNot Nothing
             mac = Environment.OSVersion.Platform = PlatformID.MacOSX OrElse (mono AndAlso Directory.Exists("/Applications") AndAlso Directory.Exists("/System/Library"))
-            Dim exedir As String = AppDomain.CurrentDomain.BaseDirectory
+            Dim exedir As String = Path.GetDirectoryName(GetType(Extdata).Assembly.Location)
             appdir = Path.Combine(exedir, "app")
             plugindir = appdir
             docsdir = Path.Combine(appdir, "docs")
