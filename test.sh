@@ -3,7 +3,7 @@
 set -e
 cd "$(dirname "$0")"
 need=""
-for p in mono-devel libmono-system-windows-forms4.0-cil xvfb xauth libopentk1.1-cil; do
+for p in mono-devel libmono-system-windows-forms4.0-cil xvfb xauth libopentk1.1-cil nbc xterm vim 7zip x11-utils xdg-utils; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
@@ -11,14 +11,27 @@ if [ -n "$need" ]; then
 fi
 dotnet build tests/tests.vbproj -nologo -v:q -clp:NoSummary
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
-export MONO_IOMAP=all HOME="$(mktemp -d)"
-out=$(mktemp)
-set +e
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/blocks.tests.dll -noshadow -noappdomain 2>&1 | tee "$out"
-rc=${PIPESTATUS[0]}
-set -e
-line=$(grep -E "Total: [0-9]+" "$out" | tail -1)
-total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line"); failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line")
-errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")
-echo "$(( ${total:-0} - ${failed:-0} - ${errors:-0} )) passed, $(( ${failed:-0} + ${errors:-0} )) failed"
-exit $rc
+export MONO_IOMAP=all
+# Each test class runs in a program of its own, started afresh, as its jobs begin from the program's start.
+# A runner is stopped once it has printed its summary: a thread the program leaves running must not hang CI.
+total=0; failed=0
+for cls in $(sed -nE 's/^Public Class ([A-Za-z]+Tests)$/\1/p' tests/*.vb); do
+  out=$(mktemp); export HOME="$(mktemp -d)"
+  n=$((100 + RANDOM % 800)); Xvfb :$n -screen 0 1280x1024x24 >/dev/null 2>&1 & xpid=$!; sleep 1
+  DISPLAY=:$n mono "$runner" tests/bin/Debug/blocks.tests.dll -noshadow -noappdomain -class "blocks.tests.$cls" >"$out" 2>&1 &
+  pid=$!
+  for i in $(seq 1 600); do
+    grep -qE "Total: [0-9]+" "$out" && sleep 3 && break
+    kill -0 $pid 2>/dev/null || break
+    sleep 1
+  done
+  kill $pid $xpid 2>/dev/null; wait $pid $xpid 2>/dev/null
+  cat "$out"
+  line=$(grep -E "Total: [0-9]+" "$out" | tail -1)
+  if [ -z "$line" ]; then failed=$((failed + 1)); echo "$cls: no result"; continue; fi
+  t=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line"); f=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line")
+  e=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")
+  total=$((total + t)); failed=$((failed + f + e))
+done
+echo "$(( total - failed )) passed, $failed failed"
+[ $failed -eq 0 ]

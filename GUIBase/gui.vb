@@ -212,9 +212,11 @@ Namespace GUIBase
         End Sub
 
         ''' <summary>
-        ''' sets a parameter of the owning block.
+        ''' sets a parameter of the owning block to the text value, as a quoted string (the
+        ''' blocks read it back with cfg.unesc).
         ''' </summary>
         Public Sub setparam(ByVal name As String, ByVal value As String)
+            value = """" & If(value, "").Replace("\", "\\").Replace("""", "\""").Replace(vbLf, "\n").Replace(vbCr, "\r") & """"
             RaiseEvent setParamE(name, value)
         End Sub
 

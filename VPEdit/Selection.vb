@@ -24,7 +24,7 @@ Namespace VPEdit.TextEditor.Document
 
         Public ReadOnly Property HasSomethingSelected As Boolean
             Get
-                Return area.box.SelectionLength > 0
+                Return area.sellength > 0
             End Get
         End Property
 
@@ -34,7 +34,7 @@ Namespace VPEdit.TextEditor.Document
         Public ReadOnly Property SelectionCollection As List(Of ISelection)
             Get
                 Dim l As New List(Of ISelection)
-                If HasSomethingSelected Then l.Add(New DefaultSelection(area.box.SelectionStart, area.box.SelectionLength))
+                If HasSomethingSelected Then l.Add(New DefaultSelection(area.box.SelectionStart, area.sellength))
                 Return l
             End Get
         End Property
@@ -42,7 +42,7 @@ Namespace VPEdit.TextEditor.Document
         Public ReadOnly Property SelectedText As String
             Get
                 If Not HasSomethingSelected Then Return ""
-                Return area.Document.GetText(area.box.SelectionStart, area.box.SelectionLength)
+                Return area.Document.GetText(area.box.SelectionStart, area.sellength)
             End Get
         End Property
 
@@ -56,12 +56,12 @@ Namespace VPEdit.TextEditor.Document
         ''' Leaves the caret at the end of the former selection.
         ''' </summary>
         Public Sub ClearSelection()
-            area.box.Select(area.box.SelectionStart + area.box.SelectionLength, 0)
+            area.box.Select(area.box.SelectionStart + area.sellength, 0)
         End Sub
 
         Public Sub RemoveSelectedText()
             If Not HasSomethingSelected Then Return
-            area.Document.Remove(area.box.SelectionStart, area.box.SelectionLength)
+            area.Document.Remove(area.box.SelectionStart, area.sellength)
         End Sub
     End Class
 End Namespace

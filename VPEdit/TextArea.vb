@@ -139,6 +139,17 @@ Namespace VPEdit.TextEditor
             End Set
         End Property
 
+        ''' <summary>
+        ''' The length of the selection. Mono's TextBox gives a SelectionLength that counts each
+        ''' line break inside the selection once more when the text has \r\n, so the selected text
+        ''' is measured instead.
+        ''' </summary>
+        Friend ReadOnly Property sellength As Integer
+            Get
+                Return box.SelectedText.Length
+            End Get
+        End Property
+
         Friend ReadOnly Property lineheight As Integer
             Get
                 Return Math.Max(1, box.Font.Height)
@@ -169,7 +180,7 @@ Namespace VPEdit.TextEditor
             Dim ls As IList(Of LineSegment) = doc.LineSegmentCollection
             l = Math.Max(0, Math.Min(l, ls.Count - 1))
             Dim ss As Integer = box.SelectionStart
-            Dim sl As Integer = box.SelectionLength
+            Dim sl As Integer = sellength
             box.Select(box.TextLength, 0)
             box.ScrollToCaret()
             box.Select(ls(l).Offset, 0)

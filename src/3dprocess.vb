@@ -68,8 +68,9 @@ Public Class scaramodC
     End Sub
 
     Sub zero()
+        ' xm stays where the arm is, as move and target count it; x0 marks the point that target
+        ' counts from.
         x0 = xm : y0 = ym : z0 = zm
-        xm = 0 : ym = 0 : zm = 0
     End Sub
 
     Sub move(_x As Integer, _y As Integer, _z As Integer)

@@ -7,6 +7,16 @@ Module Program
     Sub Main()
         ' Before the first touch of globals, whose initialiser already builds the sheet control.
         Application.EnableVisualStyles()
+        ' /png and /xml read the program into the editor's window and draw it from there: that
+        ' window is made and loaded (Form1_Load) first, then the export runs and the program ends.
+        If Environment.GetCommandLineArgs().Any(Function(a) a.ToLower = "/png" OrElse a.ToLower = "/xml") Then
+            globals.parseCommandLine({Environment.GetCommandLineArgs()(0)}, False)
+            Using m As New main
+                m.Show()
+                globals.parseCommandLine(Environment.GetCommandLineArgs(), False)
+            End Using
+            Return
+        End If
         Select Case globals.parseCommandLine(Environment.GetCommandLineArgs(), False)
             Case 2
                 Return

@@ -20,14 +20,16 @@ Public Class UIarm
         close()
     End Sub
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
+        cancelled = True
         close()
     End Sub
+    Dim cancelled As Boolean
 
 
     ''' <summary>
-    ''' Closes the form, then stores the edited text back in the owning gpArm. The format must stay
-    ''' in step with the pattern parsed in Form1_Load: frame, length, name between underscores, then
-    ''' servo. Line breaks become ";" so the stored value is a single line.
+    ''' Closes the form, then stores the edited text back in the owning gpArm, unless Cancel closed
+    ''' it. The format must stay in step with the pattern parsed in Form1_Load: frame, length, name
+    ''' between underscores, then servo. Line breaks become ";" so the stored value is a single line.
     ''' </summary>
     Public Sub close() Implements hform.close
         loopc = False
@@ -36,7 +38,7 @@ Public Class UIarm
         MyBase.Close()
         RaiseEvent hclose()
         Dim txt As String = String.Format("frame={0} length={1} name=_{3}_ servo={2}", framesT.Text.Replace(vbCrLf, ";"), lengthT.Text.Replace(vbCrLf, ";"), servoMap.Text.Replace(vbCrLf, ";"), nameT.Text)
-        CType(Tag, gpArm).newvalue(txt)
+        If Not cancelled Then CType(Tag, gpArm).newvalue(txt)
 
         ' olduul is empty only when this form created the 3D view, so that view is dropped.
         ' Otherwise the shared view goes back to the sheet with the size, location and model it
@@ -52,11 +54,12 @@ Public Class UIarm
 
     End Sub
     ''' <summary>
-    ''' timer1 at 10 ms drives playback, and timer2 at 500 ms checks the frame file for changes.
+    ''' timer1 at 20 ms drives playback (0.02 s a tick, as in doall), and timer2 at 500 ms checks
+    ''' the frame file for changes.
     ''' </summary>
     Public Sub load() Implements hform.load
         Form1_Load(Nothing, Nothing)
-        timer1.Interval = 10
+        timer1.Interval = 20
         AddHandler timer1.Tick, AddressOf Timer1_Tick
         timer1.Start()
         timer2.Interval = 500

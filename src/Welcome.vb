@@ -118,6 +118,7 @@ Public Class Welcome
 
         i = 0
         Dim d As String()
+        Dim rt As runE = curhw.runtype
         For Each str As String In cfg
             d = str.Split(":")
             groups(i) = New GroupBox
@@ -204,6 +205,10 @@ Public Class Welcome
                 m.Offset(0, GroupBox1.Height + 5)
             End If
         Next
+        ' gethw gave each preset's run mode to the shared hardware, and reading a preset's
+        ' device.xml switched the device: the current hardware gets its mode and device back.
+        curhw.runtype = rt
+        curhw.switchhw()
 
     End Sub
 

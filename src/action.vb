@@ -34,7 +34,8 @@ Public Class action
         selected.Clear()
         drag.clear()
         For Each c As XmlElement In x.ChildNodes
-            Dim b As blockC = sheet.pastechain(False, New Point(0, 0), c)
+            ' the pictures hold the positions as saved ("pos" is x - libx), so they come back at libx
+            Dim b As blockC = sheet.pastechain(False, New Point(libx, 0), c)
             If b IsNot Nothing AndAlso c.GetAttribute("collapsed") = "1" Then b.collapsed = False : b.collapse()
         Next
         For Each g As GUIBase.gui In New blksgui

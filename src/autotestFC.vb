@@ -5,6 +5,11 @@ Public Class autotestFC
 
 
     Private WithEvents curtest As test
+    ''' <summary>
+    ''' The folder of the tests (ui\ recorded sessions, files\ programs): c:\autotest, or the
+    ''' folder named by the AUTOTEST_DIR environment variable.
+    ''' </summary>
+    Public Shared autotestdir As String = If(Environment.GetEnvironmentVariable("AUTOTEST_DIR"), "c:\autotest")
 
     Class testCycles : Inherits test
         Dim runmode As Integer
@@ -76,7 +81,7 @@ Public Class autotestFC
         ''' see the same entries.
         ''' </summary>
         Public Shared uiTestL As New Dictionary(Of String, uiTestC)
-        Shared Public uidir As String = "c:\autotest\ui\"
+        Shared Public uidir As String = autotestdir & "\ui\"
         Public Sub New()
             uiTestL.Clear()
             Dim di = New IO.DirectoryInfo(uidir)

@@ -15,7 +15,7 @@ Public Class bgndGUI : Inherits GUIBase.gui
         sprites.fillRectangle(g, 0, rect)
         With CType(myblock, blockC)
             For Each b In .nB
-                If b IsNot Nothing Then b.draw(g, rect.X + .childw(i), rect.Y + .childy(i))
+                If b IsNot Nothing Then b.draw(g, rect.X + .childw(i), rect.Y + .childy(i), 1, Nothing, Nothing)
                 i += 1
             Next
         End With

@@ -32,6 +32,15 @@ Public Class blibrary
         Me.mtab.name = s
     End Sub
 
+    ''' <summary>
+    ''' The device link: the device's name in the strip above the tab buttons. Clicking it opens
+    ''' the Hardware Manager (findhover, setmode).
+    ''' </summary>
+    Sub drawdevl(ByVal g As Graphics)
+        mtab.rect = New Rectangle(0, 0, libx - 5, drawC.ty)
+        drawbutton(g, mtab, 0)
+    End Sub
+
     Function find(ByVal clas As String) As blockC
         For Each t As tabc In tabL.Values
             For Each ss As secC In t.secL.Values
@@ -91,7 +100,7 @@ Public Class blibrary
         Return True
     End Function
 
-    Private Sub updCallerBlocks()
+    Sub updCallerBlocks()
         'remove all previous callerblocks
         globals.importL.updfunc = False
         globals.curhw.hwImportL.updfunc = False

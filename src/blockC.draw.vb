@@ -35,10 +35,11 @@ Partial Public Class blockC
         If shape = 6 AndAlso cgui IsNot Nothing AndAlso Not islib Then
             measure(g, x + 5)
             cgui.rect = New Rectangle(x, y, bWidth, bLength)
+            ' guis that place their text by the block's position (xmlrpc, ros, skype) learn it here
+            cgui.updateParameter("position", x & "," & y)
             setpts(New Point() {New Point(x, y), New Point(x + bWidth, y), New Point(x + bWidth, y + bLength), New Point(x, y + bLength)})
-            For i As Integer = 1 To nkids
-                If nB(i) IsNot Nothing Then nB(i).draw(g, x + childw(i), y + childy(i), False, ep, nd)
-            Next
+            ' the gui draws its still part (a background block its kids too); the live part is drawn by drawC.paint
+            cgui.drawStatic(g)
             Return
         End If
         measure(g, x + 5)

@@ -286,7 +286,8 @@ Partial Public Class blockC
         Dim icode(), ocode() As String
         Try
             x = Me.xml(True, dom, True, livedit)
-            If vp IsNot Nothing Then
+            ' A library block's visual has no value (param's xml setter), so it has no code yet.
+            If vp IsNot Nothing AndAlso Not islib Then
                 ocode = Nothing
                 icode = vp.getcode(ocode)
                 If icode IsNot Nothing Then x.SetAttribute("icode", vpwidget.globals.joind(icode, vpwidget.globals.vbCrLF))

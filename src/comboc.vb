@@ -18,6 +18,9 @@ Public Class comboc
     End Sub
 
     Private Sub comboc_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
+        ' The text box's Leave takes the chosen item (sheet.textboxGotEnter); under mono hiding it
+        ' alone does not move the focus, so the focus is moved first.
+        unfocusTxt()
         tb.Visible = False
     End Sub
 

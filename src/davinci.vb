@@ -22,6 +22,8 @@ Partial Public Class drawC
         End Try
     End Sub
     Public Sub New()
+        ' Like the autosave thread, it must not keep the process alive once the window is gone.
+        guiThread.IsBackground = True
         guiThread.Start()
     End Sub
     Private Sub updateGuiLoop()
@@ -225,7 +227,7 @@ Public Class simC
         turnN = 0
     End Sub
     Public Overrides Function getval(ByVal pt As Int32, ByVal tp As Int32, ByVal op As Int32) As Int32
-        Select Case ml
+        Select Case pt
             Case 0
                 Return x
             Case 1

@@ -618,7 +618,9 @@ Public Class dragC
                 Next
                 mode = modeE.draglib
             Else
-                mode = modeE.click
+                ' a click there only does something on a palette tab button; a click on no block
+                ' must not reach the sheet's click (it has no clicked block)
+                mode = If(mlib.hoverbutton IsNot Nothing, modeE.click, modeE.nada)
             End If
             Return
         End If
@@ -682,11 +684,13 @@ Public Class dragC
             Case modeE.lasso
                 updLasso(New Point(p.X - sheet.X, p.Y - sheet.Y))
             Case modeE.dragsheet
-                With mm
-                    .scrollH.Value = Math.Max(.scrollH.Minimum, Math.Min(.scrollH.Maximum, .scrollH.Value - (p.X - mousedownPt.X)))
-                    .scrollV.Value = Math.Max(.scrollV.Minimum, Math.Min(.scrollV.Maximum, .scrollV.Value - (p.Y - mousedownPt.Y)))
-                End With
+                Dim dp As New Point(p.X - mousedownPt.X, p.Y - mousedownPt.Y)
+                ' set first: a changed scroll bar scrolls the sheet, which comes back here
                 mousedownPt = p
+                With mm
+                    .scrollH.Value = Math.Max(.scrollH.Minimum, Math.Min(.scrollH.Maximum, .scrollH.Value - dp.X))
+                    .scrollV.Value = Math.Max(.scrollV.Minimum, Math.Min(.scrollV.Maximum, .scrollV.Value - dp.Y))
+                End With
                 sheet.doscroll()
                 Return
             Case modeE.draggui

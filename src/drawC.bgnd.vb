@@ -14,12 +14,15 @@ Partial Public Class drawC
             g.Clear(Color.White)
             g.SetClip(libclip)
             g.FillRectangle(Brushes.WhiteSmoke, libclip)
+            ' Imported (or defined) functions changed: their caller blocks join the palette first.
+            If importL IsNot Nothing AndAlso (importL.updfunc OrElse curhw.hwImportL.updfunc) Then mlib.updCallerBlocks()
             If mlib.curblocks IsNot Nothing Then
                 For Each b As blockC In mlib.curblocks
                     If b.hideFromLib OrElse b.rmFromLib Then Continue For
                     b.draw(g, 0, s.libScrollY)
                 Next
             End If
+            mlib.drawdevl(g)
             If mlib.buttonL IsNot Nothing Then
                 For Each t In mlib.buttonL
                     mlib.drawbutton(g, t, If(t.name = mlib.curTab, 1, 0))

@@ -92,8 +92,8 @@ Public Class dsoUI : Implements hform
         If Not chL.ContainsKey(s) Then Return ""
         info = chL.Item(s)
         If info.auto Then Return ""
-        ' For example min=0, max=12.345 gives "(min=0,max=12.3)"; autoscale adds nothing.
-        Return String.Format("(min={0:G3},max={1:G3})", info.min, info.max)
+        ' For example min=0, max=12.345 gives "(min=0,max=12.345)"; autoscale adds nothing.
+        Return String.Format("(min={0},max={1})", info.min, info.max)
     End Function
     Private Function gets() As String
         Dim y As New List(Of String)

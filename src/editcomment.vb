@@ -21,7 +21,7 @@ Public Class editcomment
         ' Leading blank lines are skipped. min ends as the index in l of the last non-blank line,
         ' so RemoveRange drops the trailing blank lines. Example: "", "A", "", "B", "" keeps "A",
         ' "", "B".
-        For Each ln As String In split(txtb.Text, vbCrLF)
+        For Each ln As String In split(txtb.Text.Replace(vbCrLF, vbLf), vbLf)
             ln = ln.TrimEnd
             If ln.TrimStart() > "" Then
                 min = i
@@ -93,7 +93,7 @@ Public Class editcomment
         ' with SelectedIndex.
         Select Case tabs.SelectedIndex
             Case tmode.text
-                Return textb.Text.Replace(vbCrLF, vbCr)
+                Return textb.Text.Replace(vbCrLF, vbCr).Replace(vbLf, vbCr)
             Case tmode.schematic
                 Return String.Format("<schematic caption=""{0}"">{1}", scaption.Text, getschematictxt)
             Case tmode.images
@@ -151,6 +151,18 @@ Public Class editcomment
     Dim linep As Point
     Dim lastl As Integer
     Dim linec As Char()
+
+    ' The schematic grid: 100 by 100 cells below the two palette rows, in the schematic text box's
+    ' font. The text box covers the grid from row 2, so the palette rows stay in view above it.
+    Private Sub editcomment_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        tile = New Char(101, 101) {}
+        linec = New Char(6) {}
+        fnt = txtb.Font
+        readchars()
+        txtb_Resize(Nothing, Nothing)
+        txtb.Top = charB.Top + CInt(2 * dy)
+        txtb.Height = charB.Height - CInt(2 * dy)
+    End Sub
 
     Private Sub go(ByVal x As Integer, ByVal y As Integer, ByVal nc As Char)
         ' Encodes the step direction as 1 = left, 2 = up, 4 = down, 5 = right. lastl keeps the
@@ -236,7 +248,7 @@ Public Class editcomment
         Try
             If txtb.Visible Then
                 lastl = 0
-                Dim ta As String() = split(txtb.Text, vbCrLF)
+                Dim ta As String() = split(txtb.Text.Replace(vbCrLF, vbLf), vbLf)
                 ' Text is copied back into the grid starting at row 2, at most 100 lines of 100
                 ' characters.
                 For y = 0 To Math.Min(ta.Length - 1, 99)

@@ -276,6 +276,7 @@ Public Class emulator
     Public Sub dopause(ByVal b As blockC)
         sheet.center(b)
         drw.drawPausedParams.Add(New param(b))
+        mm.updstat("Paused")
         If extd.paused > 0 Then extd.paused += 1
         drawend()
         If extd.stepped Then extd.paused += 1
@@ -296,7 +297,7 @@ Public Class emulator
     Private Sub rasppin(ByVal b As blockC, ByVal p As Integer, ByVal v As Boolean)
         ' This only acts on the Raspberry Pi runner, and the pin number is taken as a Broadcom
         ' number.
-        If d.id <> runE.piton Then Exit Sub
+        If d.id <> devcodes.piton Then Exit Sub
         Try
             Dim m As BroadcomPinNumber = p
             LibGpio.Gpio.SetupChannel(m, Direction.Output)
@@ -520,7 +521,7 @@ Public Class emulator
                     Case "block.set_state"
                         c.stateV(0) = eval(c, b.bParam(0))
                     Case "block.call_task"
-                        Dim s As String = evalstr(c, b.bParam(0))
+                        Dim s As String = b.bParam(0).value
                         ' A called task runs synchronously in its own local frame; stop still
                         ' propagates to the caller.
                         If tasks.ContainsKey(s) Then
@@ -530,7 +531,7 @@ Public Class emulator
                             If c.state = ctxC.breakE.stopE Then Exit Sub
                         End If
                     Case "block.start_task"
-                        Dim s As String = evalstr(c, b.bParam(0))
+                        Dim s As String = b.bParam(0).value
                         If tasks.ContainsKey(s) Then
                             ' The new cog shares context c and is added to cogs, so runevents
                             ' keeps the run alive while it lives and stopc can abort it.
@@ -638,7 +639,8 @@ Public Class emulator
                     Case "vars.set_var"
                         c(b.bParam(0).value) = eval(c, b.bParam(1)).ToString
                     Case "vars.add_value"
-                        c(b.bParam(0).value) = (vali(c(b.bParam(0).value)) + eval(c, b.bParam(1))).ToString
+                        ' "add value to variable": the variable is the second parameter.
+                        c(b.bParam(1).value) = (vali(c(b.bParam(1).value)) + eval(c, b.bParam(0))).ToString
                     Case "vars.set_bit"
                     Case "vars.get_bit"
                     Case "vars.set_array"

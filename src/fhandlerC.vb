@@ -511,8 +511,9 @@ next1:
                     st = xparam(np).Split(CChar(","))
                     For Each s2 As String In st
                         If s2 = "" Then Continue For
-                        Dim aA() As String = s2.Split(CChar(" "))
-                        If aA.Length = 0 Then
+                        ' a bare name (no type before it) is declared int
+                        Dim aA() As String = s2.Trim.Split(CChar(" "))
+                        If aA.Length = 1 Then
                             l.Add("int " & s2)
                         Else
                             l.Add(s2)

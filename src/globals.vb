@@ -514,6 +514,7 @@ Public Module globals
 
             If newact Then
                 nvc("title") = curTab.name
+                .title = curTab.name
                 nvc("hw") = curhw.name
             End If
             Dim ts As TimeSpan
@@ -552,7 +553,7 @@ Public Module globals
     Public Sub loadgfn()
 
         If gfn.StartsWith(":") Then gfn = gfn.Substring(1)
-        Do While gfn.StartsWith("/")
+        Do While gfn.StartsWith("/") AndAlso Not IO.File.Exists(gfn)
             gfn = gfn.Substring(1)
         Loop
         If gfn.StartsWith("_") Then

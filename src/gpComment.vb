@@ -43,7 +43,7 @@ Public Class uiComment
             mtb.Location = New Point(8, 8)
             mtb.Size = New Size(ClientSize.Width - 16, TableLayoutPanel1.Top - 16)
             mtb.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
-            Controls.Add(mtb)
+            TableLayoutPanel1.Parent.Controls.Add(mtb)
         End If
         Dim gp As gpComment = TryCast(Tag, gpComment)
         mtb.init(If(gp IsNot Nothing, gp.value, Name), curTab.dir)

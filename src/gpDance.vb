@@ -80,6 +80,9 @@ Public Class uiDance
         ' Appending fires danceChanged, which repaints and stores the value.
         danceT.Text &= CStr(CType(sender, Button).Tag)
     End Sub
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+        danceT.Text = ""
+    End Sub
 
     Public Sub focus() Implements hform.focus
     End Sub
@@ -105,7 +108,8 @@ Public Class gpDance
     Public Overloads Overrides Sub measure()
         ' Thirty per character, e.g. "flr" gives 90 by 30, matching the tiles since s.h follows
         ' Height.
-        size.Width = value.Length * 30
+        ' An empty dance keeps one tile of room, so its wizard can still be clicked open.
+        size.Width = Math.Max(1, value.Length) * 30
         size.Height = 30
         s.h = size.Height
         s.w = size.Width

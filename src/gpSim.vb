@@ -10,7 +10,7 @@ Public Class gpSim
     Dim active As Boolean
     Dim goodr As Boolean
     Dim ww As Threading.Thread
-    Dim pen1 As Pen
+    Dim pen1 As New Pen(Color.Black, 2)
 
     ''' <summary>
     ''' Polls every 50 ms while the program runs and the block is active. It redraws only when the
@@ -87,7 +87,7 @@ Public Class gpSim
         dr = dt
         goodr = True
     End Sub
-    Dim diteml As List(Of ditem)
+    Dim diteml As New List(Of ditem)
     Private Class ditem
         ' geometrical object in simulator
         Public [type] As Integer

@@ -9,7 +9,8 @@ Public Class gpSprite
         ' sprite text.
         Dim newv As String = nvalue.Replace("_" & type, "").Replace("@", "")
         value = newv
-        pickSprite.didread(value, v)
+        ' A name with no file yet gives a blank 8x8 sprite, so draw has a size.
+        If Not pickSprite.didread(value, v) Then pickSprite.updatesize(8, 8, v)
     End Sub
     Public Overrides Sub draw(ByVal g As System.Drawing.Graphics, ByVal x As Integer, ByVal y As Integer)
         pickSprite.dopaint(g, v, x, y, True)

@@ -25,7 +25,7 @@ Public Class gpSync
             b = b.nB(0)
         Loop
         ' Same tenths truncation as the dialog, so 12345 becomes "12.3".
-        value = String.Format("{0:f1}", t \ 100 / 10)
+        value = String.Format("{0:f1}", (t \ 100) / 10)
     End Sub
     Public Overrides Sub measure()
         size.Width = 29

@@ -73,13 +73,15 @@ Public Class gpTween
         s.Add("    _pos5:=(cnt-_start5-_time5[_state5])/((_time5[_state5+1]-_time5[_state5])>>7)")
         s.Add("    if _pos5>127")
         s.Add("      _state5+=1")
-        s.Add(String.Format("      if _state5>{0}", mt.prep(p) - 1))
+        ' The last state is put in after the id, so its digits are not taken for the "5".
+        Dim last As Integer = mt.prep(p) - 1
+        s.Add("      if _state5>#")
         s.Add("        return false")
         s.Add("      next")
         ' Only lines added so far get the "5" replaced with mt.id; later lines insert mt.id
         ' directly.
         For i As Integer = 0 To s.Count - 1
-            s(i) = s(i).Replace("5", mt.id.ToString)
+            s(i) = s(i).Replace("5", mt.id.ToString).Replace("#", last.ToString)
         Next
         For Each vv In mt.vars
             ' Linear blend in 7-bit fixed point: endpoints 0 and 128 at _pos 64 give (0+8192)~>7 =

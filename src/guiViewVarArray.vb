@@ -171,6 +171,7 @@ Public Class guiViewVarArray : Implements hform
 
                         End If
                         definedVars(newval) = definedVars(oldv)
+                        definedVars(newval).name = newval
                         definedVars.Remove(oldv)
 
                     End If

@@ -200,12 +200,13 @@ Public Class importedC
     ''' </summary>
     Default WriteOnly Property filelist(ByVal base As String, dir As Boolean) As String
         Set(value As String) 'filelist in format  +var1.nxc,var3.nxc
+          For Each v As String In value.Split(","c)
             Dim ci As New importedFileC()
-            ci(base) = value
+            ci(base) = v
             ci.direct = dir
-            If ci.relative_path(base)="" Then Exit Property 'dont add non project files
+            If ci.relative_path(base)="" Then Continue For 'dont add non project files
             If findFile(ci.abs_file) Is Nothing Then fileL.Add(ci)
-
+          Next
         End Set
     End Property
     ''' <summary>

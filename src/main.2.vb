@@ -125,8 +125,9 @@ Partial Public Class main
                     vpwidget.globals.d.debugg = False
                     dorun("Burn to EEPROM", 0)
                 Case "Control Device", "Control"
-                    vpwidget.globals.d.debugg = False
-                    dorun("Run", runE.control)
+                    ' Connects in the background like dorun, then opens the Control dialog.
+                    incmd = False
+                    InteractC.run()
                 Case "Compile"
                     dorun("Compile", 0)
                 Case "Stop Device", "Stop"
@@ -163,6 +164,11 @@ Partial Public Class main
                         extd.paused = 0
                         srv.poke("run", "")
                         updstat("-")
+                    ElseIf extd.paused > 0 Or extd.stepped Then
+                        ' Stopped at a breakpoint or stepping: the program goes on.
+                        extd.stepped = False
+                        extd.paused = 0
+                        updstat("-")
                     Else
                         srv.poke("pause", "")
                         extd.paused = 1
@@ -190,7 +196,7 @@ Partial Public Class main
                 Case "Guide"
                     extd.openDos(String.Format(extd.weburl, "tutorial.pdf"))
                 Case "Register"
-                    extd.msg(Register.rgstrgetAbout(), "Register")
+                    Register.register(Register.rgstrgetAbout() & vbCrLf)
                 Case "updates"
                     ' The web site offers the current version.
                     extd.openDos(String.Format(extd.weburl, ""))

@@ -249,6 +249,9 @@ Public Class main
         Me.MenuStrip1.Enabled = True
         Me.mainToolStrip.Enabled = True
         Me.appLogo.Enabled = True
+        ' the dialog's controls took the keyboard focus with them: the window's own keys
+        ' (Ctrl+Z, Ctrl+C, ...) work again once the focus is back in the window
+        unfocusTxt()
 
         render(True)
     End Sub
@@ -485,6 +488,8 @@ Public Class main
         Dim c As Control
 
         mainedit.Controls.Add(sheet)
+        ' under mono the wheel goes to the sheet under the mouse and not on to the window
+        AddHandler sheet.MouseWheel, AddressOf blocks_MouseWheel
 
 
         vpwidget.globals.extd.mtitle = String.Format("{0} v{1}.{2}.{3}", My.Application.Info.ProductName, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
@@ -642,10 +647,11 @@ Public Class main
 
     End Sub
 
+    Dim lastsession As String
     Private Sub dorunonce(ByVal v As DialogResult)
         If v = Windows.Forms.DialogResult.Yes Then
             Dim first As tabC = Nothing
-            Dim fn As String = vplib.Globals.getETC("autofn")
+            Dim fn As String = lastsession
             ' Entries are separated by a double-quote character. Each may start with "+" (current
             ' tab), "-" (named) and "!" (changed), tested in that order because savetabs writes
             ' them in that order.
@@ -753,6 +759,8 @@ Public Class main
         sheet.doResiz(Nothing, Nothing)
         Tracer("runonce:" & globals.curhw.name)
         Dim fn As String = vplib.Globals.getETC("autofn")
+        ' Kept for dorunonce: the autosave goes on while the question waits and rewrites autofn.
+        lastsession = fn
         If globals.gfn IsNot Nothing Then
             loadgfn()
             doafterwelcome()
@@ -1182,7 +1190,7 @@ Public Class main
     Private Sub FontToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FontToolStripMenuItem.Click
         Dim fd As New FontDialog
 
-        fd.ShowDialog()
+        If fd.ShowDialog() <> DialogResult.OK Then Return
 
 
         ' The chosen family replaces every block font; sizes and styles stay as makefonts defines

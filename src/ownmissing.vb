@@ -232,7 +232,7 @@ End Class
 Public Class gpMove
     Inherits visualParam
     Public Overrides Function createMyForm() As hform
-        Return Nothing
+        Return New uiValue("Move Wizard", "Angle (degrees):")
     End Function
 End Class
 
@@ -240,7 +240,7 @@ End Class
 Public Class gpOpenCV
     Inherits visualParam
     Public Overrides Function createMyForm() As hform
-        Return Nothing
+        Return New uiValue("Vision Wizard", "Vision setting:")
     End Function
 End Class
 
@@ -259,6 +259,14 @@ Public Class blockproperties
         lv.Columns.Add("Property", 140)
         lv.Columns.Add("Value", 250)
         Controls.Add(lv)
+        ' a Close button (also Enter and Escape): the dialog has no title bar without a window manager
+        Dim ok As New Button
+        ok.Text = "Close"
+        ok.Dock = DockStyle.Bottom
+        ok.DialogResult = DialogResult.OK
+        Controls.Add(ok)
+        AcceptButton = ok
+        CancelButton = ok
     End Sub
     Private Sub addp(n As String, v As Object)
         lv.Items.Add(New ListViewItem(New String() {n, If(v Is Nothing, "", v.ToString)}))

@@ -154,7 +154,7 @@ Public Class pickSprite
         ' An out-of-range width or height resets both to 8x8. Width then rounds down to a multiple
         ' of 8, e.g. 20 becomes 16.
         If nx < 8 Or nx > 100 Or ny < 0 Or ny > 100 Then nx = 8 : ny = 8
-        nx = nx \ 8 * 8
+        nx = (nx \ 8) * 8
         ' ReDim without Preserve zeroes every pixel, so any resize leaves the sprite blank, all
         ' white.
         p2.sx = nx : p2.sy = ny : ReDim p2.pix(nx * ny)

@@ -277,7 +277,7 @@ Partial Class pickSprite2
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.CancelButton = Me.Cancel_Button
-        Me.ClientSize = New System.Drawing.Size(482, 353)
+        Me.ClientSize = New System.Drawing.Size(600, 360)
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.htl)

@@ -89,7 +89,7 @@ Public Class pickSprite2
             For j As Integer = 0 To ys Step 8
                 For i As Integer = 0 To xs
                     Dim a As Integer
-                    a = b(j \ 8 * (xs + 1) + i)
+                    a = b((j \ 8) * (xs + 1) + i)
                     For bit As Integer = 0 To 7
                         If (a And (1 << bit)) > 0 Then
                             bmp.SetPixel(i, j + bit, Color.Black)

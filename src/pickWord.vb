@@ -51,6 +51,7 @@ Public Class pickWord
         ' "hi.say"; the next line strips the remaining ".say" to leave "hi".
         filter = IO.Path.GetFileNameWithoutExtension(s)
         If filter.EndsWith(".say") Then filter = filter.Substring(0, filter.Length - 4)
+        fileN.Text = filter
     End Sub
 
     Public Sub focus() Implements vpwidget.hform.focus

@@ -43,7 +43,7 @@ Public Class rosGUI : Inherits gui
     End Function
 
     Public Overrides Sub updateParameter(ByVal item As String, ByVal value As Object)
-        Dim s = CStr(value)
+        Dim s = value
         Select Case item
             Case "setpoints", "size", "position"
                 MyBase.updateParameter(item, s)

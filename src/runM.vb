@@ -36,6 +36,7 @@ Partial Public Class runM
 
 
     Private Sub settings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ign = True
         Select Case curhw.runtype
             Case runE.device
                 RadioButton1.Checked = True
@@ -46,6 +47,7 @@ Partial Public Class runM
             Case runE.sim
                 RadioButton4.Checked = True
         End Select
+        ign = False
     End Sub
 
     ''' <summary>

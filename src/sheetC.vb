@@ -32,6 +32,7 @@ Partial Public Class sheetC
         AddHandler MyBase.MouseEnter, AddressOf MouseEntere
         AddHandler MyBase.MouseLeave, AddressOf Mouseleavee
         AddHandler MyBase.Paint, AddressOf Painte
+        AddHandler MyBase.Resize, AddressOf doResiz
     End Sub
     Public Sub devlclick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
@@ -310,6 +311,8 @@ Partial Public Class sheetC
     Function getclip(ByVal pt As Point, ByVal codegen As codeGenC) As XmlElement
         Dim iData As IDataObject = Clipboard.GetDataObject()
         Dim r As XmlElement = Nothing
+        ' under mono an empty clipboard gives no data object at all
+        If iData Is Nothing Then Return r
         If iData.GetDataPresent("12blocks") Then
             Dim s As String = CType(iData.GetData("12blocks"), String)
             Dim p As New XmlDocument
@@ -325,6 +328,9 @@ Partial Public Class sheetC
     End Function
 
     Public Sub doCmd(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' The sheet menu's commands are recorded here; main.doCmd records its own before it calls
+        ' doCmd(mode).
+        If recCmds.rec Then recCmds.cmds.Add("s," & CStr(CType(sender, ToolStripItem).Tag))
         doCmd(CType(sender, ToolStripItem).Tag)
     End Sub
     Sub doCmd(ByVal mode As String)
@@ -526,16 +532,20 @@ Partial Public Class sheetC
     End Sub
     Public Sub MouseDowne(ByVal sender As Object, ByVal e As MouseEventArgs)
         If Not sheet.Visible Then Exit Sub
+        ' File > Test's recording: "md,x,y,button", as autotestFC.uiTestC plays it back.
+        If recCmds.rec Then recCmds.cmds.Add(String.Format("md,{0},{1},{2}", e.X, e.Y, CInt(e.Button)))
         If Not animating Then drag.mousedown(e.Location, e.Button)
 
 
     End Sub
     Public Sub MouseUpe(ByVal sender As Object, ByVal e As MouseEventArgs)
         If Not sheet.Visible Then Exit Sub
+        If recCmds.rec Then recCmds.cmds.Add(String.Format("mu,{0},{1},{2}", e.X, e.Y, CInt(e.Button)))
         If Not animating Then drag.mouseup(e.Location, e.Button)
     End Sub
     Public Sub MouseMovee(ByVal sender As Object, ByVal e As MouseEventArgs)
         If Not sheet.Visible Then Exit Sub
+        If recCmds.rec Then recCmds.cmds.Add(String.Format("mm,{0},{1},{2}", e.X, e.Y, CInt(e.Button)))
         ' Drags are ignored during animation and until extd.stresult is positive.
         If Not animating And extd.stresult > 0 Then
             drag.move(e.Location)
@@ -754,6 +764,8 @@ Partial Public Class sheetC
         Width = Math.Max(Width, 10)
         Height = Math.Max(Height, 10)
         drw.gfxBgnd = New Bitmap(Width, Height)
+        ' An open dialog (sd2) shows the old background behind it, so it gets the new one.
+        If mm IsNot Nothing AndAlso mm.dialogbgnd.BackgroundImage Is bg Then mm.dialogbgnd.BackgroundImage = drw.gfxBgnd
         bg.Dispose()
         resizescrollbars()
     End Sub

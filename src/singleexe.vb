@@ -137,6 +137,14 @@ Public Class singleexe : Implements vpwidget.mform
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The image uploader's window closes once its upload (run before the timer starts) is done.
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
+        Timer1.Stop()
+        Me.Close()
+    End Sub
+
     Public Function dothis(ByVal x As Integer) As Integer Implements vpwidget.mform.dothis
         If (x = 2000) Then Return 0
     End Function

@@ -232,6 +232,7 @@ Main:
         globals.curTab.close()
     End Sub
     Public Shared Sub doCmd(sender As Object, e As EventArgs)
+        If recCmds.rec Then recCmds.cmds.Add("t," & TryCast(sender, MenuItem).Text)
         doCmd(TryCast(sender, MenuItem).Text)
     End Sub
     Public Shared Sub doCmd(mode As String)
@@ -304,7 +305,7 @@ Main:
         If globals.tabL.Count Then
             Dim t As tabC = globals.tabL(0)
             If t IsNot globals.curTab Then switchto(t) : globals.sheet.doUrefresh("tab click")
-            If globals.curTab IsNot exc Then globals.curTab.close()
+            If globals.curTab IsNot exc Then globals.curTab.close() Else closeal = False
         Else
             If exc Is Nothing Then globals.mm.Close()
         End If
@@ -317,7 +318,7 @@ Main:
     End Sub
     Public Sub doclose(v As DialogResult)
         Dim t As tabC = globals.curTab, i As Integer
-        If v = DialogResult.Cancel Then Return
+        If v = DialogResult.Cancel Then closeal = False : Return
         If v = DialogResult.Yes Then globals.mm.dosave()
         write()
         ' Picks the neighbour to the left of the closed tab, or index 0 when the first tab is

@@ -1,8 +1,8 @@
 Imports System.Threading
 Imports System.IO
 ''' <summary>
-''' Regression test over every .12b project found recursively under c:\autotest\files: reload,
-''' regenerate, compare with the saved file, then compile.
+''' Regression test over every .12b project found under autotestFC.autotestdir's files folder:
+''' reload, regenerate, compare with the saved file, then compile.
 ''' </summary>
 Public Class testFiles
     Inherits test
@@ -15,7 +15,7 @@ Public Class testFiles
     Public Sub New()
         ' fnL is Shared, so each new instance empties it and rebuilds it from the directory scan.
         fnL.Clear()
-        dodir("c:\autotest\files")
+        dodir(autotestFC.autotestdir & "\files")
         tmpdir = extd.makeUTempDir()
 
     End Sub

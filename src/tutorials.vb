@@ -90,9 +90,35 @@ Public Class tutorials
     End Function
 
     Private Sub readxml(ByVal fname As String, ByVal sdict As Dictionary(Of String, String))
+        If Not IO.File.Exists(fname) Then Exit Sub
+        Dim doc As New Xml.XmlDocument
+        doc.Load(fname)
+        For Each x As Xml.XmlElement In doc.GetElementsByTagName("tutorial")
+            sdict(x.GetAttribute("name")) = x.GetAttribute("value")
+        Next
     End Sub
 
+    ''' <summary>
+    ''' Keeps s as the progress of tutorial file f in the user's tutorials/progress.xml, under the
+    ''' file's name without extension, as readxml reads it.
+    ''' </summary>
     Shared Sub savexml(ByVal f As String, ByVal s As String)
+        Dim fname = pcmb({vpwidget.globals.extd.userdir, "tutorials", "progress.xml"})
+        Dim doc As New Xml.XmlDocument
+        If IO.File.Exists(fname) Then doc.Load(fname) Else doc.AppendChild(doc.CreateElement("progress"))
+        Dim fn = IO.Path.GetFileNameWithoutExtension(f)
+        Dim x As Xml.XmlElement = Nothing
+        For Each e As Xml.XmlElement In doc.GetElementsByTagName("tutorial")
+            If e.GetAttribute("name") = fn Then x = e
+        Next
+        If x Is Nothing Then
+            x = doc.CreateElement("tutorial")
+            x.SetAttribute("name", fn)
+            doc.DocumentElement.AppendChild(x)
+        End If
+        x.SetAttribute("value", s)
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(fname))
+        doc.Save(fname)
     End Sub
 
     Private Sub tutsec_SelectedIndexChanged(sender As Object, e As EventArgs)

@@ -40,7 +40,9 @@ Public Class uiGcode
     End Sub
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         nm.nm = nameT.Text
-        nm.gc = gcodeT.Text
+        ' Mono's multi-line text box gives plain line feeds; the code splits on CrLf.
+        nm.gc = gcodeT.Text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
+        CType(Tag, gpGcode).newvalue(nm.code())
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         close()
     End Sub
@@ -72,7 +74,7 @@ Public Class uiGcode
 
     Private Sub playb_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles playb.Click
         Dim vv(2) As Integer
-        For Each s As String In split(gcodeT.Text, vbCrLf)
+        For Each s As String In split(gcodeT.Text.Replace(vbCrLf, vbLf), vbLf)
             If nm.vals(vv, s) Then dorel(vv)
         Next
     End Sub

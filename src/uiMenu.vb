@@ -79,6 +79,15 @@ Public Class uiMenu
         End If
         display.Text = cc("code")
     End Sub
+    ' Adds the variable typed in newvar as a new choice (a 0..10 range) and selects it.
+    Private Sub addv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles addv.Click
+        Dim s As String = newvar.Text.Trim
+        If s = "" OrElse chI.cc.ContainsKey(s) Then Return
+        Dim dd As New Dictionary(Of String, String)
+        dd("button") = "" : dd("min") = "0" : dd("max") = "10" : dd("step") = "1" : dd("code") = ""
+        chI.cc(s) = dd
+        choosev.SelectedIndex = choosev.Items.Add(s)
+    End Sub
     Private Sub save()
         Dim cc As Dictionary(Of String, String) = chI.cc(CStr(choosev.Tag))
         cc("button") = button.Text

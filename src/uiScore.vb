@@ -356,10 +356,11 @@ End Sub
 #Region "EXPORT"
         Public Function nxt() As String()
             Dim v As New List(Of String)
+            ' A rest (freq -1) gets only its wait.
             For Each t As noteC In notes
                 ' The tone lasts mss and the wait lasts ms, so each note is followed by the 10 ms
                 ' gap.
-                v.Add(String.Format("PlayTone({0},{1});", nhz(t.freq + t.adj), t.mss))
+                If t.freq <> -1 Then v.Add(String.Format("PlayTone({0},{1});", nhz(t.freq + t.adj), t.mss))
                 v.Add(String.Format("Wait ({0});", t.ms))
             Next t
             Return v.ToArray
@@ -367,7 +368,7 @@ End Sub
         Public Function ard() As String()
             Dim v As New List(Of String)
             For Each t As noteC In notes
-                v.Add(String.Format("tone({0},{1},{2});", "_audiopin", nhz(t.freq + t.adj), t.mss))
+                If t.freq <> -1 Then v.Add(String.Format("tone({0},{1},{2});", "_audiopin", nhz(t.freq + t.adj), t.mss))
                 v.Add(String.Format("pauset({0});", t.ms))
             Next t
             Return v.ToArray
@@ -376,7 +377,7 @@ End Sub
             Dim v As New List(Of String)
             For Each t As noteC In notes
                 ' The tone length is mss divided by 20, e.g. 240 -> 12.
-                v.Add("call sound.freq(" & nhz(t.freq + t.adj) & "," & CInt(t.mss/20) & ")")
+                If t.freq <> -1 Then v.Add("call sound.freq(" & nhz(t.freq + t.adj) & "," & CInt(t.mss/20) & ")")
                 v.Add(String.Format("_wait({0})", t.ms))
             Next t
             Return v.ToArray

@@ -15,7 +15,7 @@ Public Class uiSim
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         ' Line breaks become ";" so that setvalue can split the text back into one statement per
         ' part.
-        CType(Me.Tag, gpSim).newvalue(TextBox1.Text.Replace(vbCrLf, ";"))
+        CType(Me.Tag, gpSim).newvalue(TextBox1.Text.Replace(vbCrLf, ";").Replace(vbLf, ";"))
         Me.close()
     End Sub
 

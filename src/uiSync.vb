@@ -19,7 +19,7 @@ Public Class uiSync
         Public Function str() As String
             ' Milliseconds are cut down to whole tenths and shown as seconds, so 12345 becomes
             ' "12.3".
-            Return String.Format("{0,5:f1}:{1}", time \ 100 / 10, what)
+            Return String.Format("{0,5:f1}:{1}", (time \ 100) / 10, what)
         End Function
     End Class
 
@@ -89,6 +89,11 @@ Public Class uiSync
         ' This also runs through Handles MyBase.Load, and clearing mapr and keymT first keeps a
         ' second run from duplicating entries.
         uiSync_Load(Nothing, Nothing)
+        ' The form itself is never shown (its controls sit in the main window), so its KeyDown
+        ' never fires: the keys are taken from the controls instead.
+        For Each c As Control In recb.Parent.Controls
+            AddHandler c.KeyDown, AddressOf uiSync_KeyDown
+        Next
         timer1.Interval = 100
         AddHandler timer1.Tick, AddressOf Timer1_Tick
         timer1.Start()
@@ -151,7 +156,7 @@ Public Class uiSync
     End Sub
     Private Sub Timer1_Tick(sender As Object, e As EventArgs)
         If run Then
-            timeT.Text = String.Format("{0:f1}", sw.ElapsedMilliseconds \ 100 / 10)
+            timeT.Text = String.Format("{0:f1}", (sw.ElapsedMilliseconds \ 100) / 10)
         End If
     End Sub
 

@@ -456,7 +456,9 @@ Public Class uiTween
 
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
-        ' Tag must hold a gpTween, and the cast throws otherwise.
+        ' Tag must hold a gpTween, and the cast throws otherwise. The "!" comes from the check box
+        ' alone, so waytxt must not add its own.
+        mtl.dep = False
         CType(Me.Tag, gpTween).newvalue(If(indepC.Checked, "", "!") & mtl.waytxt)
         close()
     End Sub

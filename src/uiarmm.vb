@@ -63,10 +63,13 @@ Public Class timec
             ints = armmod.getints
 
             ' On the non-Propeller path getints puts a leading 1 at index 0 and the joints at 1 to
-            ' 5; shifting them down makes the five sweep arguments joints 0 to 4.
-            For v = 0 To 4
-                ints(v) = ints(v + 1)
-            Next
+            ' 5; shifting them down makes the five sweep arguments joints 0 to 4. The Propeller
+            ' path has them at 0 to 4 already.
+            If d.name <> "Propeller" Then
+                For v = 0 To 4
+                    ints(v) = ints(v + 1)
+                Next
+            End If
             t = splineServo(0)(i).X * 10
             If d.name = "Propeller" Then
                 res.Add(String.Format("_arm_sweep({0},{1},{2},{3},{4},{5})", ints(0), ints(1), ints(2), ints(3), ints(4), t - tprev))
@@ -428,6 +431,28 @@ Public Class armC
     End Function
 
     Public arm2x As Double
+
+    ''' <summary>
+    ''' The five segments named by namel with the default lengths "3 4.75 4.75 5.75 1.0", each
+    ''' with its colour, a pen for each joint curve, and the base at the origin.
+    ''' </summary>
+    Public Sub New()
+        Dim names = namel.Split(" "c)
+        lens = New Single() {3, 4.75, 4.75, 5.75, 1.0}
+        cols = New Color() {Color.Red, Color.Green, Color.Blue, Color.DarkOrange, Color.Purple, Color.Gray}
+        ReDim mpens(5)
+        For i = 0 To 5
+            mpens(i) = New Pen(cols(i))
+        Next
+        baseLoc = New xyzC(0, 0, 0, 0)
+        initialAng = New Point(0, 0)
+        updlength()
+        segments = New List(Of segmentC)
+        For i = 0 To 4
+            segments.Add(New segmentC(i, 0, cols(i), names(i), lens(i) * arm2x))
+        Next
+        upd()
+    End Sub
 
     ''' <summary>
     ''' Needs five lines of "name min max" in degrees. Limits above 180° wrap to negative. If min

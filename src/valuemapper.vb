@@ -59,10 +59,10 @@ Public Class valuemapper
 
     Private Sub ptsT_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ptsT.TextChanged
         ' The text box keeps the typed order while Name and the owner get the sorted form; Tag
-        ' must hold a gpMapper for the cast.
-        Me.Name = joinc(decode(split(ptsT.Text, vbCrLf), vv), " ")
+        ' holds the owner, a gpMapper or a gpController. Lines may end in a plain line feed (Mono).
+        Me.Name = joinc(decode(split(ptsT.Text.Replace(vbCrLf, vbLf), vbLf), vv), " ")
         mapP.Refresh()
-        CType(Me.Tag, gpMapper).newvalue(Me.Name)
+        CType(Me.Tag, visualParam).newvalue(Me.Name)
     End Sub
     ''' <summary>
     ''' Lines that do not split into exactly two comma tokens are skipped.

@@ -4,7 +4,7 @@ Imports vpwidget, GUIBase
 
 Public Class vpGUI
     Inherits wizardgui
-    Protected vp As wc
+    Protected vp As New wc
 
     Public Overrides Sub init()
         mySheet = globals.sheet
@@ -32,6 +32,12 @@ Public Class vpGUI
             Exit Sub
         End If
         MyBase.updateParameter(name, value)
+    End Sub
+
+    ' the plot takes the content area of the block
+    Public Overrides Sub drawStatic(ByVal g As Graphics)
+        MyBase.drawStatic(g)
+        vp.bounds = rct
     End Sub
 
     Public Overrides Function drawDynamic(ByVal g As Graphics) As Boolean

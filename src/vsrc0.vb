@@ -30,6 +30,7 @@ Public Class vsrc0
             Case "Redo"
                 DoEditAction(New VPEdit.TextEditor.Actions.Redo())
             Case "Select All"
+                np.ActiveTextAreaControl.SelectionManager.SetSelection(offtoloc(0), offtoloc(np.Document.TextContent.Length))
                 Return True
             Case "Find"
                 _findForm.ShowFor(mm, editor, False)
@@ -64,8 +65,12 @@ Public Class vsrc0
         Return np.Document.TextContent
     End Function
 
+    ''' <summary>
+    ''' Selects line l, counted from 1 as compilers count them.
+    ''' </summary>
     Public Sub goline(ByVal l As Integer)
-        np.ActiveTextAreaControl.SelectionManager.SetSelection(offtoloc(20), offtoloc(30))
+        Dim ls = np.Document.LineSegmentCollection(l - 1)
+        np.ActiveTextAreaControl.SelectionManager.SetSelection(offtoloc(ls.Offset), offtoloc(ls.Offset + ls.Length))
         np.ActiveTextAreaControl.ScrollToCaret()
     End Sub
 
@@ -420,7 +425,9 @@ Public Class vsrc0
             np = edittabs.TabPages(1)
         End If
         If np IsNot Nothing Then
-            edittabs.TabPages.Remove(edittabs.SelectedTab)
+            Dim cur As TabPage = edittabs.SelectedTab
+            edittabs.SelectedTab = np
+            edittabs.TabPages.Remove(cur)
             np.Select()
         Else
             ' When the last tab is closed, an Untitled tab is added before index 0 is removed, so

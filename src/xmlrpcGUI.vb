@@ -47,7 +47,7 @@ Public Class xmlrpcGUI : Inherits gui
 
 
     Public Overrides Sub updateParameter(ByVal item As String, ByVal value As Object)
-        Dim s = CStr(value)
+        Dim s = value
         Select Case item
             Case "setpoints", "size", "position"
                 MyBase.updateParameter(item, s)

@@ -43,4 +43,17 @@ Public Module App
             Threading.Thread.Sleep(20)
         Loop While Now < t
     End Sub
+
+    ' Lets the window handle its events until cond holds, for ms milliseconds at most.
+    Public Sub pumpUntil(cond As Func(Of Boolean), Optional ms As Integer = 5000)
+        Dim t = Now.AddMilliseconds(ms)
+        Dim ok As Boolean
+        Do
+            form.Invoke(Sub()
+                            Application.DoEvents()
+                            ok = cond()
+                        End Sub)
+            Threading.Thread.Sleep(20)
+        Loop Until ok OrElse Now > t
+    End Sub
 End Module

@@ -13,4 +13,121 @@ Public Class StartTests
                     Assert.Contains("control", globals.mlib.tabL.Keys)
                 End Sub)
     End Sub
+
+    ' closes the dialogs over the sheet (the Welcome screen among them)
+    Private Shared Sub nodialogs()
+        While App.form.winStack.Count > 0
+            App.form.winStack(App.form.winStack.Count - 1).cc.close()
+        End While
+    End Sub
+
+    ' answers the modal windows that action a opens, one after the other, with answer: fills in the
+    ' window's text box (if it has one) and presses its default button, else cancels it. Returns their
+    ' texts.
+    Private Shared Function answering(answers As String(), a As System.Action) As List(Of String)
+        Dim seen As New List(Of String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If f Is App.form OrElse Not f.Visible OrElse seen.Count >= answers.Length Then Continue For
+                                   Dim txt As String = f.Text
+                                   For Each c As Control In f.Controls
+                                       txt &= "|" & c.Text
+                                       If TypeOf c Is TextBox Then c.Text = answers(seen.Count)
+                                   Next
+                                   seen.Add(txt)
+                                   If f.AcceptButton IsNot Nothing AndAlso answers(seen.Count - 1) IsNot Nothing Then
+                                       f.AcceptButton.PerformClick()
+                                   Else
+                                       f.DialogResult = DialogResult.Cancel
+                                   End If
+                                   Exit For
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            a()
+        Finally
+            t.Stop()
+        End Try
+        Return seen
+    End Function
+
+    <Fact>
+    Public Sub TheSheetBackgroundFollowsTheWindowSizeAlsoUnderADialog()
+        App.run(Sub()
+                    Dim sz = App.form.Size
+                    Dim bgnd = App.form.Controls.Find("dialogbgnd", True)(0)
+                    Try
+                        App.form.Size = New Size(sz.Width + 60, sz.Height + 40)
+                        Assert.Equal(sheet.Size, drw.gfxBgnd.Size)
+                        mm.doCmd("About")
+                        App.form.Size = sz
+                        Assert.Equal(sheet.Size, drw.gfxBgnd.Size)
+                        ' the open dialog shows the new background, not the disposed one
+                        Assert.Same(drw.gfxBgnd, bgnd.BackgroundImage)
+                        bgnd.Refresh()
+                    Finally
+                        App.form.Size = sz
+                        App.form.winStack(App.form.winStack.Count - 1).cc.close()
+                    End Try
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ShowingTheWelcomeScreenKeepsTheDeviceAndItsMode()
+        App.run(Sub()
+                    Dim rt = curhw.runtype
+                    Try
+                        curhw.runtype = runE.emulate
+                        ' the presets list other devices (NXT, read anew) and other modes of the demo board
+                        hardwarec.clearhw("NXT.Mindstorm")
+                        mm.showdialog2(New Welcome)
+                        Assert.Equal(runE.emulate, curhw.runtype)
+                        Assert.Equal(curhw.platform, d.name)
+                    Finally
+                        nodialogs()
+                        curhw.runtype = rt
+                    End Try
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheDeviceLinkAboveThePaletteOpensTheDeviceManager()
+        App.run(Sub()
+                    nodialogs()
+                    App.form.Refresh()
+                    Dim p As New MouseEventArgs(MouseButtons.Left, 1, libx \ 2, drawC.ty \ 2, 0)
+                    sheet.MouseMovee(sheet, p)
+                    Assert.Equal(curhw.name, mlib.hoverbutton.name)
+                    sheet.MouseDowne(sheet, p)
+                    sheet.MouseUpe(sheet, p)
+                    Assert.Equal(1, App.form.winStack.Count)
+                    Assert.IsType(Of hardware)(App.form.winStack(0).cc)
+                    nodialogs()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CancellingEditFontKeepsTheBlockFonts()
+        App.run(Sub()
+                    Dim f = vplib.Globals.bfont
+                    Dim item = CType(App.form.MainMenuStrip.Items(1), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Font")
+                    Dim seen = answering({Nothing}, Sub() item.PerformClick())
+                    Assert.Equal(1, seen.Count)
+                    Assert.Same(f, vplib.Globals.bfont)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HelpRegisterAsksForNameAndKeyAndTheLicenceServerRefuses()
+        App.run(Sub()
+                    Dim seen = answering({"A User", "ABCD-1234", ""}, Sub() mm.doCmd("Register"))
+                    Assert.Equal(3, seen.Count)
+                    Assert.Contains("days left", seen(0))
+                    Assert.Contains("Licence key", seen(1))
+                    Assert.Equal("", vplib.Reg.getname())
+                    Assert.Contains("Unregistered", vplib.Register.rgstrgetAbout())
+                End Sub)
+    End Sub
 End Class

@@ -42,6 +42,27 @@ Namespace vplib
             Return tracelog.ToString()
         End Function
 
+        ' The web servers the program names (Online Learning, shared and web programs, bug
+        ' reports) are reached at the setting "webhost" (host:port, e.g. 127.0.0.1:8099) when it
+        ' is set; the path and query stay as they are.
+        Private webon As Boolean = addwebhosts()
+
+        Private Function addwebhosts() As Boolean
+            For Each h As String In {"ols.example", "programs.example", "programshare.example", "bugreports.example"}
+                System.Net.WebRequest.RegisterPrefix("http://" & h & "/", New webhostC)
+            Next
+            Return True
+        End Function
+
+        Private Class webhostC
+            Implements System.Net.IWebRequestCreate
+            Public Function Create(ByVal uri As Uri) As System.Net.WebRequest Implements System.Net.IWebRequestCreate.Create
+                Dim h As String = getstr("webhost")
+                If h > "" Then uri = New Uri("http://" & h & uri.PathAndQuery)
+                Return System.Net.WebRequest.CreateDefault(uri)
+            End Function
+        End Class
+
 #Region "settings"
         ' The settings are kept as name=value lines in a plain file in the user folder; read at
         ' first use, written on every set.
@@ -106,9 +127,15 @@ Namespace vplib
             End Try
         End Sub
 
+        ''' <summary>
+        ''' values of settings a new user has before any is saved (scale: the code picture's zoom).
+        ''' </summary>
+        Private ReadOnly defaults As New Dictionary(Of String, String) From {{"scale", "1"}}
+
         Public Function getstr(ByVal name As String) As String
             Dim v As String = Nothing
             If store().TryGetValue(name, v) Then Return v
+            If defaults.TryGetValue(name, v) Then Return v
             Return ""
         End Function
 
@@ -116,6 +143,20 @@ Namespace vplib
             store()(name) = If(v, "")
             savesettings()
         End Sub
+
+        ''' <summary>
+        ''' The RobotSim address "localip:port,remoteip:port", kept as the setting "simaddr"; by
+        ''' default both ends are on this machine.
+        ''' </summary>
+        Public Property simaddr As String
+            Get
+                Dim s As String = getstr("simaddr")
+                Return If(s > "", s, "127.0.0.1:13000,127.0.0.1:13001")
+            End Get
+            Set(ByVal v As String)
+                setstr("simaddr", v)
+            End Set
+        End Property
 
         Public Function getflag(ByVal name As String) As Boolean
             Return getstr("flag." & name) = "1"

@@ -38,6 +38,8 @@ Namespace vplib
             Catch
             End Try
             Array.Sort(names)
+            ' The stand-in board answers on a port of its own.
+            names = names.Concat({board.StandInBoard.portname}).ToArray
             For Each n As String In names
                 Dim it As New ToolStripMenuItem(n)
                 it.Checked = (n = curport())
@@ -69,7 +71,7 @@ Namespace vplib
         ''' tells msg and opens the port list so a port can be chosen.
         ''' </summary>
         Public Shared Sub showports(ByVal msg As String)
-            vpwidget.globals.extd.msg(msg, "Port")
+            If msg > "" Then vpwidget.globals.extd.msg(msg, "Port")
             If portdrop Is Nothing Then Return
             fill(Nothing, Nothing)
             If portdrop.Owner IsNot Nothing AndAlso portdrop.Owner.Visible Then portdrop.ShowDropDown()

@@ -55,7 +55,15 @@ Namespace vplib
         ''' </summary>
         Public Shared Function evalOrRegistered() As Boolean
             If registered() OrElse daysleft() > 0 Then Return True
-            Dim name As String = InputBox("The evaluation period has ended." & vbCrLf & "Enter your name to register:", "Register")
+            Return register("The evaluation period has ended." & vbCrLf)
+        End Function
+
+        ''' <summary>
+        ''' asks for the user's name and licence key (msg shown first) and lets the licence server
+        ''' check them (Help > Register).
+        ''' </summary>
+        Public Shared Function register(ByVal msg As String) As Boolean
+            Dim name As String = InputBox(msg & "Enter your name to register:", "Register")
             If name = "" Then Return False
             Dim key As String = InputBox("Licence key:", "Register")
             If key > "" AndAlso askserver(name, key) Then

@@ -20,9 +20,18 @@ Namespace vplib
             RaiseEvent hclose()
         End Sub
 
+        ''' <summary>
+        ''' The file dialog comes up from the caller's wait for done: showdialog2 listens for
+        ''' hclose only after load has returned.
+        ''' </summary>
         Sub load() Implements vpwidget.hform.load
-            fname = Globals.getFile(mdir, "", filter, Text = "Save File")
-            close()
+            Dim t As New System.Windows.Forms.Timer With {.Interval = 1}
+            AddHandler t.Tick, Sub()
+                                   t.Dispose()
+                                   fname = Globals.getFile(mdir, "", filter, Text = "Save File")
+                                   close()
+                               End Sub
+            t.Start()
         End Sub
 
         Sub focus() Implements vpwidget.hform.focus

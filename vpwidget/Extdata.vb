@@ -16,12 +16,15 @@ Namespace vpwidget
         Public visdir As String = ""
         Public plugindir As String = ""
         Public parallaxDir As String = ""
-        Public weburl As String = ""
+        ' the program's web site; {0} is a file there ("tutorial.pdf"), "" the site itself (updates)
+        Public weburl As String = "http://vendor.example/products/{0}"
         Public mtitle As String = ""
         Public idem As Boolean
         Public mac As Boolean
         Public mono As Boolean
-        Public running As Boolean
+        ' True while the program runs (its loops, the 10-second autosave among them, go on until
+        ' close12 clears it).
+        Public running As Boolean = True
         Public stepped As Boolean
         Public ts As Boolean
         Public paused As Integer
@@ -39,7 +42,38 @@ Namespace vpwidget
         Public obj As New Dictionary(Of String, Object)
         Public allgraphs As New List(Of graphV)
         Public mainform As mform
-        Public spinObject As TreeNode
+        ''' <summary>
+        ''' The object tree of the current device's source file d.fn (the files an archive of the
+        ''' program holds): Name is the file's path; a child per object of its OBJ section
+        ''' (name : "file") found in the search folders ldir, with the objects of that file.
+        ''' </summary>
+        Public ReadOnly Property spinObject As TreeNode
+            Get
+                If d Is Nothing OrElse Not File.Exists(d.fn) Then Return Nothing
+                Return objtree(d.fn, New List(Of String))
+            End Get
+        End Property
+
+        Private Function objtree(ByVal f As String, ByVal seen As List(Of String)) As TreeNode
+            Dim n As New TreeNode(Path.GetFileName(f)) With {.Name = f}
+            seen.Add(f)
+            Dim inobj As Boolean
+            For Each l As String In File.ReadAllLines(f)
+                If Text.RegularExpressions.Regex.IsMatch(l, "^(CON|VAR|OBJ|PUB|PRI|DAT)\b", Text.RegularExpressions.RegexOptions.IgnoreCase) Then inobj = l.ToUpper.StartsWith("OBJ")
+                Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(l, "^\s*\w+\s*(\[.*\])?\s*:\s*""([^""]+)""")
+                If Not inobj OrElse Not m.Success Then Continue For
+                Dim o As String = m.Groups(2).Value
+                If Path.GetExtension(o) = "" Then o &= ".spin"
+                For Each dr As String In ldir
+                    Dim p As String = Path.Combine(dr, o)
+                    If File.Exists(p) Then
+                        If Not seen.Contains(p) Then n.Nodes.Add(objtree(p, seen))
+                        Exit For
+                    End If
+                Next
+            Next
+            Return n
+        End Function
         Public tv As New U_tv
 
         Private ReadOnly times As String() = {"1us", "10us", "100us", "1ms", "10ms", "100ms", "1s", "10s", "1m"}
@@ -67,7 +101,8 @@ Namespace vpwidget
             gfxnull = Graphics.FromImage(New Bitmap(1, 1))
             centeredtext = New StringFormat
             centeredtext.Alignment = StringAlignment.Center
-            centeredtext.LineAlignment = StringAlignment.Center
+            ' Callers give the top of the text (blibrary.drawbutton: the button's top edge).
+            centeredtext.LineAlignment = StringAlignment.Near
             samplehz = 100
             timeSample = 0.01
             stresult = stresults.ok
@@ -261,18 +296,15 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
-        ''' Opens file s in a text editor.
+        ''' Opens file s in a text editor: Notepad, which off Windows is the program "notepad" (a
+        ''' stand-in, found in the current folder or on the PATH).
         ''' </summary>
         Public Sub opennotepad(ByVal s As String)
-            If mono Then
-                openDos(s)
-            Else
-                Try
-                    Process.Start("notepad.exe", """" & s & """")
-                Catch ex As Exception
-                    errmsg(ex, "couldn't open " & s)
-                End Try
-            End If
+            Try
+                Process.Start(If(mono, "notepad", "notepad.exe"), """" & s & """")
+            Catch ex As Exception
+                errmsg(ex, "couldn't open " & s)
+            End Try
         End Sub
 
         Public Sub setclipboardtxt(ByVal s As String)
@@ -405,15 +437,17 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
-        ''' The link to device d: the simulated one when it already has it, else the plain link
-        ''' (no device is connected).
+        ''' The link to device d: the simulated one when it already has it, else the serial link to
+        ''' the board on its port (opening it resets the board), else the plain link (no device is
+        ''' connected).
         ''' </summary>
         Public Function getcom(ByVal d As compilerC) As U_com
             Dim c As U_com
             If d.com IsNot Nothing AndAlso TypeOf d.com Is simulateC Then
                 c = d.com
             Else
-                c = New U_com
+                c = serialC.open(d.portd.port)
+                If c Is Nothing Then c = New U_com
             End If
             c.myd = d
             Return c
@@ -434,6 +468,7 @@ Namespace vpwidget
             running = True
             If b Then paused = 0
             If d.com IsNot Nothing Then d.com.InitStream()
+            If TypeOf d.com Is serialC Then d.connected = True
         End Sub
 
         ''' <summary>
@@ -450,10 +485,12 @@ Namespace vpwidget
         ''' </summary>
         Public Sub send(ByVal addr As Integer, ByVal v As Integer, ByVal b As Boolean)
             If addr >= 0 AndAlso addr < d.dat.ch.Count Then d.dat.ch(addr).strval = v.ToString
+            If TypeOf d.com Is serialC Then CType(d.com, serialC).board.setvar(addr, v)
         End Sub
 
         Public Sub sendStrToCh(ByVal ch As extch, ByVal v As String)
             If ch IsNot Nothing Then ch.strval = v
+            If ch IsNot Nothing AndAlso TypeOf d.com Is serialC Then CType(d.com, serialC).board.setvar(d.dat.ch.IndexOf(ch), vali(v))
         End Sub
 
         ''' <summary>

@@ -77,12 +77,12 @@ Namespace vpwidget
         End Function
 
         ''' <summary>
-        ''' "(a,b)" as the list a, b.
+        ''' "(a,b)" or "[a,b]" as the list a, b.
         ''' </summary>
         Public Function unparens(ByVal s As String) As List(Of String)
             If s Is Nothing Then s = ""
             s = s.Trim
-            If s.StartsWith("(") And s.EndsWith(")") Then s = s.Substring(1, s.Length - 2)
+            If (s.StartsWith("(") And s.EndsWith(")")) Or (s.StartsWith("[") And s.EndsWith("]")) Then s = s.Substring(1, s.Length - 2)
             Return splitparens(s)
         End Function
 
@@ -143,9 +143,11 @@ Namespace vpwidget
                 Dim n As String = If(i < 0, l.Trim, l.Substring(0, i).Trim)
                 Dim v As String = If(i < 0, "", l.Substring(i + 1))
                 If n = "var" Then
-                    For Each vn As String In v.Split(","c)
+                    For Each vn As String In splitparens(v)
                         If vn.Trim = "" Then Continue For
-                        d.dat.lookup(vn.Trim, True)
+                        ' "io(bits=[30tx,31rx])" is the channel io
+                        parsenamedetail(vn, vn)
+                        d.dat.lookup(vn, True)
                         varlen += 1
                     Next
                     If entries.ContainsKey(n) Then v = entries(n) & "," & v

@@ -10,7 +10,10 @@ Namespace vpwidget
 
     ''' <summary>
     ''' Draws a comment (or code) text: one line per text line; code in a fixed font. Words that
-    ''' are links (http://, https://) open with the system's opener when clicked.
+    ''' are links (http://, https://) open with the system's opener when clicked. A value
+    ''' "&lt;schematic caption=".."&gt;lines" (the editor's symbol drawing) shows its caption and
+    ''' its lines in a fixed font; "&lt;pic caption=".." file=".."..&gt;" shows the picture under
+    ''' its caption.
     ''' </summary>
     Public Class commentD
         Public dx As Integer
@@ -25,14 +28,22 @@ Namespace vpwidget
         ''' </summary>
         Public Sub parse(ByVal s As String, ByVal iscode As Boolean, ByVal dir As String)
             If s Is Nothing Then s = ""
+            pic = Nothing
+            Dim m As Match = Regex.Match(s, "^<(schematic|pic) caption=""([^""]*)""(?: file=""([^""]*)"")?[^>]*>")
+            If m.Success Then
+                iscode = m.Groups(1).Value = "schematic"
+                If Not iscode Then pic = extd.getpic(m.Groups(3).Value, dir)
+                s = m.Groups(2).Value & If(iscode, vbLf & s.Substring(m.Length), "")
+            End If
             fnt = If(iscode, New Font(FontFamily.GenericMonospace, SystemFonts.DefaultFont.Size), SystemFonts.DefaultFont)
             lines = s.Replace(vbCrLF, vbLf).Replace(vbCr, vbLf).Split(ControlChars.Lf).ToList
-            dx = 20
+            dx = If(pic Is Nothing, 20, pic.Width + 4)
             For Each l As String In lines
                 dx = Math.Max(dx, CInt(Math.Ceiling(extd.MeasureString(l, fnt).Width)) + 4)
             Next
-            height = Math.Max(1, lines.Count) * fnt.Height + 4
+            height = Math.Max(1, lines.Count) * fnt.Height + 4 + If(pic Is Nothing, 0, pic.Height)
         End Sub
+        Private pic As Image
 
         Public Sub draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
             ox = x : oy = y
@@ -47,6 +58,7 @@ Namespace vpwidget
                 Next
                 yy += fnt.Height
             Next
+            If pic IsNot Nothing Then g.DrawImage(pic, x + 2, yy, pic.Width, pic.Height)
         End Sub
 
         Private Function linkat(ByVal x As Integer, ByVal y As Integer) As String

@@ -39,19 +39,49 @@ Namespace vpwidget
         Public how As doS
         Public vars As New Dictionary(Of String, String)
         Public controlvaraddr As Integer() = New Integer() {}
+        ' the image of the last compile
+        Public image As Byte()
 
         Public Sub New()
             com.myd = Me
         End Sub
 
         ''' <summary>
-        ''' Compiles fn (and, unless how says otherwise, loads it to the device). The base device
-        ''' has no compiler: the result is an error in lresult and False.
+        ''' Compiles fn into image (vplib.linkG loads it to the device). The base device has no
+        ''' compiler: the result is an error in lresult and False.
         ''' </summary>
         Public Overridable Function compile(ByVal b As Boolean) As Boolean
             lresult.init()
             lresult.Compile.Error = "No compiler for this device"
             lresult.Compile.Detail = If(name = "", "no device is selected", "device " & name & " has no compiler here")
+            Return False
+        End Function
+
+        ''' <summary>
+        ''' Puts compile error msg at line (1-based) of the source src into lresult, with the
+        ''' line before and after it.
+        ''' </summary>
+        Protected Sub seterr(ByVal src As String(), ByVal line As Integer, ByVal msg As String)
+            Dim ln = Function(i As Integer) If(i >= 1 And i <= src.Length, src(i - 1), "")
+            lresult.Compile.Error = msg
+            lresult.Compile.line = line
+            lresult.Compile.l1 = ln(line - 1)
+            lresult.Compile.l2 = ln(line)
+            lresult.Compile.l3 = ln(line + 1)
+            lresult.Compile.Filename = fn
+            lresult.Compile.Detail = String.Format("{0}({1})", IO.Path.GetFileName(fn), line)
+        End Sub
+
+        ''' <summary>
+        ''' Compiles fn into image with the stand-in compiler of platform name (for the platforms
+        ''' whose compiler no package serves); comment starts a comment, braces also enclose one.
+        ''' </summary>
+        Protected Function standin(ByVal name As String, ByVal comment As String, ByVal braces As Boolean) As Boolean
+            lresult.init()
+            Dim src As String() = IO.File.ReadAllLines(fn)
+            Dim l As Integer, m As String = ""
+            If spin.PlainCompiler.compile(name, src, comment, braces, image, l, m) Then Return True
+            seterr(src, l, m)
             Return False
         End Function
 
@@ -63,16 +93,17 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
-        ''' The runner that emulates this device.
+        ''' The runner that emulates this device: it drives and senses through the device's board.
         ''' </summary>
         Public Overridable Function getrunner() As runC
-            Return New runC
+            Return New boardrunC(Me)
         End Function
 
         ''' <summary>
-        ''' Writes the compiled image rslt to a file; the base device has no image.
+        ''' Writes the compiled image to the file rslt; nothing while there is no image.
         ''' </summary>
         Public Overridable Sub img2file()
+            If image IsNot Nothing Then IO.File.WriteAllBytes(rslt, image)
         End Sub
 
         Public Overridable Function info() As String
@@ -118,7 +149,29 @@ Namespace vpwidget
         ''' The swarm map of a device: its variables and, per other device, the linked variables.
         ''' </summary>
         Public Class mapc
-            Public mapstr As String = ""
+            Private _mapstr As String = ""
+            ''' <summary>
+            ''' The map as text: "myvar=device.var" items separated by commas, e.g.
+            ''' "x=bot2.y,s=bot3.speed". Setting it fills varl and devToVar.
+            ''' </summary>
+            Public Property mapstr As String
+                Get
+                    Return _mapstr
+                End Get
+                Set(value As String)
+                    _mapstr = If(value, "")
+                    varl.Clear()
+                    devToVar.Clear()
+                    For Each it As String In _mapstr.Split(","c)
+                        Dim m = System.Text.RegularExpressions.Regex.Match(it.Trim, "^(\w+)=(\w+)\.(\w+)$")
+                        If Not m.Success Then Continue For
+                        Dim mv As New mapv With {.myv = m.Groups(1).Value, .thv = m.Groups(3).Value}
+                        If Not varl.Contains(mv.myv) Then varl.Add(mv.myv)
+                        If Not devToVar.ContainsKey(m.Groups(2).Value) Then devToVar(m.Groups(2).Value) = New List(Of mapv)
+                        devToVar(m.Groups(2).Value).Add(mv)
+                    Next
+                End Set
+            End Property
             Public param As Object
             Public varl As New List(Of String)
             Public devToVar As New Dictionary(Of String, List(Of mapv))

@@ -50,7 +50,6 @@ Namespace vpwidget
             p.Text = title
             p.hl.Text = h
             cur = p
-            extd.mainform.showdialog2(p)
             Dim res As Integer = 0
             Dim th As New Thread(Sub()
                                      Try
@@ -60,8 +59,25 @@ Namespace vpwidget
                                      End Try
                                  End Sub)
             th.IsBackground = True
-            th.Start()
-            Dim t0 As Date = Now
+            Dim t0 As Date
+            ' A main form that shows dialogs modally (the /run player's) returns from showdialog2
+            ' only when the dialog closes, so there the work starts and is waited for while the
+            ' dialog is shown.
+            AddHandler p.Shown, Sub()
+                                    If Not p.Modal Then Return
+                                    th.Start()
+                                    t0 = Now
+                                    While th.IsAlive AndAlso (timeout <= 0 OrElse (Now - t0).TotalMilliseconds < timeout)
+                                        Application.DoEvents()
+                                        Thread.Sleep(20)
+                                    End While
+                                    p.close()
+                                End Sub
+            extd.mainform.showdialog2(p)
+            If (th.ThreadState And ThreadState.Unstarted) <> 0 Then
+                th.Start()
+                t0 = Now
+            End If
             While th.IsAlive AndAlso (timeout <= 0 OrElse (Now - t0).TotalMilliseconds < timeout)
                 Application.DoEvents()
                 Thread.Sleep(20)

@@ -12,7 +12,6 @@ Namespace vpwidget
         Public Const vbCr As String = ControlChars.Cr
         Public Const vbCrLF As String = ControlChars.CrLf
         Public changed As New Dictionary(Of String, String)
-        Public simaddr As String = ""
 
         ''' <summary>
         ''' value as Integer of a string: leading number, 0 if none.

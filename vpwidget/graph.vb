@@ -16,6 +16,8 @@ Namespace vpwidget
         Friend maxs As New Dictionary(Of String, Double)
         Friend hist As New Dictionary(Of String, List(Of Double))
         Friend Const histlen As Integer = 200
+        ' the pins shown of a channel of pin states, "io(bits=[0clk,3])": pin number and name
+        Friend bits As New Dictionary(Of String, List(Of KeyValuePair(Of Integer, String)))
 
         Public Sub New()
             tr.g = Me
@@ -28,7 +30,7 @@ Namespace vpwidget
             If cfg Is Nothing Then Return
             Dim c As New U_cfg
             If cfg.ContainsKey("view") Then
-                view.Clear() : mins.Clear() : maxs.Clear() : fixedscale.Clear()
+                view.Clear() : mins.Clear() : maxs.Clear() : fixedscale.Clear() : bits.Clear()
                 For Each x As String In c.splitparens(c.stripBracket(cfg("view")))
                     Dim n As String = ""
                     Dim dd = c.parsenamedetail(x, n)
@@ -37,6 +39,14 @@ Namespace vpwidget
                     If dd.ContainsKey("min") Then mins(n) = pval(dd("min"))
                     If dd.ContainsKey("max") Then maxs(n) = pval(dd("max"))
                     If dd.ContainsKey("min") Or dd.ContainsKey("max") Then fixedscale.Add(n)
+                    If dd.ContainsKey("bits") Then
+                        Dim bl As New List(Of KeyValuePair(Of Integer, String))
+                        For Each b As String In c.unparens(dd("bits"))
+                            Dim m = System.Text.RegularExpressions.Regex.Match(b, "(\d+)(.*)")
+                            If m.Success Then bl.Add(New KeyValuePair(Of Integer, String)(vali(m.Groups(1).Value), m.Groups(2).Value))
+                        Next
+                        bits(n) = bl
+                    End If
                 Next
             End If
             If cfg.ContainsKey("timescale") Then timescale = timeof(cfg("timescale"))
@@ -116,12 +126,34 @@ Namespace vpwidget
         Friend Sub paint(ByVal g As Graphics, ByVal r As Rectangle, ByVal f As Font)
             Dim pl As Pen() = {Pens.Blue, Pens.Red, Pens.Green, Pens.Magenta, Pens.Orange}
             Dim i As Integer = 0
+            Dim ln As List(Of KeyValuePair(Of String, Integer)) = lanes()
+            If ln.Count > 0 Then
+                ' a logic analyser: one trace a pin, high at the top of its lane; the time scale
+                ' below them
+                Dim h As Single = Math.Max(1, r.Height - f.Height * 2) / ln.Count
+                g.DrawString(String.Format("{0}s/div", timescale), f, Brushes.Gray, r.X, r.Bottom - f.Height * 2)
+                For j As Integer = 0 To ln.Count - 1
+                    Dim l = hist(ln(j).Key)
+                    If l.Count < 2 Then Continue For
+                    Dim pts As New List(Of PointF)
+                    For k As Integer = 0 To l.Count - 1
+                        Dim x As Single = r.X + CSng(r.Width * k / (histlen - 1))
+                        Dim hi As Boolean = ((CLng(l(k)) >> ln(j).Value) And 1L) = 1L
+                        Dim y As Single = r.Y + j * h + If(hi, 2, h - 2)
+                        If pts.Count > 0 AndAlso pts(pts.Count - 1).Y <> y Then pts.Add(New PointF(x, pts(pts.Count - 1).Y))
+                        pts.Add(New PointF(x, y))
+                    Next
+                    g.DrawLines(pl(j Mod pl.Length), pts.ToArray)
+                Next
+                Return
+            End If
             For Each kv In hist
                 Dim l = kv.Value
                 If l.Count < 2 Then i += 1 : Continue For
                 Dim mn As Double = If(mins.ContainsKey(kv.Key), mins(kv.Key), l.Min)
                 Dim mx As Double = If(maxs.ContainsKey(kv.Key), maxs(kv.Key), l.Max)
-                If mx <= mn Then mx = mn + 1
+                ' a constant is drawn half way up
+                If mx <= mn Then mn -= 1 : mx += 1
                 Dim pts As New List(Of PointF)
                 For j As Integer = 0 To l.Count - 1
                     Dim x As Single = r.X + CSng(r.Width * j / (histlen - 1))
@@ -132,6 +164,30 @@ Namespace vpwidget
                 i += 1
             Next
         End Sub
+
+        ''' <summary>
+        ''' The pins shown, each as its channel (with a history) and pin number.
+        ''' </summary>
+        Friend Function lanes() As List(Of KeyValuePair(Of String, Integer))
+            Dim r As New List(Of KeyValuePair(Of String, Integer))
+            For Each kv In bits
+                If Not hist.ContainsKey(kv.Key) Then Continue For
+                For Each b In kv.Value
+                    r.Add(New KeyValuePair(Of String, Integer)(kv.Key, b.Key))
+                Next
+            Next
+            Return r
+        End Function
+
+        ''' <summary>
+        ''' The name of pin p of channel n: its given name, else its number.
+        ''' </summary>
+        Friend Function pinname(ByVal n As String, ByVal p As Integer) As String
+            For Each b In bits(n)
+                If b.Key = p AndAlso b.Value > "" Then Return b.Value
+            Next
+            Return p.ToString
+        End Function
     End Class
 
     ''' <summary>
@@ -142,6 +198,14 @@ Namespace vpwidget
 
         Public Sub legendLSA(ByVal gr As Graphics, ByVal f As Font, ByVal r As Rectangle, ByVal selch As Integer)
             If g Is Nothing Then Return
+            Dim ln = g.lanes()
+            If ln.Count > 0 Then
+                Dim hl As Single = r.Height / ln.Count
+                For i As Integer = 0 To ln.Count - 1
+                    gr.DrawString(g.pinname(ln(i).Key, ln(i).Value), f, If(i = selch, Brushes.Red, Brushes.Black), r.X, r.Y + i * hl)
+                Next
+                Return
+            End If
             Dim names = g.hist.Keys.ToList
             If names.Count = 0 Then Return
             Dim h As Single = r.Height / names.Count
@@ -161,11 +225,33 @@ Namespace vpwidget
         Public bounds As New Rectangle(0, 0, 200, 100)
 
         ''' <summary>
-        ''' Draws the graph with its frame.
+        ''' Draws the graph with its frame: the present state of the pins of its channels (a pin
+        ''' is a box, filled when high).
         ''' </summary>
         Public Sub _PaintF(ByVal g As Graphics)
             g.DrawRectangle(Pens.Black, bounds)
-            _PaintImgF(g)
+            If mygraph Is Nothing Then Return
+            Dim dv As compilerC = If(mygraph.myd, d)
+            Dim x As Integer = bounds.X + 2, y As Integer = bounds.Y + 2
+            Dim w As Integer = Math.Max(8, fontP.Height)
+            For Each n As String In mygraph.view
+                Dim c As extch = dv.dat.lookup(n, False)
+                If c Is Nothing Then Continue For
+                Dim v As Long = CLng(c.getdbl)
+                Dim pins As New List(Of Integer)
+                If mygraph.bits.ContainsKey(n) Then
+                    pins.AddRange(mygraph.bits(n).Select(Function(b) b.Key))
+                Else
+                    pins.AddRange(Enumerable.Range(0, 32))
+                End If
+                For Each p As Integer In pins
+                    If x + w > bounds.Right Then x = bounds.X + 2 : y += w + fontP.Height + 2
+                    If ((v >> p) And 1L) = 1L Then g.FillRectangle(Brushes.LimeGreen, x, y, w - 2, w - 2)
+                    g.DrawRectangle(Pens.Black, x, y, w - 2, w - 2)
+                    g.DrawString(p.ToString, fontP, br, x - 2, y + w - 2)
+                    x += w + 4
+                Next
+            Next
         End Sub
 
         ''' <summary>

@@ -29,9 +29,10 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
-        ''' Draws the runner's state: motors, servos, colour and sensors.
+        ''' Draws the runner's state: motors, servos, colour and sensors (read anew).
         ''' </summary>
         Public Sub paint(ByVal g As Graphics, ByVal f As Font)
+            updatesensors()
             Dim l As New List(Of String)
             l.Add(String.Format("motors: {0}, {1}", ml0, mr0))
             For Each kv In servos
@@ -53,7 +54,7 @@ Namespace vpwidget
         Public Overridable Sub sendInts(ByVal v As Integer())
         End Sub
 
-        Public Sub servo(ByVal n As Integer, ByVal v As Integer)
+        Public Overridable Sub servo(ByVal n As Integer, ByVal v As Integer)
             servos(n) = v
         End Sub
 
@@ -174,7 +175,7 @@ Namespace vpwidget
         ''' <summary>
         ''' What the device wrote to the terminal, from position idx on.
         ''' </summary>
-        Friend Function terminaltext(ByVal idx As Integer) As String
+        Friend Overridable Function terminaltext(ByVal idx As Integer) As String
             SyncLock txbuf
                 If idx < 0 Then idx = 0
                 If idx >= txbuf.Length Then Return ""

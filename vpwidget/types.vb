@@ -31,29 +31,34 @@ Namespace vpwidget
     End Interface
 
     ''' <summary>
-    ''' Run mode of a hardware profile. device, RS, advanced and sim are the saved values 0 to 3.
+    ''' Run mode of a hardware profile. device, RS, advanced and sim are the saved values 0 to 3;
+    ''' the other names are aliases of these: run on the device (compile and load), RobotSim,
+    ''' emulate here while driving and sensing through the device, and the built-in simulator.
     ''' </summary>
     Public Enum runE
         device = 0
         RS = 1
         advanced = 2
         sim = 3
-        defaultS
-        realemu
-        bluet
-        serial
+        defaultS = device
+        direct = device
+        prop = device
+        bluet = RS
+        simulate = RS
+        realemu = advanced
+        control = advanced
+        cntlboard = advanced
+        serial = sim
+        emulate = sim
         piton
-        prop
-        emulate
-        simulate
-        control
-        direct
         browserOnly
-        cntlboard
     End Enum
 
     Public Enum devcodes
-        arduino
+        ' the id of the Arduino device (vplib.arduinoC); 0 is the Propeller's
+        arduino = 8
+        ' the id of the Raspberry Pi device (vplib.rpiC), whose pins the emulator sets
+        piton = 32
     End Enum
 
     ''' <summary>

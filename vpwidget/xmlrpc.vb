@@ -6,7 +6,7 @@ Namespace vpwidget
     ''' <summary>
     ''' A small XML-RPC server: answers methodCall posts to uri with the public methods of svc
     ''' that carry an XmlRpcMethod attribute (its first argument is the method name). Parameters
-    ''' and results are passed as strings.
+    ''' are passed as strings; results are answered as int, boolean, double or string.
     ''' </summary>
     Public Class xmlrpcServer
         Private lis As HttpListener
@@ -52,7 +52,9 @@ Namespace vpwidget
                         ps.Add(v.InnerText)
                     Next
                     Dim r As Object = callm(mn, ps)
-                    ans = "<?xml version=""1.0""?><methodResponse><params><param><value><string>" & SecurityElement.Escape(If(r Is Nothing, "", r.ToString)) & "</string></value></param></params></methodResponse>"
+                    Dim t As String = If(TypeOf r Is Integer, "int", If(TypeOf r Is Boolean, "boolean", If(TypeOf r Is Double, "double", "string")))
+                    If TypeOf r Is Boolean Then r = If(r, 1, 0)
+                    ans = "<?xml version=""1.0""?><methodResponse><params><param><value><" & t & ">" & SecurityElement.Escape(If(r Is Nothing, "", r.ToString)) & "</" & t & "></value></param></params></methodResponse>"
                 Catch ex As Exception
                     Dim m As String = If(TypeOf ex Is TargetInvocationException AndAlso ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message)
                     ans = "<?xml version=""1.0""?><methodResponse><fault><value><struct><member><name>faultCode</name><value><int>1</int></value></member><member><name>faultString</name><value><string>" & SecurityElement.Escape(m) & "</string></value></member></struct></value></fault></methodResponse>"
@@ -78,6 +80,9 @@ Namespace vpwidget
                     For i As Integer = 0 To pl.Length - 1
                         args(i) = If(i < ps.Count, ps(i), "")
                     Next
+                    ' the service reads and sets the program's variables: that runs on the program's UI thread
+                    Dim f As Control = TryCast(extd.mainform, Control)
+                    If f IsNot Nothing AndAlso f.IsHandleCreated AndAlso f.InvokeRequired Then Return f.Invoke(New Func(Of Object)(Function() m.Invoke(svc, args)))
                     Return m.Invoke(svc, args)
                 Next
             Next

@@ -1,0 +1,235 @@
+' The code view (vsrc0 with its VPEdit editor): View > Code shows the blocks' source as text, the
+' editor commands change it, Save writes it, the blocks are loaded again from it, View > Blocks returns.
+Public Class CodeViewTests
+    ''' <summary>A Friend member (control) or private field of one of the program's objects.</summary>
+    Private Shared Function member(o As Object, n As String) As Object
+        Dim f = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim p = o.GetType().GetProperty(n, f)
+        If p IsNot Nothing Then Return p.GetValue(o)
+        Return o.GetType().GetField(n, f).GetValue(o)
+    End Function
+
+    Private Shared Function tabs() As TabControl
+        Return CType(member(form.vs, "edittabs"), TabControl)
+    End Function
+
+    Private Shared Function selected() As String
+        Return form.vs.np.ActiveTextAreaControl.SelectionManager.SelectedText
+    End Function
+
+    ''' <summary>Opens the blink example in a tab of its own, as File > Open does.</summary>
+    Private Shared Sub loadblink()
+        Dim dir As String = IO.Path.Combine(extd.appdir, "docs", "samples", "DemoBoard")
+        GetType(main).Assembly.GetType("blocks.files").GetMethod("load12b").Invoke(Nothing, New Object() {True, True, IO.Path.Combine(dir, "blink.12b"), dir, False, False, True})
+    End Sub
+
+    ''' <summary>Clicks the button b of the message shown in the window; False when there is none.</summary>
+    Private Shared Function answer(b As String) As Boolean
+        For Each c As Control In CType(member(form, "dialogp"), Control).Controls
+            If TypeOf c Is Button AndAlso c.Text = b Then CType(c, Button).PerformClick() : Return True
+        Next
+        Return False
+    End Function
+
+    ''' <summary>Closes the code tabs and the example, back to the blocks.</summary>
+    Private Shared Sub leave()
+        App.run(Sub()
+                    If Not form.intxt Then form.doCmd("Code")
+                    While tabs().TabCount > 1
+                        form.doCmd("Close")
+                        answer("No")
+                    End While
+                    form.doCmd("Blocks")
+                    If curTab.name = "blink" Then form.doCmd("Close") : answer("No")
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CodeDCodeGenCodeAndBlocks()
+        Try
+            App.run(Sub()
+                        loadblink()
+                        Assert.True(form.doCmd("Code"))
+                        Assert.True(form.intxt)
+                        Assert.Same(member(form, "mainedit"), tabs().Parent)
+                        Assert.Equal("blink", tabs().SelectedTab.Text)
+                        Assert.Contains("waitcnt(clkfreq / 1000 * 500 + cnt)", form.vs.txt)
+                        Assert.True(form.doCmd("Blocks"))
+                        Assert.False(form.intxt)
+                        Assert.Null(tabs().Parent)
+                        ' the code as it is compiled, for a debug run and for a plain one
+                        For Each c In {"DCode", "GenCode"}
+                            Assert.True(form.doCmd(c))
+                            Assert.True(form.intxt)
+                            Assert.Equal(IO.Path.GetFileName(vpwidget.globals.d.fn), tabs().SelectedTab.Text)
+                            Assert.Equal(IO.File.ReadAllText(vpwidget.globals.d.fn), form.vs.txt)
+                            form.doCmd("Blocks")
+                        Next
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EditCommandsChangeTheText()
+        Try
+            App.run(Sub()
+                        loadblink()
+                        form.doCmd("Code")
+                        Dim t0 As String = form.vs.txt
+                        Dim cut As String = t0.Remove(t0.IndexOf(vbLf & "CON") + 1, 3)
+                        form.vs.goline(2)
+                        Assert.Equal("CON", selected())
+                        form.doCmd("Cut")
+                        Assert.Equal(cut, form.vs.txt)
+                        Assert.Equal("CON", Clipboard.GetText())
+                        Assert.Equal("blink*", tabs().SelectedTab.Text)
+                        form.doCmd("Undo")
+                        Assert.Equal(t0, form.vs.txt)
+                        form.doCmd("Redo")
+                        Assert.Equal(cut, form.vs.txt)
+                        form.doCmd("Paste")
+                        Assert.Equal(t0, form.vs.txt)
+                        ' a selection over many lines (\r\n in the text)
+                        form.doCmd("Select All")
+                        Assert.Equal(t0, selected())
+                        form.doCmd("Copy")
+                        Assert.Equal(t0.Replace(vbCrLf, vbLf), Clipboard.GetText().Replace(vbCrLf, vbLf))
+                        form.doCmd("Select All")
+                        form.doCmd("Delete")
+                        Assert.Equal("", form.vs.txt)
+                        form.doCmd("Undo")
+                        Assert.Equal(t0, form.vs.txt)
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FindSelectsTheNextPlace()
+        Try
+            App.run(Sub()
+                        loadblink()
+                        form.doCmd("Code")
+                        form.vs.goline(1)
+                        form.doCmd("Find")
+                        Dim ff As VPEdit.TextEditor.FindAndReplaceForm = member(form.vs, "_findForm")
+                        Assert.True(ff.Visible)
+                        ff.LookFor = "WAITCNT"
+                        Dim nxt As Button = ff.Controls.OfType(Of Button).First(Function(b) b.Text = "Find next")
+                        Dim t As String = form.vs.txt
+                        Dim first As Integer = t.IndexOf("waitcnt")
+                        nxt.PerformClick()
+                        Assert.Equal("waitcnt", selected())
+                        Assert.Equal(first, form.vs.np.ActiveTextAreaControl.Caret.Offset)
+                        nxt.PerformClick()
+                        Assert.Equal(t.IndexOf("waitcnt", first + 1), form.vs.np.ActiveTextAreaControl.Caret.Offset)
+                        ff.Hide()
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SavedCodeIsLoadedBackAsBlocks()
+        Try
+            App.run(Sub()
+                        loadblink()
+                        form.doCmd("Code")
+                        ' typed over the first wait time
+                        Dim box As TextBox = member(form.vs.np.ActiveTextAreaControl.TextArea, "box")
+                        box.Select(box.Text.IndexOf("* 500") + 2, 3)
+                        box.SelectedText = "250"
+                        Assert.Contains("* 250 + cnt", form.vs.txt)
+                        form.doCmd("Save")
+                        Assert.Equal("blink", tabs().SelectedTab.Text)
+                        Dim fn As String = curTab.viewcodef.file
+                        Assert.Equal(form.vs.txt, IO.File.ReadAllText(fn))
+                        form.doCmd("Blocks")
+                        curTab.checkchanged()
+                        Assert.True(answer("Yes"))
+                        Dim waits = _blks.Where(Function(b) b.l.clas = "block.wait_time").Select(Function(b) b.bParam(0).value).ToList()
+                        Assert.Equal({"250", "500"}, waits)
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GolineSelectsTheLineCountedFromOne()
+        Try
+            App.run(Sub()
+                        loadblink()
+                        form.doCmd("Code")
+                        Dim lines As String() = Text.RegularExpressions.Regex.Split(form.vs.txt, "\r\n|\r|\n")
+                        form.vs.goline(1)
+                        Assert.Equal(lines(0), selected())
+                        form.vs.goline(lines.Length)
+                        Assert.Equal(lines(lines.Length - 1), selected())
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CloseAsksForChangedTabsAndKeepsOne()
+        Try
+            App.run(Sub()
+                        form.doCmd("Code")
+                        form.doCmd("New")
+                        Dim n As Integer = tabs().TabCount
+                        Assert.Equal("Untitled", tabs().SelectedTab.Text)
+                        form.vs.np.Document.Insert(0, "x")
+                        form.doCmd("Close")
+                        Assert.Equal(n, tabs().TabCount)
+                        Assert.True(answer("Cancel"))
+                        Assert.Equal(n, tabs().TabCount)
+                        form.doCmd("Close")
+                        Assert.True(answer("No"))
+                        Assert.Equal(n - 1, tabs().TabCount)
+                        While tabs().TabCount > 1
+                            form.doCmd("Close")
+                            answer("No")
+                        End While
+                        ' the last tab closed leaves an empty one
+                        form.doCmd("Close")
+                        answer("No")
+                        Assert.Equal(1, tabs().TabCount)
+                        Assert.Equal("Untitled", tabs().SelectedTab.Text)
+                        Assert.Equal("", form.vs.txt)
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OpenAsTextStartsAnEditor()
+        Dim f As String = ""
+        Dim started = Function(n As String) Process.GetProcessesByName("xterm").FirstOrDefault(Function(p) IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(ChrW(0) & "vi" & ChrW(0) & n & ChrW(0)))
+        Try
+            App.run(Sub()
+                        loadblink()
+                        f = curTab.file
+                        tabC.doCmd("Open as Text")
+                        extd.opennotepad(f & ".txt")
+                    End Sub)
+            Dim t = Now.AddSeconds(10)
+            While Now < t AndAlso (started(f) Is Nothing OrElse started(f & ".txt") Is Nothing)
+                Threading.Thread.Sleep(100)
+            End While
+            Assert.NotNull(started(f))
+            Assert.NotNull(started(f & ".txt"))
+        Finally
+            For Each n In {f, f & ".txt"}
+                If n > "" AndAlso started(n) IsNot Nothing Then started(n).Kill()
+            Next
+            leave()
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,224 @@
+' Devices: the port choice, compile and upload to the stand-in board, a compile error on its block, Control
+' Device and the Device Manager.
+Public Class DeviceTests
+    Private Shared ReadOnly brd As board.StandInBoard = board.StandInBoard.the
+
+    Private Shared Function status() As String
+        Return App.form.Controls.Find("statusL", True)(0).Text
+    End Function
+    Private Shared Function ctl(n As String) As Control
+        Return App.form.Controls.Find(n, True)(0)
+    End Function
+
+    ' closes the dialogs over the sheet (the Welcome screen), opens the blink example on the demo board in
+    ' Device mode and picks port p through Device > Configure Com Port
+    Private Shared rt0 As runE
+    Private Shared Sub openblink(p As String)
+        While App.form.winStack.Count > 0
+            App.form.winStack(App.form.winStack.Count - 1).cc.close()
+        End While
+        ' a "close all" left unfinished by another test would make each tab close close them all, and a
+        ' dialog it closed without its close event would leave the state of an open one
+        tabC.closeal = False
+        extd.stresult = stresults.ok
+        globals.gfn = IO.Path.Combine(extd.docsdir, "samples", "DemoBoard", "blink.12b")
+        globals.loadgfn()
+        rt0 = curhw.runtype
+        curhw.runtype = runE.device
+        mm.doCmd("Port Manager")
+        For Each it As ToolStripItem In vplib.PortManager.portdrop.DropDownItems
+            If it.Text = p Then it.PerformClick()
+        Next
+    End Sub
+
+    ' the mode as it was, the example closed
+    Private Shared Sub done()
+        curhw.runtype = rt0
+        curTab.doclose(DialogResult.No)
+    End Sub
+
+    <Fact>
+    Public Sub BurnRunResetAndStopOnTheBoard()
+        App.run(Sub()
+                    openblink("Board")
+                    Assert.Equal("Port=Board", vplib.PortManager.portdrop.Text)
+                    mm.doCmd("Burn")
+                End Sub)
+        App.pumpUntil(Function() status() = "Running")
+        App.run(Sub()
+                    Assert.Equal("Running", status())
+                    Assert.Equal("SPIN", Text.Encoding.ASCII.GetString(brd.eeprom, 0, 4))
+                    Assert.EndsWith("loaded into EEPROM", d.lresult.build)
+                    Assert.Contains("program started", extd.getterminal(0))
+                    Dim burnt = brd.eeprom
+                    mm.doCmd("Run")
+                    Assert.EndsWith("loaded into RAM", d.lresult.build)
+                    Assert.Same(burnt, brd.eeprom)
+                    ' a reset loses the program in RAM and starts the burnt one
+                    Dim r = brd.resets
+                    mm.doCmd("Reset Hardware")
+                    Assert.Equal(r + 1, brd.resets)
+                    Assert.Same(burnt, brd.ram)
+                    mm.doCmd("Disconnect")
+                    Assert.False(d.connected)
+                    mm.doCmd("Connect/Disconnect")
+                    Assert.True(d.connected)
+                    mm.doCmd("Connect/Disconnect")
+                    Assert.False(d.connected)
+                    mm.doCmd("Stop")
+                End Sub)
+        App.pumpUntil(Function() status() = "Stopped")
+        App.run(Sub()
+                    Assert.Equal("Stopped", status())
+                    Assert.NotSame(brd.eeprom, brd.ram)
+                    done()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CompileErrorIsShownOnItsBlock()
+        Dim n As Integer
+        App.run(Sub()
+                    openblink("Board")
+                    Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
+                    action.doparam(b.bParam(0), "(16", -1, True, True)
+                    n = brd.loads
+                    mm.doCmd("Run")
+                End Sub)
+        App.pump(300)
+        App.run(Sub()
+                    Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
+                    Assert.Equal(n, brd.loads)
+                    Assert.True(d.lresult.Compile.line > 0)
+                    Assert.EndsWith("'#" & b.id, d.lresult.Compile.l2)
+                    Assert.Same(b, drw.drawPausedParams.Single.myBlock)
+                    sheet.clearbug()
+                    done()
+                End Sub)
+    End Sub
+
+    ' what is not loaded: a compile-only run, and a port on which no board answers
+    <Fact>
+    Public Sub NothingLoadsWithoutABoardOrWhenOnlyCompiling()
+        App.run(Sub()
+                    openblink("Board")
+                    Dim n = brd.loads
+                    mm.doCmd("Compile")
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Equal(n, brd.loads)
+                    d.portd = portd.findcfg("/dev/ttyS0")
+                    mm.doCmd("Run")
+                    Assert.StartsWith("No device found on port", d.lresult.Compile.Error)
+                    Assert.Equal(n, brd.loads)
+                    sheet.clearbug()
+                    d.portd = portd.findcfg("Board")
+                    done()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ControlDeviceDrivesTheBoardAndInsertsTheScript()
+        App.run(Sub()
+                    openblink("Board")
+                    mm.doCmd("Control Device")
+                    CType(ctl("beepB"), Button).PerformClick()
+                    Assert.Equal(440, brd.tone)
+                    CType(ctl("action1T"), TextBox).Text = "300"
+                    CType(ctl("action1B"), Button).PerformClick()
+                    Assert.Equal(300, brd.servos(0))
+                    brd.setsensor(2, 77)
+                End Sub)
+        App.pump(800)
+        App.run(Sub()
+                    Assert.Equal("77", emu.bot.sensors(2).val)
+                    brd.setsensor(2, 0)
+                    Dim n = globals._blks.Count
+                    CType(ctl("insertB"), Button).PerformClick()
+                    Assert.Equal(n + 2, globals._blks.Count)
+                    CType(ctl("OK_Button"), Button).PerformClick()
+                    Assert.Equal(0, App.form.winStack.Count)
+                    done()
+                End Sub)
+    End Sub
+
+    ' the interpreter (a field of the program's Friend module emulatorglob)
+    Private Shared Function emu() As emulator
+        Return GetType(emulator).Assembly.GetType("blocks.emulatorglob").GetField("emu").GetValue(Nothing)
+    End Function
+
+    ' Hybrid: the blocks run here, the tone is played by the board
+    <Fact>
+    Public Sub HybridModePlaysOnTheBoard()
+        App.run(Sub()
+                    openblink("Board")
+                    mm.doCmd("New")
+                    drag.createfromlib(mlib.find("block.start"), New Point(100, 100))
+                    Dim st As blockC = drag.fgndItems(0)
+                    drag.createfromlib(mlib.find("sound.play_tone"), New Point(100, 100))
+                    Dim t As blockC = drag.fgndItems(0)
+                    action.doparam(t.bParam(0), "880", -1, True, True)
+                    action.insertb(t, st, 0)
+                    curhw.runtype = runE.advanced
+                    mm.doCmd("Run")
+                End Sub)
+        App.pump(1000)
+        App.run(Sub()
+                    Assert.Equal("Controlling", status())
+                    Assert.IsType(Of boardrunC)(emu.bot)
+                    Assert.Equal(880, brd.tone)
+                    mm.doCmd("Stop")
+                    curTab.doclose(DialogResult.No)
+                    done()
+                End Sub)
+    End Sub
+
+    ' RobotSim: the runner links to the simulator at the address of the setting simaddr
+    <Fact>
+    Public Sub RobotSimRunsAtTheAddressOfItsSetting()
+        App.run(Sub()
+                    openblink("Board")
+                    Assert.Equal("127.0.0.1:13000,127.0.0.1:13001", vplib.Globals.simaddr)
+                    curhw.runtype = runE.RS
+                    mm.doCmd("Run")
+                End Sub)
+        App.pump(500)
+        App.run(Sub()
+                    Assert.Equal("Simulating", status())
+                    Assert.IsType(Of cogMc)(emu.bot)
+                    mm.doCmd("Stop")
+                    done()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceManagerSwitchesTheDevice()
+        App.run(Sub()
+                    openblink("Board")
+                    mm.doCmd("Hardware Manager")
+                    Dim t = CType(ctl("dev_tab"), TabControl)
+                    Assert.Equal("Propeller", t.SelectedTab.Text)
+                    t.SelectedIndex = 3
+                    Assert.StartsWith("LEGO NXT", ctl("desc").Text)
+                    CType(ctl("OK_Button"), Button).PerformClick()
+                    Assert.IsType(Of vplib.nxtC)(d)
+                    Assert.Equal("NXT.Mindstorm", curhw.name)
+                    Assert.Equal("Board", d.portd.port)
+                    ' the NXT's program is compiled by nbc and its .rxe loaded
+                    mm.doCmd("New")
+                    drag.createfromlib(mlib.find("block.start"), New Point(100, 100))
+                    Dim st As blockC = drag.fgndItems(0)
+                    drag.createfromlib(mlib.find("block.wait_time"), New Point(100, 100))
+                    action.insertb(drag.fgndItems(0), st, 0)
+                    curhw.runtype = runE.device
+                    mm.doCmd("Run")
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
+                    curTab.doclose(DialogResult.No)
+                    mm.doCmd("Hardware Manager")
+                    CType(ctl("dev_tab"), TabControl).SelectedIndex = 5
+                    CType(ctl("OK_Button"), Button).PerformClick()
+                    Assert.IsType(Of vplib.PropellerC)(d)
+                    done()
+                End Sub)
+    End Sub
+End Class

@@ -1,0 +1,241 @@
+' Editing blocks on the sheet as a user does it: drags from the palette through the sheet's own
+' mouse handlers, the Edit menu commands, the right-click menu and the Find window.
+Public Class EditBlocksTests
+    Private Shared Sub mouse(kind As String, p As Point, Optional bt As MouseButtons = MouseButtons.Left)
+        Dim e As New MouseEventArgs(bt, 1, p.X, p.Y, 0)
+        Select Case kind
+            Case "down" : sheet.MouseDowne(sheet, e)
+            Case "move" : sheet.MouseMovee(sheet, e) : sheet.Refresh()
+            Case "up" : sheet.MouseUpe(sheet, e)
+        End Select
+    End Sub
+    ' a press at a, moves in steps to b (the sheet paints between them), a release at b
+    Private Shared Sub dragto(a As Point, b As Point)
+        mouse("down", a)
+        For i As Integer = 1 To 6
+            mouse("move", New Point(a.X + (b.X - a.X) * i \ 6, a.Y + (b.Y - a.Y) * i \ 6))
+        Next
+        mouse("up", b)
+    End Sub
+    ' the palette block of class c on palette tab tab, grabbed 2 px in from its top left corner
+    Private Shared Function libpt(tab As String, c As String) As Point
+        mlib.setmode(tab)
+        sheet.doUrefresh("palette")
+        For Each b As blocks.blockC In mlib.curblocks
+            If b.l.clas = c Then Return New Point(b.bx + 2, b.by + sheet.libScrollY + 2)
+        Next
+        Throw New Exception("not in the palette: " & c)
+    End Function
+    Private Shared Function onsheet(b As blocks.blockC, dx As Integer, dy As Integer) As Point
+        Return New Point(b.bx + sheet.X + dx, b.by + sheet.Y + dy)
+    End Function
+    ' closes the Welcome screen as its Close button does; a test starts on an empty sheet
+    Private Shared Function ready() As List(Of blocks.blockC)
+        While App.form.winStack.Count > 0
+            App.form.winStack(App.form.winStack.Count - 1).cc.close()
+        End While
+        App.form.doCmd("Select All")
+        If _blks.Count > 0 Then App.form.doCmd("Delete")
+        sheet.Refresh()
+        selected.Clear()
+        Return New List(Of blocks.blockC)(_blks)
+    End Function
+    ' deletes the blocks a test made, as Edit > Delete does
+    Private Shared Sub cleanup(before As List(Of blocks.blockC))
+        selected.Clear()
+        For Each b In _blks
+            If Not before.Contains(b) Then selected.Add(b)
+        Next
+        If selected.Count > 0 Then App.form.doCmd("Delete")
+    End Sub
+    ' start, then wait attached below it, dropped with the pointer at start's bottom left corner
+    Private Shared Function startwait() As blocks.blockC
+        dragto(libpt("control", "block.start"), New Point(300, 300))
+        Dim st As blocks.blockC = _blks(_blks.Count - 1)
+        dragto(libpt("control", "block.wait_time"), onsheet(st, 2, st.bLength + 2))
+        Return st
+    End Function
+
+    <Fact>
+    Public Sub DragFromPaletteAttachesBelowIntoSlotAndIntoParameterThenDetaches()
+        App.run(Sub()
+                    Dim before = ready()
+                    Dim st = startwait()
+                    Dim w As blocks.blockC = st.nB(0)
+                    Assert.Equal("wait $ ms", w.nameArg)
+                    dragto(libpt("control", "block.repeat_count"), onsheet(w, 2, w.bLength + 2))
+                    Dim rp As blocks.blockC = w.nB(0)
+                    Assert.Equal("repeat $ times", rp.nameArg)
+                    ' into the C-shaped slot
+                    dragto(libpt("control", "block.wait_time"), onsheet(rp, 12, rp.bTopHeight + 2))
+                    Assert.Equal("wait $ ms", rp.nB(1).nameArg)
+                    Assert.Same(rp, rp.nB(1).prevB)
+                    ' an inline block: its centre over the parameter
+                    Dim lc As blocks.blockC = mlib.find("block.condition")
+                    Dim p As blocks.param = rp.bParam(0)
+                    dragto(libpt("control", "block.condition"), New Point(p.xmid - lc.bWidth \ 2 + 2, p.ymid - lc.bTopHeight \ 2 + 2))
+                    Assert.Equal("$ $ $", p.iblock(0).nameArg)
+                    sheet.Refresh()
+                    ' the slot moved down with the taller top row
+                    Assert.Equal(rp.by + rp.bTopHeight, rp.nB(1).by)
+                    ' dragging the repeat takes it and the rest of the stack away
+                    dragto(onsheet(rp, 3, 3), onsheet(rp, 200, 100))
+                    Assert.Null(w.nB(0))
+                    Assert.Null(rp.prevB)
+                    Assert.Equal("wait $ ms", rp.nB(1).nameArg)
+                    ' a click on the palette beside its blocks does nothing
+                    Dim empty As New Point(libx - 5, sheet.Height - 10)
+                    mouse("move", empty)
+                    mouse("down", empty)
+                    mouse("up", empty)
+                    cleanup(before)
+                    Assert.Equal(before.Count, _blks.Count)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UndoAndRedoGiveBackEachStepAlsoAfterSwitchingTabs()
+        Dim tab0 As blocks.tabC = Nothing
+        App.run(Sub()
+                    Dim before = ready()
+                    tab0 = curTab
+                    Dim st = startwait()
+                    Dim at As Point = st.loc
+                    App.form.doCmd("Undo")
+                    Assert.Equal(1, _blks.Count)
+                    Dim top As blocks.blockC = _blks(0)
+                    Assert.Null(top.nB(0))
+                    Assert.Equal(at, top.loc)
+                    App.form.doCmd("Redo")
+                    top = _blks.Find(Function(b) b.nameArg = "start")
+                    Assert.Equal("wait $ ms", top.nB(0).nameArg)
+                    Assert.Equal(at, top.loc)
+                    ' an edit of the wait's parameter is one more step
+                    Dim p As blocks.param = top.nB(0).bParam(0)
+                    sheet.Refresh()
+                    mouse("down", New Point(p.xs + 3, p.ymid))
+                    mouse("up", New Point(p.xs + 3, p.ymid))
+                    Assert.Same(p, drag.clickedParam)
+                    tb.Text = "250"
+                    sheet.textboxGotEnter(Nothing, Nothing)
+                    Assert.Equal("250", p.value)
+                    ' the value is checked by its type: a duration must be above 0
+                    Assert.ThrowsAny(Of Exception)(Sub() p.setcode(Nothing, "0", True))
+                    Assert.Equal("250", p.value)
+                    ' another tab has a history of its own
+                    blocks.tabC.createNewTab()
+                    App.form.doCmd("Undo")
+                    Assert.Equal(0, _blks.Count)
+                    blocks.tabC.switchto(tab0)
+                    App.form.doCmd("Undo")
+                    top = _blks.Find(Function(b) b.nameArg = "start")
+                    Assert.Equal("100", top.nB(0).bParam(0).value)
+                    App.form.doCmd("Redo")
+                    top = _blks.Find(Function(b) b.nameArg = "start")
+                    Assert.Equal("250", top.nB(0).bParam(0).value)
+                    ' close the other tab again (unchanged, so without a question)
+                    Dim other = globals.tabL.Find(Function(t) t IsNot tab0)
+                    blocks.tabC.switchto(other)
+                    curTab.close()
+                    If curTab IsNot tab0 Then blocks.tabC.switchto(tab0)
+                    cleanup(before)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CopyPasteCutRoundTripThroughTheClipboardInBothFormats()
+        App.run(Sub()
+                    Dim before = ready()
+                    Dim st = startwait()
+                    ' a lasso (right-drag on the sheet) selects both blocks
+                    mouse("down", onsheet(st, -10, -10), MouseButtons.Right)
+                    mouse("move", onsheet(st, 40, 20), MouseButtons.Right)
+                    mouse("move", onsheet(st, 120, 60), MouseButtons.Right)
+                    mouse("up", onsheet(st, 120, 60), MouseButtons.Right)
+                    Assert.Equal(2, selected.Count)
+                    App.form.doCmd("Copy")
+                    Dim d As IDataObject = Clipboard.GetDataObject()
+                    ' the block XML under the program's own format, beside the text
+                    Assert.Contains(d.GetFormats(), Function(f) f <> DataFormats.Text AndAlso CStr(d.GetData(f)).Contains("wait $ ms"))
+                    Assert.Contains("waitcnt", CStr(d.GetData(DataFormats.Text)))
+                    Dim n = _blks.Count
+                    App.form.doCmd("Paste")
+                    Assert.Equal(n + 2, _blks.Count)
+                    Dim copy As blocks.blockC = selected(0)
+                    Assert.Equal("start", copy.nameArg)
+                    Assert.Equal("wait $ ms", copy.nB(0).nameArg)
+                    ' Cut takes the copy off the sheet; Undo brings it back
+                    selected.Clear() : selected.Add(copy) : selected.Add(copy.nB(0))
+                    App.form.doCmd("Cut")
+                    Assert.Equal(n, _blks.Count)
+                    App.form.doCmd("Undo")
+                    Assert.Equal(n + 2, _blks.Count)
+                    App.form.doCmd("Select All")
+                    Assert.Equal(_blks.Count, selected.Count)
+                    cleanup(before)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RightClickMenuChangesFamilyCommentsAndBreakpoint()
+        App.run(Sub()
+                    Dim before = ready()
+                    dragto(libpt("sensors", "pins.set_high"), New Point(400, 300))
+                    Dim b As blocks.blockC = _blks(_blks.Count - 1)
+                    Dim pt = onsheet(b, 3, 3)
+                    Dim item = Function(t As String) As ToolStripItem
+                                   mouse("down", pt, MouseButtons.Right)
+                                   mouse("up", pt, MouseButtons.Right)
+                                   For Each it As ToolStripItem In ctxMenuStrip.Items
+                                       If it.Text = t Then ctxMenuStrip.Close() : Return it
+                                   Next
+                                   ctxMenuStrip.Close()
+                                   Return Nothing
+                               End Function
+                    Assert.False(item("Paste") Is Nothing)
+                    item("pin $ low").PerformClick()
+                    Assert.Equal("pin $ low", b.nameArg)
+                    item("Toggle Breakpoint").PerformClick()
+                    Assert.True(b.breakpoint)
+                    item("Convert block to comment").PerformClick()
+                    Assert.True(b.commented)
+                    item("Restore block from comment").PerformClick()
+                    Assert.False(b.commented)
+                    b.breakpoint = False
+                    cleanup(before)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FindMarksTheMatchesAndAClickScrollsTheSheet()
+        App.run(Sub()
+                    Dim before = ready()
+                    Dim st = startwait()
+                    App.form.doCmd("Find")
+                    Dim f As blocks.findC = Application.OpenForms.OfType(Of blocks.findC)().First()
+                    f.Controls.Find("keywordT", True)(0).Text = "wait"
+                    CType(f.Controls.Find("findB", True)(0), Button).PerformClick()
+                    Dim idx As New blocks.indexC("wait")
+                    For Each b In _blks
+                        b.matches(idx)
+                    Next
+                    Assert.Contains(st.nB(0), idx.match)
+                    Assert.DoesNotContain(st, idx.match)
+                    f.Close()
+                    cleanup(before)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DebugInsertTerminalPutsTheTerminalOnTheSheet()
+        App.run(Sub()
+                    Dim before = ready()
+                    App.form.doCmd("Insert Terminal")
+                    Dim t = _blks.Find(Function(b) Not before.Contains(b))
+                    Assert.Equal("terminal", t.nameArg)
+                    Assert.NotNull(t.cgui)
+                    App.form.doCmd("Undo")
+                    Assert.Equal(before.Count, _blks.Count)
+                End Sub)
+    End Sub
+End Class

@@ -1,0 +1,243 @@
+' Program files: save, close and open again, examples, exports, the command-line exports, the
+' session kept by autosave, and imported functions as blocks.
+Public Class FileTests
+    Private Shared Function tmpdir() As String
+        Return IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "filetests" & Guid.NewGuid.ToString("N"))).FullName
+    End Function
+
+    ' a copy of an example program in a folder of its own
+    Private Shared Function example(dev As String, name As String) As String
+        Dim f = IO.Path.Combine(tmpdir(), name)
+        IO.File.Copy(IO.Path.Combine(extd.docsdir, "samples", dev, name), f)
+        Return f
+    End Function
+
+    ' class and parameter values of each block on the sheet
+    Private Shared Function sig() As String
+        Return String.Join(";", globals._blks.Select(Function(b) b.l.clas & "(" & String.Join(",", b.bParam.Select(Function(p) p.value)) & ")"))
+    End Function
+
+    ' the item of the main menu reached through these texts
+    Private Shared Function menu(ParamArray path As String()) As ToolStripMenuItem
+        Dim items As ToolStripItemCollection = App.form.MainMenuStrip.Items
+        Dim it As ToolStripMenuItem = Nothing
+        For Each t In path
+            it = items.OfType(Of ToolStripMenuItem).First(Function(x) x.Text.Replace("&", "") = t)
+            items = it.DropDownItems
+        Next
+        Return it
+    End Function
+
+    ' closes the dialogs over the sheet (the Welcome screen), so the sheet and palette are drawn
+    Private Shared Sub ready()
+        While App.form.winStack.Count > 0
+            App.form.winStack(App.form.winStack.Count - 1).cc.close()
+        End While
+    End Sub
+
+    Private Shared Sub device(hw As String)
+        curhw = hardwarec.gethw(hw)
+        curhw.switchhw()
+    End Sub
+
+    <Fact>
+    Public Sub SavedProgramClosedAndOpenedFromRecentFilesHasTheSameBlocks()
+        Dim f = example("DemoBoard", "blink.12b")
+        Dim before As String = Nothing
+        App.run(Sub()
+                    ready()
+                    ' the command line, in its "blocks:" form
+                    Assert.Equal(0, globals.parseCommandLine({"blocks.exe", "blocks:" & f}, True))
+                    Assert.Equal(f, curTab.file)
+                    before = sig()
+                    Assert.Contains("pins.set_high(16)", before)
+                    ' the tab menu's Copy Code Image (Mono gives the picture back to no reader here)
+                    Clipboard.Clear()
+                    tabC.doCmd("Copy Code Image")
+                    Assert.True(Clipboard.ContainsImage())
+                    tabC.doCmd("Collapse All")
+                    App.form.doCmd("Save")
+                    tabC.doCmd("Close me")
+                    Assert.DoesNotContain(tabL, Function(t) t.file = f)
+                End Sub)
+        App.pump()
+        App.run(Sub()
+                    ' opening the File menu fills Recent Files (its Click handler)
+                    App.form.GetType().GetMethod("RecentFilesToolStripMenuItem_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(App.form, {menu("File"), EventArgs.Empty})
+                    menu("File", "Recent Files").DropDownItems.OfType(Of ToolStripMenuItem).First(Function(x) x.Text = f).PerformClick()
+                    Assert.Equal(f, curTab.file)
+                    Assert.Equal(before, sig())
+                    Assert.True(gettop().Single().collapsed)
+                    ' changed outside: on the next activation the tab asks, and Yes reloads it
+                    IO.File.WriteAllText(f, IO.File.ReadAllText(f).Replace("_high(16)", "_high(17)"), Text.Encoding.Unicode)
+                    IO.File.SetLastWriteTime(f, Now.AddMinutes(1))
+                    curTab.checkchanged()
+                    App.form.Controls.Find("dialogp", True)(0).Controls.OfType(Of Button).Single(Function(x) x.Text = "Yes").PerformClick()
+                    Assert.Contains("pins.set_high(17)", sig())
+                    tabC.doCmd("Close me")
+                End Sub)
+    End Sub
+
+    ' Each device's example opens from File > Examples and is saved in the device's own language
+    ' (a .zip holds the program's source); the picture and the XML come from the same blocks.
+    <Theory>
+    <InlineData("Propeller.DemoBoard", ".spin", "    _high(16)")>
+    <InlineData("Arduino.Nano", ".cpp", "digitalWrite(13, HIGH);")>
+    <InlineData("BS2.BOE", ".bs2", "    HIGH 15")>
+    <InlineData("PICAXE.Picaxe28", ".bas", "    high 1")>
+    <InlineData("NXT.Mindstorm", ".nxc", "    OnFwd(1,50);")>
+    <InlineData("NXT.Mindstorm", ".c", "    PlayTone(440,200);")>
+    <InlineData("Aseba.Thymio", ".aesl", "#_move_mm(100,50)")>
+    <InlineData("RPi.PiB", ".spin", "    _high(17)")>
+    <InlineData("Propeller.DemoBoard", ".zip", "new.spin")>
+    Public Sub ExampleOfTheDeviceOpensFromTheMenuAndIsSavedInItsLanguage(hw As String, ext As String, line As String)
+        Dim d = tmpdir()
+        App.run(Sub()
+                    device(hw)
+                    Dim dir = menu("File", "Examples").DropDownItems.OfType(Of ToolStripMenuItem).Single()
+                    Assert.Equal(curhw.getvar("samples"), dir.Text)
+                    dir.DropDownItems(0).PerformClick()
+                    Assert.False(curTab.named)
+                End Sub)
+        App.pump()
+        App.run(Sub()
+                    Try
+                        For Each e In {ext, ".xml", ".png"}
+                            codeGenC.save12b(IO.Path.Combine(d, "out" & e), d)
+                        Next
+                    Finally
+                        tabC.doCmd("Close me")
+                        device("Propeller.DemoBoard")
+                    End Try
+                End Sub)
+        Assert.Contains(line, IO.File.ReadAllText(IO.Path.Combine(d, "out" & ext)))
+        Dim x As New Xml.XmlDocument
+        x.Load(IO.Path.Combine(d, "out.xml"))
+        Assert.NotEmpty(x.SelectNodes("/blocks/stacks/stack/node[@class='block.start']"))
+        Using im = Drawing.Image.FromFile(IO.Path.Combine(d, "out.png"))
+            Assert.InRange(im.Width, 40, 2000)
+            Assert.InRange(im.Height, 40, 2000)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ArduinoCodeOfMoreThanNineBlocksNeedsALicence()
+        Dim f = IO.Path.Combine(tmpdir(), "big.cpp")
+        App.run(Sub()
+                    device("Arduino.Nano")
+                    Try
+                        globals.parseCommandLine({"blocks.exe", example("Nano", "blink.12b")}, True)
+                        sheet.doCmd("Select All")
+                        sheet.doCmd("Copy")
+                        sheet.doCmd("Paste")
+                        Assert.True(_blks.Count > 9)
+                        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() codeGenC.save12b(f, IO.Path.GetDirectoryName(f)))
+                        Assert.Contains("purchase a license", ex.Message)
+                        Assert.False(IO.File.Exists(f))
+                        curTab.ischanged = False
+                    Finally
+                        tabC.doCmd("Close me")
+                        device("Propeller.DemoBoard")
+                    End Try
+                End Sub)
+    End Sub
+
+    ' blocks.exe /png file and /xml file, from a shell
+    <Fact>
+    Public Sub CommandLinePngAndXmlWriteOutFilesAndEnd()
+        Dim f = example("DemoBoard", "blink.12b")
+        For Each kind In {"png", "xml"}
+            Dim out = IO.Path.Combine(extd.appdir, "out." & kind)
+            If IO.File.Exists(out) Then IO.File.Delete(out)
+            Dim exe = IO.Path.Combine(IO.Path.GetDirectoryName(extd.appdir), "blocks.exe")
+            Using p = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" /{1} ""{2}""", exe, kind, f)) With {.UseShellExecute = False})
+                Assert.True(p.WaitForExit(90000))
+            End Using
+            Assert.True(IO.File.Exists(out), out)
+            If kind = "xml" Then Assert.Contains("pins.set_low", IO.File.ReadAllText(out))
+            If kind = "png" Then Using im = Drawing.Image.FromFile(out) : Assert.True(im.Width > 40) : End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AutoSaveKeepsTheSessionForTheNextStart()
+        Dim f = example("DemoBoard", "blink.12b")
+        App.run(Sub()
+                    ' dropped onto the window
+                    Dim drop = New DragEventArgs(New DataObject(DataFormats.FileDrop, {f}), 0, 300, 300, DragDropEffects.Copy, DragDropEffects.Copy)
+                    App.form.GetType().GetMethod("main_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(App.form, {App.form, drop})
+                    Assert.Equal(f, curTab.file)
+                    vplib.Globals.setETC("autofn", "", False)
+                End Sub)
+        ' the autosave of every 10 seconds lists the current tab, named: "+-" and its own file
+        Dim t = Now.AddSeconds(15)
+        While Not vplib.Globals.getETC("autofn").Contains(f) AndAlso Now < t
+            Threading.Thread.Sleep(200)
+        End While
+        App.run(Sub()
+                    Try
+                        Assert.Contains("+-" & f, vplib.Globals.getETC("autofn").Split(""""c))
+                        tabC.doCmd("New")
+                        App.form.doCmd("AutoSave")
+                        Dim l = vplib.Globals.getETC("autofn").Split(""""c)
+                        Assert.Contains("-" & f, l)
+                        ' an unnamed tab is kept in its autosave copy
+                        Dim n = l.Single(Function(s) s.StartsWith("+")).Substring(1)
+                        Assert.True(IO.File.Exists(IO.Path.Combine(IO.Path.GetTempPath(), "12bauto_" & vplib.Globals.GetSafeFileName(n))))
+                    Finally
+                        tabC.doCmd("Close me")
+                        tabC.doCmd("Close me")
+                    End Try
+                End Sub)
+    End Sub
+
+    ' Imported files: a Spin file's pub functions become caller blocks in the palette, and a
+    ' program with two imports keeps both when it is saved and opened again.
+    <Fact>
+    Public Sub ImportedSpinFunctionsBecomePaletteBlocksAndStayAfterSaving()
+        Dim f = example("DemoBoard", "blink.12b")
+        Dim dir = IO.Path.GetDirectoryName(f)
+        IO.File.WriteAllLines(IO.Path.Combine(dir, "motors.spin"), {"PUB forward(speed)", "  return speed", "PUB halt", "  return 0"})
+        IO.File.WriteAllLines(IO.Path.Combine(dir, "beeper.spin"), {"PUB beep(hz, ms)", "  return hz"})
+        ' the import line as the Import Blocks table leaves it in the program
+        Dim l = IO.File.ReadAllLines(f).ToList
+        l.Insert(l.IndexOf("DAT"), "{import:motors.spin*Red*functions*,beeper.spin*Blue*functions*}")
+        IO.File.WriteAllLines(f, l, Text.Encoding.Unicode)
+        Dim palette = Function() String.Join(",", mlib.tabL("functions").secL("").blkL.Select(Function(b) b.nameArg))
+        For i = 1 To 2
+            App.run(Sub()
+                        ready()
+                        globals.parseCommandLine({"blocks.exe", f}, True)
+                        sheet.doUrefresh("test")
+                        Try
+                            Assert.Equal(2, importL.fileL.Count)
+                            Assert.Contains("motors.forward", palette())
+                            Assert.Contains("motors.halt", palette())
+                            Assert.Contains("beeper.beep", palette())
+                            App.form.doCmd("Save")
+                        Finally
+                            tabC.doCmd("Close me")
+                        End Try
+                        sheet.doUrefresh("test")
+                        Assert.DoesNotContain("motors.", palette())
+                    End Sub)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ArduinoFunctionArgumentsWithoutATypeAreDeclaredInt()
+        Dim f = IO.Path.Combine(tmpdir(), "fn.12b")
+        IO.File.WriteAllLines(f, {"'**hardware=Arduino.Nano:0**'", "VAR", "PUB main'*(240,40)", "  _init", "PUB twice(x, y)'*(240,200)", "  return x", "DAT"}, Text.Encoding.Unicode)
+        App.run(Sub()
+                    device("Arduino.Nano")
+                    Try
+                        globals.parseCommandLine({"blocks.exe", f}, True)
+                        codeGenC.save12b(f & ".cpp", IO.Path.GetDirectoryName(f))
+                    Finally
+                        tabC.doCmd("Close me")
+                        device("Propeller.DemoBoard")
+                    End Try
+                End Sub)
+        Assert.Matches("int twice\(int x, *int +y\)", IO.File.ReadAllText(f & ".cpp"))
+    End Sub
+End Class

@@ -1,0 +1,276 @@
+' The GUI blocks on the sheet: terminal, graph, logic analyser, pins, values, background, program info, video.
+Public Class GuiTests
+    Private Shared Sub mouse(kind As String, p As Point)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)
+        Select Case kind
+            Case "down" : sheet.MouseDowne(sheet, e)
+            Case "move" : sheet.MouseMovee(sheet, e)
+            Case "up" : sheet.MouseUpe(sheet, e)
+        End Select
+    End Sub
+    Private Shared Sub dragto(a As Point, b As Point)
+        mouse("down", a)
+        For i As Integer = 1 To 6
+            mouse("move", New Point(a.X + (b.X - a.X) * i \ 6, a.Y + (b.Y - a.Y) * i \ 6))
+        Next
+        mouse("up", b)
+    End Sub
+    ' a click as a user makes it: the pointer comes to p, then a press and a release
+    Private Shared Sub click(p As Point)
+        mouse("move", New Point(p.X - 1, p.Y))
+        mouse("move", p)
+        mouse("down", p)
+        mouse("up", p)
+    End Sub
+    ' the block of class cls dragged from the palette tab tab to the sheet point p
+    Private Shared Function drop(tab As String, cls As String, p As Point) As blockC
+        mlib.setmode(tab)
+        sheet.doUrefresh("tab")
+        Dim lb As blockC = mlib.find(cls)
+        Dim n0 = _blks.Count
+        dragto(New Point(lb.bx + 4, lb.by + sheet.libScrollY + 4), p)
+        sheet.Refresh()
+        If _blks.Count = n0 Then Throw New Exception("not placed: " & cls)
+        Return _blks(_blks.Count - 1)
+    End Function
+    ' closes the Welcome screen and empties the sheet
+    Private Shared Sub ready()
+        While App.form.winStack.Count > 0
+            App.form.winStack(App.form.winStack.Count - 1).cc.close()
+        End While
+        App.form.doCmd("Select All")
+        If _blks.Count > 0 Then App.form.doCmd("Delete")
+        selected.Clear()
+        sheet.Refresh()
+    End Sub
+    Private Shared Function shot() As Bitmap
+        Dim bm As New Bitmap(sheet.Width, sheet.Height)
+        sheet.DrawToBitmap(bm, New Rectangle(0, 0, sheet.Width, sheet.Height))
+        Return bm
+    End Function
+    ' how many pixels of colour c are in r
+    Private Shared Function count(bm As Bitmap, r As Rectangle, c As Color) As Integer
+        Dim n As Integer
+        For x = Math.Max(0, r.X) To Math.Min(bm.Width, r.Right) - 1
+            For y = Math.Max(0, r.Y) To Math.Min(bm.Height, r.Bottom) - 1
+                If bm.GetPixel(x, y).ToArgb = c.ToArgb Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+    ' a program block of class cls with its values, put after block a (in its slot kid)
+    Private Shared Function add(cls As String, a As blockC, kid As Integer, ParamArray vals() As String) As blockC
+        drag.createfromlib(mlib.find(cls), New Point(1000, 600))
+        Dim b As blockC = drag.fgndItems(0)
+        For i = 0 To vals.Length - 1
+            action.doparam(b.bParam(i), vals(i), -1, True, True)
+        Next
+        If a IsNot Nothing Then action.insertb(b, a, kid)
+        drag.clear()
+        Return b
+    End Function
+    Private Shared Function top() As Object
+        Return App.form.winStack(App.form.winStack.Count - 1).cc
+    End Function
+    Const bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+    ' a control of a dialog (the designer's Friend members)
+    Private Shared Function c(f As Object, n As String) As Object
+        Dim p = f.GetType.GetProperty(n, bf)
+        Return If(p IsNot Nothing, p.GetValue(f), f.GetType.GetField(n, bf).GetValue(f))
+    End Function
+
+    <Fact>
+    Public Sub EachGuiBlockIsPlacedDrawnSavedAndReloaded()
+        Dim names = {"gui.terminal", "gui.graph", "gui.logic", "gui.pins", "gui.values", "gui.background", "gui.showvars", "gui.video"}
+        Dim fn = IO.Path.Combine(IO.Path.GetTempPath, "guiblocks.12b")
+        Dim saved As New List(Of String)
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    Dim i = 0
+                    For Each n In names
+                        Dim b = drop("gui", n, New Point(300 + (i Mod 4) * 230, 150 + (i \ 4) * 330))
+                        Assert.Equal(globals.cguil(Text.RegularExpressions.Regex.Match(b.code, "{(.+?):").Groups(1).Value), b.cgui.GetType)
+                        i += 1
+                    Next
+                    Dim bm = shot()
+                    For Each b In _blks
+                        ' every block draws its frame or its background in its own rectangle
+                        Assert.True(count(bm, b.cgui.rect, Color.White) < b.cgui.rect.Width * b.cgui.rect.Height, b.nameArg)
+                        saved.Add(b.nameArg & "|" & String.Join("|", b.bParam.Select(Function(p) p.value)))
+                    Next
+                    codeGenC.save12b(fn, IO.Path.GetTempPath)
+                    ready()
+                    GetType(main).Assembly.GetType("blocks.files").GetMethod("load12b").Invoke(Nothing, New Object() {True, True, fn, IO.Path.GetTempPath, False, False, True})
+                    sheet.Refresh()
+                    Dim back = _blks.Select(Function(b) b.nameArg & "|" & String.Join("|", b.bParam.Select(Function(p) p.value))).ToList
+                    Assert.Equal(saved, back)
+                    Assert.True(_blks.All(Function(b) b.cgui IsNot Nothing))
+                    ready()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GraphAndLogicDialogsSetTheirBlocks()
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    add("vars.set_var", add("block.start", Nothing, 0), 0, "x", "1")
+                    UIcodeGen.quickMakeCG()
+                    Dim g = drop("gui", "gui.graph", New Point(300, 150))
+                    click(New Point(g.cgui.rect.X + 10, g.cgui.rect.Y + 5))
+                    Dim dso As dsoUI = top()
+                    c(dso, "titleT").Text = "Speed"
+                    Dim vl As CheckedListBox = c(dso, "varL")
+                    vl.SetItemChecked(vl.Items.IndexOf("x"), True)
+                    vl.SelectedIndex = vl.Items.IndexOf("x")
+                    c(dso, "mtab").SelectedIndex = 1
+                    c(dso, "minT").Text = "-2"
+                    c(dso, "maxT").Text = "1234.5"
+                    c(dso, "OK_Button").PerformClick()
+                    Assert.Equal("""view=[x(min=-2,max=1234.5)],timescale=1s""", g.paramNamed("cfg").value)
+                    Assert.Equal("""Speed""", g.paramNamed("title").value)
+
+                    Dim l = drop("gui", "gui.logic", New Point(600, 150))
+                    click(New Point(l.cgui.rect.X + 10, l.cgui.rect.Y + 5))
+                    Dim lsa As guiLSA = top()
+                    ' the pins of the block's setting are checked, with no names
+                    Dim pl As CheckedListBox = c(lsa, "pinL")
+                    Assert.Equal("2 ", pl.Items(2).ToString)
+                    Assert.True(pl.GetItemChecked(3))
+                    pl.SelectedIndex = 1
+                    c(lsa, "pinN").Text = "clk"
+                    c(lsa, "chPin").PerformClick()
+                    pl.SetItemChecked(7, True)
+                    c(lsa, "OK_Button").PerformClick()
+                    Assert.Equal("""view=io(bits=[0,1clk,2,3,7]),timescale=1ms""", l.paramNamed("cfg").value)
+                    ready()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub BlocksShowLiveDataOfASimulatedRunAndTakeInput()
+        Dim t As blockC = Nothing, vb As blockC = Nothing
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    curhw.runtype = runE.sim
+                    Dim r = add("block.repeat", add("block.start", Nothing, 0), 0)
+                    Dim a = add("vars.set_var", r, 1, "x", "x+1")
+                    add("block.wait_time", add("terminal.dec", a, 0, "x"), 0, "100")
+                    drop("gui", "gui.graph", New Point(300, 150))
+                    vb = drop("gui", "gui.values", New Point(550, 150))
+                    drop("gui", "gui.logic", New Point(800, 150))
+                    drop("gui", "gui.pins", New Point(800, 450))
+                    t = drop("gui", "gui.terminal", New Point(550, 450))
+                    mm.doCmd("Run")
+                End Sub)
+        App.pump(3000)
+        App.run(Sub()
+                    Dim bm = shot()
+                    Dim gr = _blks.First(Function(b) b.nameArg = "graph").cgui.rect
+                    Assert.True(count(bm, gr, Color.Blue) > 20, "graph trace")
+                    Assert.True(count(bm, vb.cgui.rect, Color.Yellow) > 100, "values")
+                    Assert.True(count(bm, _blks.First(Function(b) b.nameArg = "logic analyser").cgui.rect, Color.Green) > 3, "logic trace")
+                    Assert.Contains("0", CType(t.cgui, terminalGUI).te.Text & extd.getterminal(0))
+                    ' a click on the value of x opens a text box on it; Enter sends the new value
+                    Dim row = 1 + CType(extd.obj("extra"), vplib.extra).overview.FindIndex(Function(c) d.dat.ch(c).name = "x")
+                    click(New Point(vb.cgui.rect.Right - 20, vb.cgui.rct.Y + (row - 1) * vb.cgui.myFont.Height + 3))
+                    Dim tb = sheet.Controls.OfType(Of TextBox).Last(Function(c) c.Visible AndAlso vb.cgui.rect.Contains(c.Location))
+                    tb.Text = "42"
+                    tb.GetType.GetMethod("OnKeyDown", bf).Invoke(tb, {New KeyEventArgs(Keys.Enter)})
+                    Assert.True(vali(d.dat.lookup("x", False).strval) >= 42)
+                End Sub)
+        App.pump(800)
+        App.run(Sub()
+                    Dim te = CType(t.cgui, terminalGUI).te
+                    Assert.True(vali(d.dat.lookup("x", False).strval) > 42)
+                    Assert.Contains("4", extd.getterminal(0))
+                    ' the terminal menu clears it
+                    sheet.showrtmenu(New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40))
+                    sheet.doCmd("Clear terminal")
+                    globals.ctxMenuStrip.Close()
+                    te.doupd()
+                    Assert.DoesNotContain("42", te.Text & CStr(te.GetType.GetField("shown", bf).GetValue(te)))
+                    ' a click gives the terminal the keyboard: keys go to the running program
+                    click(New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40))
+                    Assert.True(sheet.Controls.Contains(te) AndAlso te.Visible)
+                    te.GetType.GetMethod("OnKeyPress", bf).Invoke(te, {New KeyPressEventArgs("k"c)})
+                    Assert.Equal(AscW("k"c), CType(d.com, simulateC).charin())
+                    srv.dostop()
+                End Sub)
+        App.pump(1500)
+        App.run(Sub() ready())
+    End Sub
+
+    <Fact>
+    Public Sub BackgroundVideoAndProgramInfoDrawAndOpenTheirDialogs()
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    ' a block dropped on a background becomes its kid and is drawn inside it
+                    Dim bg = drop("gui", "gui.background", New Point(300, 150))
+                    Dim w = drop("control", "block.wait_time", New Point(400, 250))
+                    Assert.Contains(w, bg.nB)
+                    Assert.True(count(shot(), bg.cgui.rect, Color.Orange) > 100, "kid")
+                    ' the video block shows the frame of the tv stream
+                    Dim vi = drop("gui", "gui.video", New Point(800, 150))
+                    Dim fr(143999) As Byte
+                    For i = 2 To fr.Length - 1 Step 3
+                        fr(i) = 255
+                    Next
+                    extd.tv.data = fr
+                    extd.tv.len = fr.Length
+                    Assert.True(count(shot(), vi.cgui.rect, Color.FromArgb(255, 0, 0)) > 1000, "frame")
+                    extd.tv.data = New Byte() {}
+                    extd.tv.len = 0
+                    ' the program info fields open their dialogs; the title takes a text box
+                    Dim pi = drop("gui", "gui.showvars", New Point(800, 450))
+                    Dim row = Function(i As Integer) New Point(pi.cgui.rect.X + 20, pi.cgui.rect.Y + pi.cgui.myFont.Height + 6 + i * pi.cgui.myFont.Height)
+                    For Each k In {1, 2, 3, 4}
+                        click(row(k))
+                        Assert.IsType(If(k < 3, GetType(guiViewVarArray), If(k = 3, GetType(editImportC), GetType(guiInfo))), top())
+                        top().close()
+                    Next
+                    click(row(0))
+                    Dim tb = sheet.Controls.OfType(Of TextBox).Last()
+                    tb.Text = "Rover"
+                    tb.GetType.GetMethod("OnKeyDown", bf).Invoke(tb, {New KeyEventArgs(Keys.Enter)})
+                    Assert.Equal("Rover", pifo.name)
+                End Sub)
+        App.run(Sub() ready())
+    End Sub
+
+    <Fact>
+    Public Sub PluginDllInThePluginFolderRegistersItsGuiAndXml()
+        ' a plug-in: GuiDemo.dll with a gui class whose name is "demo", and its GuiDemo.xml
+        Dim ab = AppDomain.CurrentDomain.DefineDynamicAssembly(New Reflection.AssemblyName("GuiDemo"), Reflection.Emit.AssemblyBuilderAccess.Save, extd.plugindir)
+        Dim tb = ab.DefineDynamicModule("GuiDemo", "GuiDemo.dll").DefineType("GuiDemo", Reflection.TypeAttributes.Public, GetType(GUIBase.gui))
+        With tb.DefineConstructor(Reflection.MethodAttributes.Public, Reflection.CallingConventions.Standard, Type.EmptyTypes).GetILGenerator
+            .Emit(Reflection.Emit.OpCodes.Ldarg_0)
+            .Emit(Reflection.Emit.OpCodes.Call, GetType(GUIBase.gui).GetConstructor(Type.EmptyTypes))
+            .Emit(Reflection.Emit.OpCodes.Ldarg_0)
+            .Emit(Reflection.Emit.OpCodes.Ldstr, "demo")
+            .Emit(Reflection.Emit.OpCodes.Stfld, GetType(GUIBase.gui).GetField("name"))
+            .Emit(Reflection.Emit.OpCodes.Ret)
+        End With
+        tb.CreateType()
+        ab.Save("GuiDemo.dll")
+        Dim dll = IO.Path.Combine(extd.plugindir, "GuiDemo.dll")
+        Try
+            App.run(Sub()
+                        GetType(main).Assembly.GetType("blocks.files").GetMethod("doDlls12").Invoke(Nothing, Nothing)
+                        Assert.Equal("GuiDemo", globals.cguil("demo").FullName)
+                        Assert.Equal("GuiDemo.dll", globals.cguif("demo"))
+                        Assert.Contains(dll.Replace(".dll", ".xml"), globals.addxml)
+                        ' the program's own blocks stay registered after the plug-ins
+                        Assert.Equal(GetType(terminalGUI), globals.cguil("terminal"))
+                    End Sub)
+        Finally
+            globals.cguil.Remove("demo")
+            globals.cguif.Remove("demo")
+            globals.addxml.Remove(dll.Replace(".dll", ".xml"))
+            IO.File.Delete(dll)
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,231 @@
+' Running programs in the built-in simulator: the mode, Run/Stop, debugging, the interpreter, the
+' simulated robot and its field, Raspberry Pi pins. Blocks are taken from the palette and joined
+' as the sheet joins them; each test removes its blocks and stops its run.
+Public Class SimTests
+    Private placed As New List(Of blockC)
+
+    ' a block of class cls, its parameters set to vals, joined into slot kid of after
+    Private Function place(cls As String, after As blockC, kid As Integer, ParamArray vals() As String) As blockC
+        drag.createfromlib(mlib.find(cls), New Point(100, 100))
+        Dim b As blockC = drag.fgndItems(0)
+        For i = 0 To vals.Length - 1
+            action.doparam(b.bParam(i), vals(i), -1, True, True)
+        Next
+        If after IsNot Nothing Then action.insertb(b, after, kid)
+        placed.Add(b)
+        Return b
+    End Function
+
+    ' a chain under a start block: each step is "class|param|param..."
+    Private Function program(ParamArray steps() As String) As List(Of blockC)
+        Dim l As New List(Of blockC)
+        Dim prev = place("block.start", Nothing, 0)
+        For Each s In steps
+            Dim p = s.Split("|"c)
+            prev = place(p(0), prev, 0, p.Skip(1).ToArray)
+            l.Add(prev)
+        Next
+        Return l
+    End Function
+
+    ' the interpreter (a field of the program's module emulatorglob, which tests cannot name)
+    Private Shared Function emu() As emulator
+        Return GetType(emulator).Assembly.GetType("blocks.emulatorglob").GetField("emu").GetValue(Nothing)
+    End Function
+    Private Shared Function status() As String
+        Return App.form.Controls.Find("statusL", True)(0).Text
+    End Function
+    Private Shared Function term() As String
+        Return extd.getterminal(0)
+    End Function
+    ' pumps the window until f holds (or ms pass); returns f
+    Private Shared Function waitfor(f As Func(Of Boolean), Optional ms As Integer = 8000) As Boolean
+        Dim t = Now.AddMilliseconds(ms)
+        Dim r As Boolean
+        Do
+            App.pump(50)
+            App.run(Sub() r = f())
+        Loop Until r OrElse Now > t
+        Return r
+    End Function
+
+    Private Sub run(cmd As String, Optional rt As runE = runE.sim)
+        App.run(Sub()
+                    ' the user closes the Welcome screen (an in-window dialog) first
+                    While App.form.winStack.Count > 0
+                        App.form.winStack.Last.cc.close()
+                    End While
+                    curhw.runtype = rt
+                    mm.doCmd(cmd)
+                End Sub)
+    End Sub
+
+    Private Sub cleanup()
+        App.run(Sub()
+                    mm.doCmd("Stop")
+                    selected.Clear()
+                    selected.AddRange(placed)
+                    sheet.doCmd("Delete")
+                End Sub)
+        waitfor(Function() Not emulator.run, 3000)
+        App.pump(300)
+        placed.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub ModeDialogChoosesHowRunWorksAndTheToolbarShowsIt()
+        Try
+            App.run(Sub()
+                        While App.form.winStack.Count > 0
+                            App.form.winStack.Last.cc.close()
+                        End While
+                        curhw.runtype = runE.device
+                        runM.portdrop.PerformClick()
+                    End Sub)
+            App.pump(300)
+            App.run(Sub()
+                        ' it opens with the current mode checked, and stays open
+                        Assert.IsType(Of runM)(App.form.winStack.Last.cc)
+                        Assert.True(CType(App.form.Controls.Find("RadioButton1", True).Last, RadioButton).Checked)
+                        CType(App.form.Controls.Find("RadioButton4", True).Last, RadioButton).Checked = True
+                        Assert.Equal(runE.sim, curhw.runtype)
+                        Assert.Equal("Mode=Simulator", runM.portdrop.Text)
+                        Assert.Empty(App.form.winStack)
+                    End Sub)
+        Finally
+            App.run(Sub()
+                        If App.form.winStack.Count > 0 Then App.form.winStack.Last.cc.close()
+                    End Sub)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RunPrintsSetsVariablesWaitsAndDrivesTheSimulatedRobot()
+        Try
+            App.run(Sub() program("terminal.str|""hi """, "vars.set_var|x|5", "vars.add_value|2|x", "block.wait_time|200",
+                                  "motion.motor.mm|100|0", "terminal.dec|x", "motion.motor.turn|90|0", "terminal.dec|x*10"))
+            run("Run")
+            Assert.True(waitfor(Function() status() = "Emulating"), status())
+            Assert.True(waitfor(Function() term() = "hi 770"), term())
+            Assert.True(waitfor(Function() Not emulator.run))
+            ' 100 mm straight ahead (heading 0 is +x), then a quarter turn on the spot
+            Assert.InRange(emu().bot.x, 5000, 30000)
+            Assert.InRange(Math.Abs(emu().bot.y), 0, 1000)
+            Assert.InRange(Math.Abs(emu().bot.dir), 1.3, 1.8)
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DebugStopsAtABreakpointStepsResumesAndStops()
+        Try
+            Dim bl As List(Of blockC) = Nothing
+            App.run(Sub()
+                        bl = program("terminal.str|""a""", "terminal.str|""b""", "terminal.str|""c""", "terminal.str|""d""", "block.wait_time|5000")
+                        bl(1).breakpoint = True
+                    End Sub)
+            run("Debug")
+            ' paused on the breakpoint's block, drawn highlighted
+            Assert.True(waitfor(Function() term() = "a" AndAlso drw.drawPausedParams.Any(Function(p) p.myBlock Is bl(1))), term())
+            App.pump(300)
+            Assert.Equal("a", term())
+            run("Single Step")
+            Assert.True(waitfor(Function() term() = "ab" AndAlso status() = "Paused" AndAlso drw.drawPausedParams.Any(Function(p) p.myBlock Is bl(2))), status() & term())
+            App.pump(300)
+            Assert.Equal("ab", term())
+            run("Pause")
+            Assert.True(waitfor(Function() term() = "abcd" AndAlso status() = "Emulating"), status() & term())
+            Assert.True(emulator.run)
+            run("Stop")
+            Assert.True(waitfor(Function() status() = "Stopped" AndAlso Not emulator.run), status())
+            run("Clear Breakpoints")
+            Assert.False(bl(1).breakpoint)
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InterpreterRunsLoopsConditionsTasksAndSensors()
+        Try
+            App.run(Sub()
+                        Dim s = program("vars.set_var|n|0")
+                        Dim rep = place("block.repeat_count", s(0), 0, "3")
+                        place("vars.add_value", rep, 1, "1", "n")
+                        Dim ifb = place("block.if", rep, 0, "n = 3")
+                        place("terminal.str", ifb, 1, """three """)
+                        Dim ct = place("block.call_task", ifb, 0, "t")
+                        Dim pr = place("terminal.dec", ct, 0, "n")
+                        ' sensor port 0 reads the simulated robot's x while it drives
+                        Dim pw = place("motion.motor.set_power", pr, 0, "300", "300")
+                        Dim sd = place("terminal.dec", place("block.wait_time", pw, 0, "300"), 0, "")
+                        Dim se = place("sense.touch", Nothing, 0, "0")
+                        action.insertb(se, sd.bParam(0))
+                        placed.Remove(se)
+                        Dim tk = place("block.task", Nothing, 0, "t")
+                        place("terminal.str", tk, 0, """task """)
+                    End Sub)
+            run("Run")
+            Assert.True(waitfor(Function() Text.RegularExpressions.Regex.IsMatch(term(), "^three task 3[1-9]\d+$")), term())
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProblemIsShownOnItsBlock()
+        Try
+            Dim bl As List(Of blockC) = Nothing
+            App.run(Sub() bl = program("terminal.str|""x""", "block.wait_time|1000", "terminal.dec|1 +* 2", "terminal.str|""y"""))
+            run("Run")
+            Assert.True(waitfor(Function() term() = "x" AndAlso Not emulator.run), term())
+            App.pump(300)
+            Assert.Equal("x", term())
+            Assert.Contains(bl(2), drw.drawPausedParams.Select(Function(p) p.myBlock))
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SimFieldDrawsItsWallsAndTheRobot()
+        App.run(Sub()
+                    Dim b = place("ui.sim", Nothing, 0, "line 0,0 60,0")
+                    Dim vp = b.bParam(0).vp
+                    Using bmp As New Bitmap(200, 200), g = Graphics.FromImage(bmp)
+                        vp.measure()
+                        vp.draw(g, 0, 0)
+                        ' the wall runs right from the centre; the robot's heading line crosses it
+                        Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(150, 100).ToArgb)
+                        Assert.Equal(Color.Black.ToArgb, bmp.GetPixel(100, 107).ToArgb)
+                        Assert.Equal(Color.Yellow.ToArgb, bmp.GetPixel(150, 150).ToArgb)
+                    End Using
+                End Sub)
+        cleanup()
+    End Sub
+
+    <Fact>
+    Public Sub RaspberryPiPinsWriteTheGpioFiles()
+        Dim root = IO.Path.Combine(IO.Path.GetTempPath(), "gpio" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(root)
+        Environment.SetEnvironmentVariable("GPIO_ROOT", root)
+        Dim old As compilerC = Nothing
+        Try
+            App.run(Sub()
+                        old = d
+                        d = New vplib.rpiC
+                        program("pins.set_high|17", "pins.set_low|18")
+                    End Sub)
+            run("Run")
+            Assert.True(waitfor(Function() IO.File.Exists(IO.Path.Combine(root, "gpio18", "value"))))
+            Assert.Equal("1", IO.File.ReadAllText(IO.Path.Combine(root, "gpio17", "value")))
+            Assert.Equal("out", IO.File.ReadAllText(IO.Path.Combine(root, "gpio17", "direction")))
+            Assert.Equal("0", IO.File.ReadAllText(IO.Path.Combine(root, "gpio18", "value")))
+        Finally
+            cleanup()
+            App.run(Sub() d = old)
+            Environment.SetEnvironmentVariable("GPIO_ROOT", Nothing)
+        End Try
+    End Sub
+End Class

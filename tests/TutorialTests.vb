@@ -1,0 +1,246 @@
+' Guided tutorials (File > Tutorials), the Test window (File > Test) replaying a recorded session and
+' a file round trip, and the /run player loading an exported program.
+Public Class TutorialTests
+    Private Shared Sub mouse(kind As String, p As Point)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)
+        Select Case kind
+            Case "down" : sheet.MouseDowne(sheet, e)
+            Case "move" : sheet.MouseMovee(sheet, e) : sheet.Refresh()
+            Case "up" : sheet.MouseUpe(sheet, e)
+        End Select
+    End Sub
+    Private Shared Sub dragto(a As Point, b As Point)
+        mouse("down", a)
+        For i As Integer = 1 To 6
+            mouse("move", New Point(a.X + (b.X - a.X) * i \ 6, a.Y + (b.Y - a.Y) * i \ 6))
+        Next
+        mouse("up", b)
+    End Sub
+    Private Shared Function libpt(tab As String, c As String) As Point
+        mlib.setmode(tab)
+        sheet.doUrefresh("palette")
+        For Each b As blocks.blockC In mlib.curblocks
+            If b.l.clas = c Then Return New Point(b.bx + 2, b.by + sheet.libScrollY + 2)
+        Next
+        Throw New Exception("not in the palette: " & c)
+    End Function
+    ' closes the Welcome screen and empties the sheet
+    Private Shared Sub ready()
+        While App.form.winStack.Count > 0
+            App.form.winStack(App.form.winStack.Count - 1).cc.close()
+        End While
+        App.form.doCmd("Select All")
+        If _blks.Count > 0 Then App.form.doCmd("Delete")
+        selected.Clear()
+        sheet.Refresh()
+    End Sub
+    Private Shared Function menu(ParamArray path As String()) As ToolStripMenuItem
+        Dim items As ToolStripItemCollection = App.form.MainMenuStrip.Items
+        Dim it As ToolStripMenuItem = Nothing
+        For Each t In path
+            it = items.OfType(Of ToolStripMenuItem).First(Function(x) x.Text.Replace("&", "") = t)
+            items = it.DropDownItems
+        Next
+        Return it
+    End Function
+    Private Shared Function panel() As tutorialp
+        Return sheet.Controls.OfType(Of tutorialp).FirstOrDefault()
+    End Function
+
+    <Fact>
+    Public Sub TutorialFromMenuAdvancesWhenTheRightBlocksArePlacedAndRecordsProgress()
+        Dim t As tutorialp = Nothing
+        App.run(Sub()
+                    ready()
+                    menu("File", "Tutorials", "first.12b").PerformClick()
+                    t = panel()
+                    Assert.NotNull(t)
+                    ' the tutorial's own blocks became steps and left the sheet
+                    Assert.Equal(0, _blks.Count)
+                    Assert.Equal(2, tutor.show.Count)
+                    Assert.StartsWith("Drag the start block", t.Controls("msg").Text)
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    Assert.StartsWith("You need to drag the right block", t.Controls("reas").Text)
+                    ' a wrong block first: the step stays
+                    dragto(libpt("control", "block.wait_time"), New Point(300, 300))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    Assert.Equal("You need to drag the right block from the library", t.Controls("reas").Text)
+                    App.form.doCmd("Select All")
+                    App.form.doCmd("Delete")
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    Assert.StartsWith("Attach a wait block", t.Controls("msg").Text)
+                    Dim st As blocks.blockC = _blks(0)
+                    dragto(libpt("control", "block.wait_time"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
+                    Assert.Equal("wait $ ms", st.nB(0).nameArg)
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    Assert.StartsWith("Congratulations", t.Controls("msg").Text)
+                    ' progress.xml is written and read back into the list that More tutorials shows
+                    CType(t.Controls("moreB"), Button).PerformClick()
+                    Assert.Null(panel())
+                    Dim lv = ctl(Of ListView)(App.form, "tutChoose")
+                    Assert.Equal({"first", "completed"}, {lv.Items(0).Text, lv.Items(0).SubItems(1).Text})
+                    ready()
+                    curTab.ischanged = False
+                End Sub)
+    End Sub
+
+    ' the setting for File > Test's folder, pointed at a new one with its ui and files folders
+    Private Shared Function autodir() As String
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "autotest" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(dir, "ui"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(dir, "files"))
+        autotestFC.autotestdir = dir
+        autotestFC.testUI.uidir = IO.Path.Combine(dir, "ui") & "/"
+        Return dir
+    End Function
+    Private Shared Function ctl(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    <Fact>
+    Public Sub TestWindowReplaysARecordedSessionAndAFileRoundTrip()
+        Dim dir = autodir()
+        IO.Directory.CreateDirectory(IO.Path.Combine(dir, "files", "demo"))
+        IO.File.Copy(IO.Path.Combine(extd.docsdir, "samples", "DemoBoard", "blink.12b"), IO.Path.Combine(dir, "files", "demo", "blink.12b"))
+        Dim f As autotestFC = Nothing
+        Dim tabs As Integer
+        App.run(Sub()
+                    ready()
+                    tabs = tabL.Count
+                    menu("File", "Test").PerformClick()
+                    f = autotestF
+                    Dim list = ctl(Of CheckedListBox)(f, "testB")
+                    ' Files: the program is reloaded, saved again, compared and compiled
+                    Assert.Equal(IO.Path.Combine(dir, "files", "demo", "blink.12b"), CStr(list.Items(0)))
+                    ctl(Of Button)(f, "runB").PerformClick()
+                    Assert.Equal(CheckState.Unchecked, list.GetItemCheckState(0))
+                    Assert.Equal(tabs, tabL.Count)
+                    ' UI: a session is recorded from the sheet's mouse and the main commands
+                    ctl(Of TabControl)(f, "testType").SelectedIndex = 1
+                    ctl(Of TextBox)(f, "namet").Text = "drag"
+                    ctl(Of Button)(f, "recordUIB").PerformClick()
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                    App.form.doCmd("Copy")
+                    App.form.doCmd("Paste")
+                    ctl(Of Button)(f, "stopUIB").PerformClick()
+                    Assert.Equal(2, _blks.Count)
+                    Dim saved = IO.File.ReadAllLines(IO.Path.Combine(dir, "ui", "drag.txt"))
+                    Assert.StartsWith("2blk 0top", saved(0))
+                    Assert.Contains("md,", saved(1))
+                    Assert.Contains("c,Paste", saved)
+                    Assert.Equal({"drag.txt"}, list.Items.Cast(Of String).ToArray)
+                    ' replayed on an empty sheet: the same blocks, so it passes
+                    ready()
+                    list.SetItemChecked(0, True)
+                    ctl(Of Button)(f, "runB").PerformClick()
+                    Assert.EndsWith("=Passed", ctl(Of TextBox)(f, "statusT").Text)
+                    Assert.Equal(CheckState.Unchecked, list.GetItemCheckState(0))
+                    ' replayed over the blocks already there: another result, so it fails and stays checked
+                    list.SetItemChecked(0, True)
+                    ctl(Of Button)(f, "runB").PerformClick()
+                    Assert.EndsWith("=Fail", ctl(Of TextBox)(f, "statusT").Text)
+                    Assert.Equal(CheckState.Checked, list.GetItemCheckState(0))
+                    f.Close()
+                    ready()
+                    curTab.ischanged = False
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TestWindowCycleRunsTheBoardCommandsUntilStopped()
+        autodir()
+        Dim f As autotestFC = Nothing
+        Dim rt0 As runE, bt As tabC = Nothing
+        App.run(Sub()
+                    ready()
+                    globals.gfn = IO.Path.Combine(extd.docsdir, "samples", "DemoBoard", "blink.12b")
+                    globals.loadgfn()
+                    rt0 = curhw.runtype
+                    bt = curTab
+                    curhw.runtype = runE.device
+                    mm.doCmd("Port Manager")
+                    For Each it As ToolStripItem In vplib.PortManager.portdrop.DropDownItems
+                        If it.Text = "Board" Then it.PerformClick()
+                    Next
+                    App.form.doCmd("Test")
+                    f = autotestF
+                    ctl(Of TabControl)(f, "testType").SelectedIndex = 2
+                    Assert.Equal(CheckState.Checked, ctl(Of CheckedListBox)(f, "testB").GetItemCheckState(0))
+                End Sub)
+        App.form.BeginInvoke(Sub() ctl(Of Button)(f, "runB").PerformClick())
+        Dim t0 = Now
+        Dim st As String = ""
+        While Not st.StartsWith("Result for 4:") AndAlso (Now - t0).TotalSeconds < 60
+            App.pump(200)
+            App.run(Sub() st = ctl(Of TextBox)(f, "statusT").Text)
+        End While
+        App.run(Sub() ctl(Of Button)(f, "StopB").PerformClick())
+        App.pump(3000)
+        App.run(Sub()
+                    Dim log = Clipboard.GetText()
+                    ' Burn, Run, the link's counts, Stop, Tab: each gives its line
+                    Assert.Contains("Result for 0:", log)
+                    Assert.Matches("Result for 2:\+IOStats=tx=\d+,rx=\d+:", log)
+                    Assert.Contains("Result for 4:", log)
+                    Assert.Equal(CheckState.Checked, ctl(Of CheckedListBox)(f, "testB").GetItemCheckState(0))
+                    f.Close()
+                    mm.doCmd("Stop")
+                    curhw.runtype = rt0
+                    ' the Tab step switched to some tab: back to the program's
+                    tabC.switchto(bt)
+                    curTab.doclose(DialogResult.No)
+                End Sub)
+    End Sub
+
+    ' the text xwininfo prints for the windows of this display
+    Private Shared Function windows() As String
+        Dim si As New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(si)
+            Dim s = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return s
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub RunPlayerOpensAnExportedProgramSizedByItsBackgroundAndRunsIt()
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "player" & Guid.NewGuid.ToString("N"))).FullName
+        Dim f = IO.Path.Combine(dir, "temprun.12b")
+        ' the <stacks> XML that Save As .exe writes for the background block, and its image beside it
+        App.run(Sub()
+                    Dim doc As New Xml.XmlDocument
+                    Dim xn = doc.CreateElement("stacks"), xd = doc.CreateElement("stack")
+                    doc.AppendChild(xn) : xn.AppendChild(xd)
+                    mlib.find("gui.background").getXmlforkids(xd, Nothing, doc, True, False)
+                    CType(xd.SelectSingleNode("node/param[@name='size']"), Xml.XmlElement).SetAttribute("value", "333,222")
+                    doc.Save(f)
+                End Sub)
+        IO.File.WriteAllBytes(f & ".binary", {1, 2, 3})
+        Dim si As New ProcessStartInfo("sh", String.Format("-c 'exec mono blocks.exe /run ""{0}"" 2>""{0}.err""'", f)) With {.UseShellExecute = False, .WorkingDirectory = IO.Path.GetDirectoryName(GetType(main).Assembly.Location)}
+        si.EnvironmentVariables("HOME") = dir
+        Using p = Process.Start(si)
+            Try
+                Dim t0 = Now
+                While Not windows().Contains(" 333x222+") AndAlso (Now - t0).TotalSeconds < 60 AndAlso Not p.HasExited
+                    Threading.Thread.Sleep(500)
+                End While
+                Assert.Contains(" 333x222+", windows())
+                ' the run (the upload to the board) ends without an error
+                Threading.Thread.Sleep(3000)
+                Assert.False(p.HasExited)
+                Assert.DoesNotContain("Problem", IO.File.ReadAllText(f & ".err"))
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,333 @@
+Imports System.Reflection
+' The wizards of visual parameters: each opens from its block as a click on the parameter does,
+' takes input through its own controls, and gives the block its value and code.
+Public Class WizardTests
+    Implements IDisposable
+    Private b As blockC, p As param
+    Const NP = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+
+    Private Function openw(cls As String) As Form
+        drag.createfromlib(mlib.find(cls), New Point(100, 100))
+        b = drag.fgndItems(0)
+        drag.fgndItems.Clear()
+        p = b.bParam.First(Function(x) x IsNot Nothing AndAlso x.vp IsNot Nothing)
+        Dim n As Integer = App.form.winStack.Count
+        p.startedit(-1000, -1000)
+        Assert.Equal(n + 1, App.form.winStack.Count)
+        Return CType(App.form.winStack(n).cc, Form)
+    End Function
+
+    ' The last block a test placed leaves the sheet with it; its poll thread (sim, tuio) stops.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If b IsNot Nothing Then App.run(Sub() remove(b))
+        If p IsNot Nothing Then p.vp.deactivate()
+    End Sub
+
+    Private Shared Function ctl(f As Object, name As String) As Object
+        Dim pi = f.GetType.GetProperty(name, NP)
+        Return If(pi IsNot Nothing, pi.GetValue(f), f.GetType.GetField(name, NP).GetValue(f))
+    End Function
+
+    Private Shared Sub press(f As Object, name As String)
+        CType(ctl(f, name), Button).PerformClick()
+    End Sub
+
+    Private Shared Sub settext(f As Object, name As String, t As String)
+        CType(ctl(f, name), TextBox).Text = t
+    End Sub
+
+    ' The block as saved, with the code its visual parameter gives.
+    Private Function saved() As Xml.XmlElement
+        Dim doc As New Xml.XmlDocument
+        Return b.getXmlforkids(doc.CreateElement("chain"), Nothing, doc, False, False)
+    End Function
+
+    Private Shared Sub remove(ParamArray b() As blockC)
+        Call (New addblockAct).rmb(b.ToList, Nothing, Nothing).finish(True, False)
+    End Sub
+
+    Private Shared Sub raise(c As Control, ev As String, e As EventArgs)
+        c.GetType.GetMethod("On" & ev, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
+    End Sub
+
+    Private Shared Function mouse(x As Integer, y As Integer) As MouseEventArgs
+        Return New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+    End Function
+
+    <Fact>
+    Public Sub ColourButtonSetsTheNumber()
+        App.run(Sub()
+            Dim f = openw("create.color")
+            For Each c As Control In CType(ctl(f, "HScrollBar1"), Control).Parent.Controls
+                If "red".Equals(c.Tag) Then CType(c, Button).PerformClick()
+            Next
+            press(f, "OK_Button")
+            Assert.Equal("16711680", p.value)
+            Assert.Contains("value=""16711680""", saved().OuterXml)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CommentAndCodeEditorsKeepTheirLines()
+        App.run(Sub()
+            For Each cls In {"block.comment", "block.code"}
+                    Dim f = openw(cls)
+                Dim ed As editcomment = ctl(f, "mtb")
+                Assert.Same(CType(ctl(f, "OK_Button"), Control).Parent.Parent, ed.Parent)
+                settext(ed, "textb", "a := 1" & vbLf & "b := 2")
+                press(f, "OK_Button")
+                Assert.Equal("a := 1" & vbCr & "b := 2", p.value)
+                Dim h = CType(p.vp, gpComment).md.height
+                p.vp.newvalue("a := 1")
+                Assert.True(h > CType(p.vp, gpComment).md.height)
+                remove(b)
+            Next
+            Dim f2 = "/tmp/wiz-pic.png"
+            Using bm As New Bitmap(40, 30)
+                bm.Save(f2, Drawing.Imaging.ImageFormat.Png)
+            End Using
+            Dim c As New commentD, t As New commentD
+            c.parse("<pic caption=""robot"" file=""" & f2 & """ size=""0,0"">", False, "")
+            t.parse("robot", False, "")
+            Assert.Equal(t.height + 30, c.height)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DanceButtonsAppendMovesAndClearEmpties()
+        App.run(Sub()
+            Dim f = openw("ui.dance")
+            press(f, "Button1") : press(f, "Button4")
+            Assert.Equal("fr", p.value)
+            press(f, "Button5")
+            press(f, "OK_Button")
+            Assert.Equal("", p.value)
+            p.vp.measure()
+            Assert.True(p.vp.size.Width > 0)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MenuWizardAddsAChoice()
+        App.run(Sub()
+            Dim f = openw("ui.menu")
+            settext(f, "newvar", "speed")
+            press(f, "addv")
+            settext(f, "button", "1") : settext(f, "max", "20")
+            press(f, "OK_Button")
+            Assert.Equal("speed(button=1,min=0,max=20,step=1,code=)", p.value)
+            Assert.Equal("choose!", saved().GetAttribute("icode"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ScoreKeyboardWritesNotesAndRestsGiveWaits()
+        App.run(Sub()
+            Dim dn = vpwidget.globals.d.name
+            Try
+                vpwidget.globals.d.name = "Arduino"
+                Dim f = openw("sound.play_score")
+                settext(f, "scoreT", "")
+                Dim kb As Control = ctl(f, "keyboardP")
+                kb.Refresh()
+                raise(kb, "MouseDown", mouse(5, kb.Height - 5))
+                CType(ctl(f, "scoreT"), TextBox).AppendText(" ")
+                press(f, "OK_Button")
+                Assert.Equal("""c """, p.value)
+                Assert.Equal("tone(_audiopin,262,490);" & vbCrLf & "pauset(500);" & vbCrLf & "pauset(500);", saved().GetAttribute("icode"))
+            Finally
+                vpwidget.globals.d.name = dn
+            End Try
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MoveAndVisionWizardsSetTheValue()
+        App.run(Sub()
+            For Each cls In {"motion.motor.turn", "ui.opencv"}
+                    Dim f = openw(cls)
+                settext(f, "valueT", "45")
+                press(f, "OK_Button")
+                Assert.Equal("45", p.value)
+                remove(b)
+            Next
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TweenCurvesGiveTablesAndTheEndTest()
+        App.run(Sub()
+            Dim f = openw("ui.tween")
+            settext(f, "mst", "2000")
+            press(f, "OK_Button")
+            Assert.StartsWith("+2000;", p.value)
+            Dim x = saved()
+            Dim ll() As String = x.GetAttribute("ocode").Split({vbCrLf}, StringSplitOptions.None)
+            Dim times = ll.First(Function(l) l.StartsWith("_time")).Split(","c).Length
+            Dim id = ctl(p.vp, "mt").id
+            Assert.Contains(String.Format("      if _state{0}>{1}", id, times - 2), ll)
+            Assert.StartsWith("_inittween" & id, x.GetAttribute("icode"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MapperPointsGiveACaseStatement()
+        App.run(Sub()
+            Dim f = openw("ui.mapper")
+            settext(f, "ptsT", "10,5" & vbLf & "0,0" & vbLf & "20,40")
+            press(f, "OK_Button")
+            Assert.Equal("0,0 10,5 20,40", p.value)
+            Assert.Equal(String.Join(vbCrLf, {"case x", " 0:x:=0", " 10:x:=5", " 20:x:=40"}), saved().GetAttribute("icode"))
+            remove(b)
+            f = openw("ui.controller")
+            settext(f, "ptsT", "0,1" & vbCrLf & "5,6")
+            press(f, "OK_Button")
+            Assert.Equal("0,1 5,6", p.value)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TuioRowsFollowTheFiducialsSentToThePort()
+        Dim vp As gpTuio = Nothing
+        App.run(Sub()
+            Dim f = openw("ui.tuio")
+            settext(f, "colorT", "3=tx,ty,ta")
+            press(f, "OK_Button")
+            Assert.Equal("3=tx,ty,ta", p.value)
+            vp = p.vp
+            vp.all.update()
+        End Sub)
+        ' OSC /tuio/2Dobj set s_id=7 id=3 x y a
+        Dim m As New IO.MemoryStream
+        For Each s In {"/tuio/2Dobj", ",siifff", "set"}
+            Dim bs = Text.Encoding.ASCII.GetBytes(s)
+            m.Write(bs, 0, bs.Length) : m.Write(New Byte(3) {}, 0, 4 - bs.Length Mod 4)
+        Next
+        For Each bs In {BitConverter.GetBytes(7), BitConverter.GetBytes(3), BitConverter.GetBytes(0.5F), BitConverter.GetBytes(0.25F), BitConverter.GetBytes(CSng(Math.PI / 2))}
+            Array.Reverse(bs) : m.Write(bs, 0, 4)
+        Next
+        Using u As New Net.Sockets.UdpClient
+            u.Send(m.ToArray, CInt(m.Length), "127.0.0.1", 3333)
+        End Using
+        Threading.Thread.Sleep(300)
+        vp.all.update()
+        Assert.Equal("3=500,250,90", vp.all.all(0).str)
+    End Sub
+
+    <Fact>
+    Public Sub LcdPictureDrawsPixelsIntoItsBytes()
+        App.run(Sub()
+            Dim f = openw("lcd.draw.bgnd")
+            Dim pic As Control = ctl(f, "pic")
+            For Each pt In {New Point(2, 3), New Point(5, 19)}
+                raise(pic, "MouseDown", mouse(pt.X * 5 + 1, pt.Y * 5 + 1))
+                raise(pic, "MouseUp", mouse(pt.X * 5 + 1, pt.Y * 5 + 1))
+            Next
+            press(f, "OK_Button")
+            Assert.StartsWith("0x00, 0x00, 0x08, 0x00, ", p.value)
+            Assert.Equal(84 * 6, p.value.Split(","c).Length - 1)
+            Dim again As New pickSprite2.pxc
+            again.read(p.value, True)
+            Assert.Equal(p.value.Trim, again.str().Trim)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SpriteAndVectorAreSavedAsMediaFiles()
+        App.run(Sub()
+            IO.Directory.CreateDirectory(mediadir)
+            Dim f = openw("ui.sprite")
+            raise(ctl(f, "pic"), "MouseUp", mouse(9, 1))
+            settext(f, "filen", "wizspr")
+            press(f, "OK_Button")
+            Assert.Equal("wizspr", p.value)
+            Dim bs = IO.File.ReadAllBytes(IO.Path.Combine(mediadir, "wizspr.sprite"))
+            Assert.Equal({1, 8, 0, 0, 0, &H10}, bs.Take(6).Select(Function(x) CInt(x)).ToArray)
+            Assert.Contains("wizspr.sprite", saved().OuterXml)
+            remove(b)
+            f = openw("ui.vector")
+            raise(ctl(f, "pic"), "MouseUp", mouse(10, 10))
+            settext(f, "filen", "wizvec")
+            press(f, "OK_Button")
+            Assert.Equal("wizvec", p.value)
+            Assert.True(IO.File.Exists(IO.Path.Combine(mediadir, "wizvec.vector")))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GcodePointsAreKeptAndBecomeTargets()
+        App.run(Sub()
+            Dim f = openw("ui.gcode")
+            settext(f, "nameT", "pick")
+            press(f, "insb")
+            CType(ctl(f, "gcodeT"), TextBox).AppendText("g91 10,20,-5" & vbLf)
+            press(f, "OK_Button")
+            Assert.Equal("pick;g91 0,0,0;g91 10,20,-5;", p.value)
+            Assert.Equal("_scara.target(0,0,0);" & vbCrLf & "_scara.target(10,20,-5);", saved().GetAttribute("icode"))
+            Dim fn = IO.Path.Combine(IO.Path.GetTempPath(), "wiz-gcode.12b")
+            codeGenC.save12b(fn, vpwidget.globals.extd.dir)
+            Dim txt = IO.File.ReadAllText(fn)
+            Assert.Contains("'gcode pick;g91 0,0,0;g91 10,20,-5;", txt)
+            Assert.Contains("_scara.target(10,20,-5);", txt)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SimulatorWallsOnePerLine()
+        App.run(Sub()
+            Dim f = openw("ui.sim")
+            settext(f, "TextBox1", "line 0,0 50,0" & vbLf & "line 0,0 0,50")
+            press(f, "OK_Button")
+            Assert.Equal("line 0,0 50,0;line 0,0 0,50", p.value)
+            Assert.Equal(2, CType(ctl(p.vp, "diteml"), IList).Count)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SwarmMapShowsAColumnPerDevice()
+        App.run(Sub()
+            Dim d0 = vpwidget.globals.d, my0 = curTab.myd
+            Dim devs As New Dictionary(Of String, compilerC)(vpwidget.globals.extd.devices)
+            Try
+                Dim f = openw("ui.swarm")
+                settext(f, "scoreT", "name=bot1,map[x=bot2.y,s=bot3.speed,t=bot2.t]")
+                press(f, "OK_Button")
+                p.vp.measure()
+                Assert.Equal("bot1", vpwidget.globals.d.nick)
+                Assert.Equal({"bot2", "bot3"}, vpwidget.globals.d.map.devToVar.Keys.ToArray)
+                Assert.Equal(3 * 50 + 6, p.vp.size.Width)
+            Finally
+                vpwidget.globals.d = d0 : curTab.myd = my0
+                vpwidget.globals.extd.devices.Clear()
+                For Each kv In devs
+                    vpwidget.globals.extd.devices(kv.Key) = kv.Value
+                Next
+            End Try
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SyncKeysTimeTheFunctionsIntoTasks()
+        App.run(Sub()
+            Dim fs As New List(Of blockC)
+            For Each n In {"wave", "spin"}
+                drag.createfromlib(mlib.find("block.function"), New Point(400, 100 + 60 * fs.Count))
+                drag.fgndItems(0).bParam(0).value = n
+                fs.Add(drag.fgndItems(0))
+            Next
+            Dim f = openw("block.sync")
+            Dim rec As Button = ctl(f, "recb")
+            rec.PerformClick()
+            raise(rec, "KeyDown", New KeyEventArgs(Keys.D2))
+            Threading.Thread.Sleep(120)
+            raise(rec, "KeyDown", New KeyEventArgs(Keys.D1))
+            press(f, "OK_Button")
+            Dim t1 = b.nB(0), t2 = t1.nB(0)
+            Assert.Equal({"block.timed_task", "spin"}, {t1.l.clas, t1.bParam(1).value})
+            Assert.Equal({"wave", "1000"}, {t2.bParam(1).value, t2.bParam(2).value})
+            Assert.True(vali(t1.bParam(0).value) < 100 AndAlso vali(t1.bParam(2).value) >= 100)
+            Assert.True(CDbl(p.value) < 1) ' the slot: the last start, in seconds
+            remove(fs.ToArray)
+        End Sub)
+    End Sub
+End Class
