@@ -3,7 +3,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 Public Module App
     Private ui As Threading.Thread
-    Private ready As New Threading.ManualResetEvent(False)
+    Private opened As New Threading.ManualResetEvent(False)
     Public form As main
 
     Public Sub start()
@@ -12,13 +12,13 @@ Public Module App
                                       Application.EnableVisualStyles()
                                       globals.parseCommandLine({"blocks.exe"}, False)
                                       form = New main
-                                      AddHandler form.Shown, Sub() ready.Set()
+                                      AddHandler form.Shown, Sub() opened.Set()
                                       Application.Run(form)
                                   End Sub)
         ui.SetApartmentState(Threading.ApartmentState.STA)
         ui.IsBackground = True
         ui.Start()
-        If Not ready.WaitOne(120000) Then Throw New TimeoutException("the main window did not open")
+        If Not opened.WaitOne(120000) Then Throw New TimeoutException("the main window did not open")
     End Sub
 
     ''' <summary>Runs a on the program's UI thread; an exception there fails the test.</summary>
@@ -55,5 +55,45 @@ Public Module App
                         End Sub)
             Threading.Thread.Sleep(20)
         Loop Until ok OrElse Now > t
+    End Sub
+
+    ' a mouse event of the kind down, move or up at p on the sheet, through the sheet's own handlers
+    Public Sub mouse(kind As String, p As Point, Optional bt As MouseButtons = MouseButtons.Left)
+        Dim e As New MouseEventArgs(bt, 1, p.X, p.Y, 0)
+        Select Case kind
+            Case "down" : sheet.MouseDowne(sheet, e)
+            Case "move" : sheet.MouseMovee(sheet, e) : sheet.Refresh()
+            Case "up" : sheet.MouseUpe(sheet, e)
+        End Select
+    End Sub
+
+    ' a press at a, moves in steps to b (the sheet paints between them), a release at b
+    Public Sub dragto(a As Point, b As Point)
+        mouse("down", a)
+        For i As Integer = 1 To 6
+            mouse("move", New Point(a.X + (b.X - a.X) * i \ 6, a.Y + (b.Y - a.Y) * i \ 6))
+        Next
+        mouse("up", b)
+    End Sub
+
+    ' the palette block of class c on palette tab tab, grabbed 2 px in from its top left corner
+    Public Function libpt(tab As String, c As String) As Point
+        mlib.setmode(tab)
+        sheet.doUrefresh("palette")
+        For Each b As blocks.blockC In mlib.curblocks
+            If b.l.clas = c Then Return New Point(b.bx + 2, b.by + sheet.libScrollY + 2)
+        Next
+        Throw New Exception("not in the palette: " & c)
+    End Function
+
+    ' closes the Welcome screen and empties the sheet
+    Public Sub ready()
+        While form.winStack.Count > 0
+            form.winStack(form.winStack.Count - 1).cc.close()
+        End While
+        form.doCmd("Select All")
+        If _blks.Count > 0 Then form.doCmd("Delete")
+        selected.Clear()
+        sheet.Refresh()
     End Sub
 End Module

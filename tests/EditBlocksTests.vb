@@ -1,31 +1,6 @@
 ' Editing blocks on the sheet as a user does it: drags from the palette through the sheet's own
 ' mouse handlers, the Edit menu commands, the right-click menu and the Find window.
 Public Class EditBlocksTests
-    Private Shared Sub mouse(kind As String, p As Point, Optional bt As MouseButtons = MouseButtons.Left)
-        Dim e As New MouseEventArgs(bt, 1, p.X, p.Y, 0)
-        Select Case kind
-            Case "down" : sheet.MouseDowne(sheet, e)
-            Case "move" : sheet.MouseMovee(sheet, e) : sheet.Refresh()
-            Case "up" : sheet.MouseUpe(sheet, e)
-        End Select
-    End Sub
-    ' a press at a, moves in steps to b (the sheet paints between them), a release at b
-    Private Shared Sub dragto(a As Point, b As Point)
-        mouse("down", a)
-        For i As Integer = 1 To 6
-            mouse("move", New Point(a.X + (b.X - a.X) * i \ 6, a.Y + (b.Y - a.Y) * i \ 6))
-        Next
-        mouse("up", b)
-    End Sub
-    ' the palette block of class c on palette tab tab, grabbed 2 px in from its top left corner
-    Private Shared Function libpt(tab As String, c As String) As Point
-        mlib.setmode(tab)
-        sheet.doUrefresh("palette")
-        For Each b As blocks.blockC In mlib.curblocks
-            If b.l.clas = c Then Return New Point(b.bx + 2, b.by + sheet.libScrollY + 2)
-        Next
-        Throw New Exception("not in the palette: " & c)
-    End Function
     Private Shared Function onsheet(b As blocks.blockC, dx As Integer, dy As Integer) As Point
         Return New Point(b.bx + sheet.X + dx, b.by + sheet.Y + dy)
     End Function

@@ -1,20 +1,5 @@
 ' The GUI blocks on the sheet: terminal, graph, logic analyser, pins, values, background, program info, video.
 Public Class GuiTests
-    Private Shared Sub mouse(kind As String, p As Point)
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)
-        Select Case kind
-            Case "down" : sheet.MouseDowne(sheet, e)
-            Case "move" : sheet.MouseMovee(sheet, e)
-            Case "up" : sheet.MouseUpe(sheet, e)
-        End Select
-    End Sub
-    Private Shared Sub dragto(a As Point, b As Point)
-        mouse("down", a)
-        For i As Integer = 1 To 6
-            mouse("move", New Point(a.X + (b.X - a.X) * i \ 6, a.Y + (b.Y - a.Y) * i \ 6))
-        Next
-        mouse("up", b)
-    End Sub
     ' a click as a user makes it: the pointer comes to p, then a press and a release
     Private Shared Sub click(p As Point)
         mouse("move", New Point(p.X - 1, p.Y))
@@ -33,16 +18,6 @@ Public Class GuiTests
         If _blks.Count = n0 Then Throw New Exception("not placed: " & cls)
         Return _blks(_blks.Count - 1)
     End Function
-    ' closes the Welcome screen and empties the sheet
-    Private Shared Sub ready()
-        While App.form.winStack.Count > 0
-            App.form.winStack(App.form.winStack.Count - 1).cc.close()
-        End While
-        App.form.doCmd("Select All")
-        If _blks.Count > 0 Then App.form.doCmd("Delete")
-        selected.Clear()
-        sheet.Refresh()
-    End Sub
     Private Shared Function shot() As Bitmap
         Dim bm As New Bitmap(sheet.Width, sheet.Height)
         sheet.DrawToBitmap(bm, New Rectangle(0, 0, sheet.Width, sheet.Height))

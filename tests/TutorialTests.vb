@@ -1,39 +1,6 @@
 ' Guided tutorials (File > Tutorials), the Test window (File > Test) replaying a recorded session and
 ' a file round trip, and the /run player loading an exported program.
 Public Class TutorialTests
-    Private Shared Sub mouse(kind As String, p As Point)
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)
-        Select Case kind
-            Case "down" : sheet.MouseDowne(sheet, e)
-            Case "move" : sheet.MouseMovee(sheet, e) : sheet.Refresh()
-            Case "up" : sheet.MouseUpe(sheet, e)
-        End Select
-    End Sub
-    Private Shared Sub dragto(a As Point, b As Point)
-        mouse("down", a)
-        For i As Integer = 1 To 6
-            mouse("move", New Point(a.X + (b.X - a.X) * i \ 6, a.Y + (b.Y - a.Y) * i \ 6))
-        Next
-        mouse("up", b)
-    End Sub
-    Private Shared Function libpt(tab As String, c As String) As Point
-        mlib.setmode(tab)
-        sheet.doUrefresh("palette")
-        For Each b As blocks.blockC In mlib.curblocks
-            If b.l.clas = c Then Return New Point(b.bx + 2, b.by + sheet.libScrollY + 2)
-        Next
-        Throw New Exception("not in the palette: " & c)
-    End Function
-    ' closes the Welcome screen and empties the sheet
-    Private Shared Sub ready()
-        While App.form.winStack.Count > 0
-            App.form.winStack(App.form.winStack.Count - 1).cc.close()
-        End While
-        App.form.doCmd("Select All")
-        If _blks.Count > 0 Then App.form.doCmd("Delete")
-        selected.Clear()
-        sheet.Refresh()
-    End Sub
     Private Shared Function menu(ParamArray path As String()) As ToolStripMenuItem
         Dim items As ToolStripItemCollection = App.form.MainMenuStrip.Items
         Dim it As ToolStripMenuItem = Nothing
