@@ -616,6 +616,9 @@ Public Class dragC
                     b.loc = New Point(lb.bx - sheet.X, lb.by + sheet.libScrollY - sheet.Y)
                     b.sd = b.loc
                 Next
+                ' dodrag attaches by the dragged block's top left corner: offset turns the pointer into it
+                offset = New Point(fgndItems(0).bx - p.X, fgndItems(0).by - p.Y)
+                downOffsetPt.Offset(offset)
                 mode = modeE.draglib
             Else
                 ' a click there only does something on a palette tab button; a click on no block
@@ -667,6 +670,8 @@ Public Class dragC
             b.sd = b.loc
             b.raise()
         Next
+        offset = New Point(fgndItems(0).bx - mousedownPt.X, fgndItems(0).by - mousedownPt.Y)
+        downOffsetPt.Offset(offset)
         mode = modeE.drag
     End Sub
 

@@ -121,9 +121,9 @@ Public Class guiViewVarArray : Implements hform
                     Exit Sub
                 End If
 
-                ' An edit on the placeholder row creates an entry. Only a name typed in column 0
-                ' does this; other columns are ignored there.
-                If r = nr Then
+                ' A name typed into a row that had none (the placeholder row) creates an entry. Under
+                ' Mono that row is not at index nr: the grid puts an empty bound row before it.
+                If c = 0 AndAlso oldv = "" Then
                     'new- messy
                     If c > 0 Then Exit Sub
 

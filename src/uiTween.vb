@@ -198,8 +198,8 @@ Public Class uiTween
         ''' <summary>
         ''' Merges the sample times of all curves into one sorted, de-duplicated "_time" list. Each
         ''' entry of vars then gets one value per time. vars(n) pairs with i(n), and vars must not
-        ''' be longer than i. Returns the number of time steps minus one, or 0 on any failure. If it
-        ''' fails after the Clear, k is left partly filled.
+        ''' be longer than i (when dependent, two vars share i(0)). Returns the number of time steps
+        ''' minus one, or 0 on any failure. If it fails after the Clear, k is left partly filled.
         ''' </summary>
         Public Function prep(ByRef k As Dictionary(Of String, String)) As Int32
             Try
@@ -230,8 +230,16 @@ Public Class uiTween
                 k.Clear()
                 k.Add("_time", joinc(sl, ","))
                 Dim gp As Int32 = 0
+                ' Dependent ("!"): the one x/y path serves both variables; the first takes its X
+                ' (the time axis), the second its Y.
+                Dim tw As List(Of tweenC) = i
+                If dep Then
+                    Dim tx As New tweenC
+                    tx.splpt = i(0).splpt.Select(Function(q) New Point(q.X, q.X)).ToArray
+                    tw = New List(Of tweenC) From {tx, i(0)}
+                End If
                 For Each c As String In vars
-                    Dim t As tweenC = i(gp)
+                    Dim t As tweenC = tw(gp)
                     sl.Clear()
                     Dim a As Int32 = 0
                     Dim lp As Int32

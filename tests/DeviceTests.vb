@@ -10,10 +10,10 @@ Public Class DeviceTests
         Return App.form.Controls.Find(n, True)(0)
     End Function
 
-    ' closes the dialogs over the sheet (the Welcome screen), opens the blink example on the demo board in
+    ' closes the dialogs over the sheet (the Welcome screen), opens the blink example of sample folder board in
     ' Device mode and picks port p through Device > Configure Com Port
     Private Shared rt0 As runE
-    Private Shared Sub openblink(p As String)
+    Private Shared Sub openblink(p As String, Optional board As String = "DemoBoard")
         While App.form.winStack.Count > 0
             App.form.winStack(App.form.winStack.Count - 1).cc.close()
         End While
@@ -21,7 +21,7 @@ Public Class DeviceTests
         ' dialog it closed without its close event would leave the state of an open one
         tabC.closeal = False
         extd.stresult = stresults.ok
-        globals.gfn = IO.Path.Combine(extd.docsdir, "samples", "DemoBoard", "blink.12b")
+        globals.gfn = IO.Path.Combine(extd.docsdir, "samples", board, "blink.12b")
         globals.loadgfn()
         rt0 = curhw.runtype
         curhw.runtype = runE.device
@@ -218,6 +218,34 @@ Public Class DeviceTests
                     CType(ctl("dev_tab"), TabControl).SelectedIndex = 5
                     CType(ctl("OK_Button"), Button).PerformClick()
                     Assert.IsType(Of vplib.PropellerC)(d)
+                    done()
+                End Sub)
+    End Sub
+
+    ' the Arduino's program is compiled by avr-gcc with the Arduino core into Intel hex and loaded; an error is
+    ' shown on its block
+    <Fact>
+    Public Sub ArduinoProgramCompilesAndUploads()
+        App.run(Sub()
+                    openblink("Board", "Nano")
+                    Assert.IsType(Of vplib.arduinoC)(d)
+                    mm.doCmd("Burn")
+                End Sub)
+        App.pumpUntil(Function() status() = "Running")
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.EndsWith("loaded into EEPROM", d.lresult.build)
+                    Assert.StartsWith(":100000000C94", Text.Encoding.ASCII.GetString(brd.eeprom, 0, 13))
+                    Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
+                    action.doparam(b.bParam(0), "(13", -1, True, True)
+                    mm.doCmd("Run")
+                End Sub)
+        App.pumpUntil(Function() drw.drawPausedParams.Count > 0)
+        App.run(Sub()
+                    Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
+                    Assert.EndsWith("//#" & b.id, d.lresult.Compile.l2)
+                    Assert.Same(b, drw.drawPausedParams.Single.myBlock)
+                    sheet.clearbug()
                     done()
                 End Sub)
     End Sub

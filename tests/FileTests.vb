@@ -240,4 +240,26 @@ Public Class FileTests
                 End Sub)
         Assert.Matches("int twice\(int x, *int +y\)", IO.File.ReadAllText(f & ".cpp"))
     End Sub
+
+    ' wait, grabbed by its middle and dropped flush below start, joins it; Save As .12b and Open keep the chain
+    <Fact>
+    Public Sub PlainProgramKeepsItsChainAfterSaveCloseAndOpen()
+        Dim f = IO.Path.Combine(tmpdir(), "plain.12b")
+        App.run(Sub()
+                    ready()
+                    tabC.doCmd("New")
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                    Dim st As blocks.blockC = _blks(_blks.Count - 1)
+                    Dim g = libpt("control", "block.wait_time")
+                    dragto(New Point(g.X + 18, g.Y + 6), New Point(st.bx + sheet.X + 22, st.by + sheet.Y + st.bLength + 9))
+                    ' Save As's steps once its dialog gave the name, Close, Open
+                    codeGenC.save12b(f, extd.dir)
+                    curTab.setFile(f, extd.dir)
+                    App.form.doCmd("Close")
+                    globals.parseCommandLine({"blocks.exe", f}, True)
+                    Dim top = gettop()
+                    App.form.doCmd("Close")
+                    Assert.Equal("block.wait_time", top.Single().nB(0).l.clas)
+                End Sub)
+    End Sub
 End Class

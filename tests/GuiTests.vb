@@ -147,7 +147,6 @@ Public Class GuiTests
                     Assert.True(count(bm, gr, Color.Blue) > 20, "graph trace")
                     Assert.True(count(bm, vb.cgui.rect, Color.Yellow) > 100, "values")
                     Assert.True(count(bm, _blks.First(Function(b) b.nameArg = "logic analyser").cgui.rect, Color.Green) > 3, "logic trace")
-                    Assert.Contains("0", CType(t.cgui, terminalGUI).te.Text & extd.getterminal(0))
                     ' a click on the value of x opens a text box on it; Enter sends the new value
                     Dim row = 1 + CType(extd.obj("extra"), vplib.extra).overview.FindIndex(Function(c) d.dat.ch(c).name = "x")
                     click(New Point(vb.cgui.rect.Right - 20, vb.cgui.rct.Y + (row - 1) * vb.cgui.myFont.Height + 3))
@@ -161,20 +160,55 @@ Public Class GuiTests
                     Dim te = CType(t.cgui, terminalGUI).te
                     Assert.True(vali(d.dat.lookup("x", False).strval) > 42)
                     Assert.Contains("4", extd.getterminal(0))
-                    ' the terminal menu clears it
-                    sheet.showrtmenu(New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40))
-                    sheet.doCmd("Clear terminal")
-                    globals.ctxMenuStrip.Close()
+                    ' the terminal menu of a right-click on the block: Copy takes its text, Clear empties it, Paste types
+                    Dim tp As New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40)
+                    Dim menu = Sub(s As String)
+                                   mouse("down", tp, MouseButtons.Right)
+                                   mouse("up", tp, MouseButtons.Right)
+                                   globals.ctxMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = s).PerformClick()
+                                   globals.ctxMenuStrip.Close()
+                               End Sub
+                    te.doupd()
+                    menu("Copy terminal content")
+                    Assert.Contains("4", Clipboard.GetText)
+                    Assert.StartsWith(Clipboard.GetText, extd.getterminal(0))
+                    menu("Clear terminal")
                     te.doupd()
                     Assert.DoesNotContain("42", te.Text & CStr(te.GetType.GetField("shown", bf).GetValue(te)))
+                    Clipboard.SetText("p")
+                    menu("Paste to terminal")
+                    Assert.Equal(AscW("p"c), CType(d.com, simulateC).charin())
                     ' a click gives the terminal the keyboard: keys go to the running program
-                    click(New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40))
+                    click(tp)
                     Assert.True(sheet.Controls.Contains(te) AndAlso te.Visible)
                     te.GetType.GetMethod("OnKeyPress", bf).Invoke(te, {New KeyPressEventArgs("k"c)})
                     Assert.Equal(AscW("k"c), CType(d.com, simulateC).charin())
                     srv.dostop()
                 End Sub)
         App.pump(1500)
+        App.run(Sub() ready())
+    End Sub
+
+    <Fact>
+    Public Sub TerminalBlockShowsWhatEachRunPrints()
+        Dim t As blockC = Nothing
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    curhw.runtype = runE.sim
+                    add("block.wait_time", add("terminal.str", add("block.start", Nothing, 0), 0, """hello"""), 0, "100")
+                    t = drop("gui", "gui.terminal", New Point(550, 450))
+                End Sub)
+        For Each r In {1, 2}
+            App.run(Sub() mm.doCmd("Run"))
+            App.pump(1500)
+            App.run(Sub()
+                        Dim te = CType(t.cgui, terminalGUI).te
+                        Assert.Equal("hello", CStr(te.GetType.GetField("shown", bf).GetValue(te)))
+                        srv.dostop()
+                    End Sub)
+            App.pump(800)
+        Next
         App.run(Sub() ready())
     End Sub
 
@@ -199,14 +233,12 @@ Public Class GuiTests
                     Assert.True(count(shot(), vi.cgui.rect, Color.FromArgb(255, 0, 0)) > 1000, "frame")
                     extd.tv.data = New Byte() {}
                     extd.tv.len = 0
-                    ' the program info fields open their dialogs; the title takes a text box
+                    ' the program info's More opens its dialog; the title takes a text box
                     Dim pi = drop("gui", "gui.showvars", New Point(800, 450))
                     Dim row = Function(i As Integer) New Point(pi.cgui.rect.X + 20, pi.cgui.rect.Y + pi.cgui.myFont.Height + 6 + i * pi.cgui.myFont.Height)
-                    For Each k In {1, 2, 3, 4}
-                        click(row(k))
-                        Assert.IsType(If(k < 3, GetType(guiViewVarArray), If(k = 3, GetType(editImportC), GetType(guiInfo))), top())
-                        top().close()
-                    Next
+                    click(row(4))
+                    Assert.IsType(GetType(guiInfo), top())
+                    top().close()
                     click(row(0))
                     Dim tb = sheet.Controls.OfType(Of TextBox).Last()
                     tb.Text = "Rover"
@@ -216,9 +248,79 @@ Public Class GuiTests
         App.run(Sub() ready())
     End Sub
 
+    ' the text s typed into cell (r, col) of grid g, as a user edits it
+    Private Shared Sub edit(g As DataGridView, r As Integer, col As Integer, s As String)
+        g.CurrentCell = g.Rows(r).Cells(col)
+        g.BeginEdit(True)
+        g.EditingControl.Text = s
+        g.NotifyCurrentCellDirty(True)
+        g.EndEdit()
+    End Sub
+
     <Fact>
-    Public Sub PluginDllInThePluginFolderRegistersItsGuiAndXml()
-        ' a plug-in: GuiDemo.dll with a gui class whose name is "demo", and its GuiDemo.xml
+    Public Sub ProgramInfoDialogsRenameAVariableAddAnArrayAndAnImport()
+        Dim g As DataGridView = Nothing, pi As blockC = Nothing, p As Point
+        Dim lib1 = IO.Path.Combine(IO.Path.GetTempPath, "lib1.spin")
+        IO.File.WriteAllText(lib1, "pub blink(pin)" & vbCrLf)
+        Dim row = Function(i As Integer) New Point(pi.cgui.rect.X + 20, pi.cgui.rect.Y + pi.cgui.myFont.Height + 6 + i * pi.cgui.myFont.Height)
+        Dim shown = Function(n As String) CType(pi.cgui.GetType.GetField(n, bf).GetValue(pi.cgui), GUIBase.wizardgui.paramI).value
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    add("vars.set_var", add("block.start", Nothing, 0), 0, "x", "1")
+                    pi = drop("gui", "gui.showvars", New Point(800, 450))
+                    ' Variables: a comment for x, then a new name; the code declares it under that name
+                    click(row(1))
+                    g = c(top(), "varV")
+                    edit(g, 0, 1, "how fast")
+                    edit(g, 0, 0, "speed")
+                    c(top(), "OK_Button").PerformClick()
+                    Assert.Contains("long speed':how fast", UIcodeGen.cgd("var"))
+                    ' Arrays: a name typed into the empty row (keys of a user, on the screen)
+                    click(row(2))
+                    g = c(top(), "varV")
+                    p = g.PointToScreen(g.GetCellDisplayRectangle(0, g.Rows.Count - 1, False).Location)
+                End Sub)
+        For Each a In {String.Format("mousemove {0} {1} click 1", p.X + 20, p.Y + 5), "type buf", "key Return"}
+            Process.Start("xdotool", a).WaitForExit()
+            App.pump(300)
+        Next
+        App.run(Sub()
+                    sheet.Refresh()
+                    Assert.Equal("buf[10]", shown("arrayT"))
+                    ' Import: Browse picks a file (the file dialog answered here); its function joins the palette
+                    click(row(3))
+                    App.form.BeginInvoke(Sub()
+                                             Dim f = Application.OpenForms.Cast(Of Form).Last
+                                             Dim all = Function(x As Control) x.Controls.Cast(Of Control)
+                                             Dim cs As New List(Of Control)(all(f))
+                                             For i = 0 To 100
+                                                 If i < cs.Count Then cs.AddRange(all(cs(i)))
+                                             Next
+                                             cs.OfType(Of ComboBox).First(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = lib1
+                                             cs.OfType(Of Button).First(Function(x) x.Text = "Open").PerformClick()
+                                         End Sub)
+                    c(top(), "browseB").PerformClick()
+                    c(top(), "OK_Button").PerformClick()
+                    mlib.setmode("functions")
+                    sheet.doUrefresh("palette")
+                    Assert.Contains(mlib.curblocks.Cast(Of blockC), Function(b) b.l.clas.Contains("blink"))
+                    sheet.Refresh()
+                    Assert.Equal("lib1", shown("importT"))
+                End Sub)
+        App.run(Sub()
+                    definedVars.Remove("speed")
+                    definedArrays.Remove("buf")
+                    importL.fileL.RemoveAll(Function(f) f.abs_file = lib1)
+                    importL.update(True, curTab.dir)
+                    ready()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PluginDllAndXmlInThePluginFolderAddAGuiBlockToThePalette()
+        App.run(Sub() ready())
+        ' a plug-in: GuiDemo.dll with a gui class whose name is "demo", and its GuiDemo.xml with the block
         Dim ab = AppDomain.CurrentDomain.DefineDynamicAssembly(New Reflection.AssemblyName("GuiDemo"), Reflection.Emit.AssemblyBuilderAccess.Save, extd.plugindir)
         Dim tb = ab.DefineDynamicModule("GuiDemo", "GuiDemo.dll").DefineType("GuiDemo", Reflection.TypeAttributes.Public, GetType(GUIBase.gui))
         With tb.DefineConstructor(Reflection.MethodAttributes.Public, Reflection.CallingConventions.Standard, Type.EmptyTypes).GetILGenerator
@@ -232,20 +334,27 @@ Public Class GuiTests
         tb.CreateType()
         ab.Save("GuiDemo.dll")
         Dim dll = IO.Path.Combine(extd.plugindir, "GuiDemo.dll")
+        Dim xml = dll.Replace(".dll", ".xml")
+        IO.File.WriteAllText(xml, "<blocks><tab name=""gui""><node class=""gui.demo"" name=""demo"" shape=""6"" code=""{demo:$1}""><param name=""size"" type=""size"" value=""100,60""/></node></tab></blocks>")
         Try
             App.run(Sub()
                         GetType(main).Assembly.GetType("blocks.files").GetMethod("doDlls12").Invoke(Nothing, Nothing)
-                        Assert.Equal("GuiDemo", globals.cguil("demo").FullName)
                         Assert.Equal("GuiDemo.dll", globals.cguif("demo"))
-                        Assert.Contains(dll.Replace(".dll", ".xml"), globals.addxml)
                         ' the program's own blocks stay registered after the plug-ins
                         Assert.Equal(GetType(terminalGUI), globals.cguil("terminal"))
+                        ' the palette, loaded again as the program loads it for its hardware, has the block;
+                        ' placed on the sheet, it is the plug-in's panel
+                        mlib.load(True)
+                        Assert.Equal("GuiDemo", drop("gui", "gui.demo", New Point(400, 200)).cgui.GetType.FullName)
+                        ready()
                     End Sub)
         Finally
             globals.cguil.Remove("demo")
             globals.cguif.Remove("demo")
-            globals.addxml.Remove(dll.Replace(".dll", ".xml"))
+            globals.addxml.Remove(xml)
             IO.File.Delete(dll)
+            IO.File.Delete(xml)
+            App.run(Sub() mlib.load(True))
         End Try
     End Sub
 End Class

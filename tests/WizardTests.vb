@@ -171,6 +171,38 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub DependentTweenIsOnePathForBothVariables()
+        App.run(Sub()
+            press(openw("ui.tween"), "Cancel_Button")
+            p.vp.newvalue("!+1000;0..100 0,0 50,50 100,100 1000,0") ' as a file keeps it
+            p.startedit(-1000, -1000)
+            press(App.form.winStack.Last.cc, "OK_Button")
+            Assert.Equal("!+1000;0..100 0,0 50,50 100,100 1000,0", p.value)
+            Dim ll() As String = Nothing, id = ctl(p.vp, "mt").id
+            CType(p.vp, gpTween).getcode(ll)
+            Dim tab = Function(n As String) ll.First(Function(l) l.StartsWith(n & " ")).Split(" "c)(2).Split(","c)
+            Assert.Equal(tab("_time" & id).Select(Function(t) CStr(CLng(t) \ 80000)), tab("_val" & id & "x")) ' x runs with time
+            Assert.Equal("0", tab("_val" & id & "y").Last)
+        End Sub)
+    End Sub
+
+    ' No block of the program's own libraries has a "speech" parameter; a file can name one.
+    <Fact>
+    Public Sub SpeechParameterTakesAWordFile()
+        App.run(Sub()
+            drag.createfromlib(mlib.find("sound.speak_text"), New Point(100, 100))
+            b = drag.fgndItems(0) : drag.fgndItems.Clear()
+            Dim sp = b.bParam(0), n = App.form.winStack.Count
+            sp.type = "speech"
+            sp.startedit(-1000, -1000)
+            settext(App.form.winStack(n).cc, "fileN", "hello")
+            press(App.form.winStack(n).cc, "OK_Button")
+            Assert.Equal({n, "hello"}, {App.form.winStack.Count, sp.value})
+            Assert.Contains("hello.say", saved().OuterXml)
+        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub MapperPointsGiveACaseStatement()
         App.run(Sub()
             Dim f = openw("ui.mapper")

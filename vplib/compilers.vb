@@ -53,6 +53,76 @@ Namespace vplib
             Return Path.Combine(vpwidget.globals.extd.makeUTempDir(), src(0))
         End Function
 
+        ' the Arduino core of Debian's arduino-core-avr
+        Public Shared coredir As String = "/usr/share/arduino/hardware/arduino/avr"
+
+        ''' <summary>
+        ''' Compiles what setupcompile prepared (fn, the source files found first in the search
+        ''' folders ldir, the imported files) with the Arduino core for the device's mcu, f_cpu and
+        ''' variant, by Debian's avr-gcc, into image: the Intel hex of the program. The first error
+        ''' goes to lresult with its file and line.
+        ''' </summary>
+        Public Overrides Function compile(ByVal b As Boolean) As Boolean
+            lresult.init()
+            Dim dir As String = Path.GetDirectoryName(fn)
+            Dim core As String = Path.Combine(coredir, "cores", "arduino")
+            Dim a As New List(Of String) From {"-mmcu=" & vars("mcu"), "-DF_CPU=" & vars("f_cpu"), "-DARDUINO=10807", "-DARDUINO_ARCH_AVR",
+                "-DDECIMAL_DIG=__DECIMAL_DIG__", "-Os -w -std=gnu++11 -fpermissive -fno-exceptions -fno-threadsafe-statics",
+                "-ffunction-sections -fdata-sections -Wl,--gc-sections", idirs}
+            For Each s As String In vpwidget.globals.extd.ldir
+                a.Add(String.Format("-I""{0}""", s))
+            Next
+            a.Add(String.Format("-I""{0}"" -I""{1}""", core, Path.Combine(coredir, "variants", vars("variant"))))
+            For Each s As String In srcfiles
+                Dim f = vpwidget.globals.extd.ldir.Select(Function(x) Path.Combine(x, s)).FirstOrDefault(Function(x) File.Exists(x))
+                a.Add(String.Format("""{0}""", If(f, s)))
+            Next
+            For Each s As String In pmbfiles
+                a.Add(String.Format("""{0}""", s))
+            Next
+            For Each s As String In Directory.GetFiles(core).Where(Function(x) System.Text.RegularExpressions.Regex.IsMatch(x, "\.(c|cpp|S)$"))
+                a.Add(String.Format("""{0}""", s))
+            Next
+            Dim elf As String = Path.ChangeExtension(fn, ".elf")
+            a.Add(String.Format("-o ""{0}"" -lm", elf))
+            If Not run("avr-gcc", String.Join(" ", a), dir) Then Return False
+            If Not run("avr-objcopy", String.Format("-O ihex -R .eeprom ""{0}"" ""{1}""", elf, Path.ChangeExtension(fn, ".hex")), dir) Then Return False
+            image = File.ReadAllBytes(Path.ChangeExtension(fn, ".hex"))
+            Return True
+        End Function
+
+        ' runs the tool exe; when it fails, its first error (file:line:column: error: message) or
+        ' its output goes to lresult
+        Private Function run(ByVal exe As String, ByVal args As String, ByVal dir As String) As Boolean
+            Dim si As New ProcessStartInfo(exe, args)
+            si.UseShellExecute = False
+            si.RedirectStandardOutput = True
+            si.RedirectStandardError = True
+            si.WorkingDirectory = dir
+            Dim p As Process
+            Try
+                p = Process.Start(si)
+            Catch ex As Exception
+                lresult.Compile.Error = "The Arduino compiler (" & exe & ") could not be started"
+                lresult.Compile.Detail = ex.Message
+                Return False
+            End Try
+            Dim o = p.StandardOutput.ReadToEndAsync
+            lresult.logstr = p.StandardError.ReadToEnd
+            p.WaitForExit()
+            If p.ExitCode = 0 Then Return True
+            Dim m = System.Text.RegularExpressions.Regex.Match(lresult.logstr, "^(.+?):(\d+):\d+: (?:fatal )?error: (.*)$", System.Text.RegularExpressions.RegexOptions.Multiline)
+            If Not m.Success Then
+                lresult.Compile.Error = "Arduino compile failed"
+                lresult.Compile.Detail = lresult.logstr
+                Return False
+            End If
+            Dim f As String = Path.GetFullPath(Path.Combine(dir, m.Groups(1).Value))
+            seterr(File.ReadAllLines(f), CInt(m.Groups(2).Value), m.Groups(3).Value)
+            lresult.Compile.Filename = f
+            Return False
+        End Function
+
         ''' <summary>
         ''' the breakpoint for the next run.
         ''' </summary>

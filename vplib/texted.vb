@@ -8,8 +8,9 @@ Namespace vplib
 
         Private area As Rectangle
         Private shown As String = ""
-        ' received text before this place was cleared away
+        ' received text before this place was cleared away, in the stream of that time (each run has its own)
         Private start As Integer
+        Private stream As Object
         Private active As Boolean = True
 
         Public Sub New(ByVal f As Font)
@@ -40,6 +41,7 @@ Namespace vplib
         ''' </summary>
         Public Overloads Sub clear(ByVal b As Boolean)
             start = received().Length
+            stream = vpwidget.globals.d.com
             shown = ""
             If b Then Invalidate()
         End Sub
@@ -69,7 +71,7 @@ Namespace vplib
         Public Function doupd() As Boolean
             If Not active Then Return False
             Dim s As String = received()
-            If s.Length < start Then start = 0
+            If s.Length < start OrElse stream IsNot vpwidget.globals.d.com Then start = 0
             Dim n As String = s.Substring(start)
             If n = shown Then Return False
             shown = n
