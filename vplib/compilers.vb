@@ -94,23 +94,8 @@ Namespace vplib
         ' runs the tool exe; when it fails, its first error (file:line:column: error: message) or
         ' its output goes to lresult
         Private Function run(ByVal exe As String, ByVal args As String, ByVal dir As String) As Boolean
-            Dim si As New ProcessStartInfo(exe, args)
-            si.UseShellExecute = False
-            si.RedirectStandardOutput = True
-            si.RedirectStandardError = True
-            si.WorkingDirectory = dir
-            Dim p As Process
-            Try
-                p = Process.Start(si)
-            Catch ex As Exception
-                lresult.Compile.Error = "The Arduino compiler (" & exe & ") could not be started"
-                lresult.Compile.Detail = ex.Message
-                Return False
-            End Try
-            Dim o = p.StandardOutput.ReadToEndAsync
-            lresult.logstr = p.StandardError.ReadToEnd
-            p.WaitForExit()
-            If p.ExitCode = 0 Then Return True
+            Dim rc As Integer = tool(exe, args, dir, "Arduino compiler")
+            If rc <= 0 Then Return rc = 0
             Dim m = System.Text.RegularExpressions.Regex.Match(lresult.logstr, "^(.+?):(\d+):\d+: (?:fatal )?error: (.*)$", System.Text.RegularExpressions.RegexOptions.Multiline)
             If Not m.Success Then
                 lresult.Compile.Error = "Arduino compile failed"
@@ -160,23 +145,9 @@ Namespace vplib
         Public Overrides Function compile(ByVal b As Boolean) As Boolean
             lresult.init()
             Dim rxe As String = Path.ChangeExtension(fn, ".rxe")
-            Dim si As New ProcessStartInfo("nbc", String.Format("-O=""{0}"" ""{1}""", rxe, fn))
-            si.UseShellExecute = False
-            si.RedirectStandardOutput = True
-            si.RedirectStandardError = True
-            si.WorkingDirectory = Path.GetDirectoryName(fn)
-            Dim p As Process
-            Try
-                p = Process.Start(si)
-            Catch ex As Exception
-                lresult.Compile.Error = "The NXC compiler (nbc) could not be started"
-                lresult.Compile.Detail = ex.Message
-                Return False
-            End Try
-            Dim o = p.StandardOutput.ReadToEndAsync
-            lresult.logstr = p.StandardError.ReadToEnd
-            p.WaitForExit()
-            If p.ExitCode = 0 AndAlso File.Exists(rxe) Then
+            Dim rc As Integer = tool("nbc", String.Format("-O=""{0}"" ""{1}""", rxe, fn), Path.GetDirectoryName(fn), "NXC compiler")
+            If rc < 0 Then Return False
+            If rc = 0 AndAlso File.Exists(rxe) Then
                 image = File.ReadAllBytes(rxe)
                 Return True
             End If

@@ -73,6 +73,30 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
+        ''' Runs the compiler exe (what names it for the user) in dir with args; its error output goes
+        ''' to lresult.logstr. Returns its exit code, or -1 when it could not be started.
+        ''' </summary>
+        Protected Function tool(ByVal exe As String, ByVal args As String, ByVal dir As String, ByVal what As String) As Integer
+            Dim si As New ProcessStartInfo(exe, args)
+            si.UseShellExecute = False
+            si.RedirectStandardOutput = True
+            si.RedirectStandardError = True
+            si.WorkingDirectory = dir
+            Dim p As Process
+            Try
+                p = Process.Start(si)
+            Catch ex As Exception
+                lresult.Compile.Error = "The " & what & " (" & exe & ") could not be started"
+                lresult.Compile.Detail = ex.Message
+                Return -1
+            End Try
+            Dim o = p.StandardOutput.ReadToEndAsync
+            lresult.logstr = p.StandardError.ReadToEnd
+            p.WaitForExit()
+            Return p.ExitCode
+        End Function
+
+        ''' <summary>
         ''' Compiles fn into image with the stand-in compiler of platform name (for the platforms
         ''' whose compiler no package serves); comment starts a comment, braces also enclose one.
         ''' </summary>
