@@ -283,12 +283,13 @@ Public Class fexeC
 
         Catch ex As Exception
             extd.msg("Problem saving exe file:" & ex.Message, "Error")
+            msg &= vbCrLf & "failed"
         End Try
         ' The log goes to the clipboard whether packaging succeeded or threw.
         extd.setclipboardtxt(msg)
         If Directory.Exists(tname) Then Directory.Delete(tname, True)
 
-        extd.msg("Redistributable executable with user interface and firmware saved to:" & vbCr & fn & vbCr & "Please quit 12Blocks and then launch your file", "Success!")
+        If Not msg.EndsWith("failed") Then extd.msg("Redistributable executable with user interface and firmware saved to:" & vbCr & fn & vbCr & "Please quit 12Blocks and then launch your file", "Success!")
 
     End Sub
 
