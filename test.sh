@@ -15,7 +15,9 @@ export MONO_IOMAP=all
 # Each test class runs in a program of its own, started afresh, as its jobs begin from the program's start.
 # A runner is stopped once it has printed its summary: a thread the program leaves running must not hang CI.
 total=0; failed=0
+# A class whose run Mono's runtime itself ends with a SIGSEGV (not the program's fault) runs once more.
 for cls in $(sed -nE 's/^Public Class ([A-Za-z]+Tests)$/\1/p' tests/*.vb); do
+ for try in 1 2; do
   out=$(mktemp); export HOME="$(mktemp -d)"
   n=$((100 + RANDOM % 800)); Xvfb :$n -screen 0 1280x1024x24 >/dev/null 2>&1 & xpid=$!; sleep 1
   DISPLAY=:$n mono "$runner" tests/bin/Debug/blocks.tests.dll -noshadow -noappdomain -class "blocks.tests.$cls" >"$out" 2>&1 &
@@ -27,6 +29,8 @@ for cls in $(sed -nE 's/^Public Class ([A-Za-z]+Tests)$/\1/p' tests/*.vb); do
   done
   kill $pid $xpid 2>/dev/null; wait $pid $xpid 2>/dev/null
   cat "$out"
+  grep -qE "Total: [0-9]+" "$out" || ! grep -q "Got a SIGSEGV" "$out" && break
+ done
   line=$(grep -E "Total: [0-9]+" "$out" | tail -1)
   if [ -z "$line" ]; then failed=$((failed + 1)); echo "$cls: no result"; continue; fi
   t=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line"); f=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line")

@@ -99,12 +99,12 @@ Public Class editImportC
         Try
             With varV
                 If .SelectedCells.Count = 0 Then Return
-                r = .SelectedCells.Item(0).RowIndex
+                r = e.RowIndex
                 Dim ft As String = .Rows.Item(r).Cells.Item(0).Value.ToString
                 Dim ifile As importedFileC
-                ' Editing the row at index nr, just after the last file, creates a new imported
-                ' file.
-                If r = nr Then
+                ' Editing a row with no file in the Tag list (the new row) creates a new imported
+                ' file. Under Mono that row is not at index nr: the grid puts an empty bound row before it.
+                If oldf Is Nothing Then
                     nr += 1
                     ifile = New importedFileC
                     importL.add(ifile)

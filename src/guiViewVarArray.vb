@@ -98,8 +98,9 @@ Public Class guiViewVarArray : Implements hform
 
     Private Sub varV_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles varV.CellBeginEdit
 
-        ' The value before editing. CellEndEdit uses it as the key to rename or remove.
-        oldv = varV.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+        ' The value before editing. CellEndEdit uses it as the key to rename or remove. Under Mono an
+        ' empty row's cell holds Nothing.
+        oldv = Convert.ToString(varV.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
         r = e.RowIndex
         c = e.ColumnIndex
     End Sub
@@ -202,10 +203,10 @@ Public Class guiViewVarArray : Implements hform
 
         If isarray Then
             definedArrays.Remove(n)
-            varTable.Rows.RemoveAt(r)
+            varV.Rows.RemoveAt(r)
             nr -= 1
         ElseIf definedVars.ContainsKey(n) Then
-            varTable.Rows.RemoveAt(r)
+            varV.Rows.RemoveAt(r)
             definedVars.Remove(n)
             nr -= 1
 
@@ -221,8 +222,8 @@ Public Class guiViewVarArray : Implements hform
             If .SelectedCells.Count = 0 Then Exit Sub
             r = .SelectedCells.Item(0).RowIndex
 
-            ' The placeholder row has no entry to remove.
-            If r = nr Then Exit Sub
+            ' The placeholder row has no entry to remove. Under Mono it is not at index nr (see CellEndEdit).
+            If .Rows(r).IsNewRow Then Exit Sub
             rm(varV.Rows(r).Cells(0).Value.ToString)
 
 

@@ -256,12 +256,27 @@ Public Class GuiTests
         g.NotifyCurrentCellDirty(True)
         g.EndEdit()
     End Sub
+    ' the screen point of column col in the last row of grid g that fits
+    Private Shared Function cell(g As DataGridView, col As Integer, fits As Func(Of DataGridViewRow, Boolean)) As Point
+        Dim rw = g.Rows.Cast(Of DataGridViewRow).Last(fits)
+        Return g.PointToScreen(g.GetCellDisplayRectangle(col, rw.Index, False).Location) + New Size(20, 5)
+    End Function
+    ' a user's click at the point at gives (read on the program's thread), then keys (xdotool)
+    Private Shared Sub xdo(at As Func(Of Point), ParamArray k() As String)
+        Dim p As Point
+        App.run(Sub() p = at())
+        For Each a In {String.Format("mousemove {0} {1} click 1", p.X, p.Y)}.Concat(k)
+            Process.Start("xdotool", a).WaitForExit()
+            App.pump(300)
+        Next
+    End Sub
 
     <Fact>
     Public Sub ProgramInfoDialogsRenameAVariableAddAnArrayAndAnImport()
-        Dim g As DataGridView = Nothing, pi As blockC = Nothing, p As Point
-        Dim lib1 = IO.Path.Combine(IO.Path.GetTempPath, "lib1.spin")
+        Dim g As DataGridView = Nothing, pi As blockC = Nothing, rb As Button = Nothing
+        Dim lib1 = IO.Path.Combine(IO.Path.GetTempPath, "lib1.spin"), lib2 = lib1.Replace("lib1", "lib2")
         IO.File.WriteAllText(lib1, "pub blink(pin)" & vbCrLf)
+        IO.File.WriteAllText(lib2, "pub blank(pin)" & vbCrLf)
         Dim row = Function(i As Integer) New Point(pi.cgui.rect.X + 20, pi.cgui.rect.Y + pi.cgui.myFont.Height + 6 + i * pi.cgui.myFont.Height)
         Dim shown = Function(n As String) CType(pi.cgui.GetType.GetField(n, bf).GetValue(pi.cgui), GUIBase.wizardgui.paramI).value
         App.run(Sub() ready())
@@ -276,16 +291,23 @@ Public Class GuiTests
                     edit(g, 0, 0, "speed")
                     c(top(), "OK_Button").PerformClick()
                     Assert.Contains("long speed':how fast", UIcodeGen.cgd("var"))
-                    ' Arrays: a name typed into the empty row (keys of a user, on the screen)
+                    ' Arrays: a name typed into the empty row (keys of a user, on the screen); one removed just after
                     click(row(2))
                     g = c(top(), "varV")
-                    p = g.PointToScreen(g.GetCellDisplayRectangle(0, g.Rows.Count - 1, False).Location)
                 End Sub)
-        For Each a In {String.Format("mousemove {0} {1} click 1", p.X + 20, p.Y + 5), "type buf", "key Return"}
-            Process.Start("xdotool", a).WaitForExit()
-            App.pump(300)
-        Next
+        xdo(Function() cell(g, 0, Function(x) x.IsNewRow), "type buf", "key Return")
         App.run(Sub()
+                    click(row(2))
+                    g = c(top(), "varV")
+                    rb = c(top(), "removeB")
+                End Sub)
+        ' a click on another row ends the edit; the new row is then picked and removed
+        xdo(Function() cell(g, 0, Function(x) x.IsNewRow), "type tmp")
+        xdo(Function() cell(g, 1, Function(x) x.Index = 0))
+        xdo(Function() cell(g, 0, Function(x) "tmp".Equals(x.Cells(0).Value)))
+        xdo(Function() rb.PointToScreen(New Point(rb.Width \ 2, rb.Height \ 2)))
+        App.run(Sub()
+                    c(top(), "OK_Button").PerformClick()
                     sheet.Refresh()
                     Assert.Equal("buf[10]", shown("arrayT"))
                     ' Import: Browse picks a file (the file dialog answered here); its function joins the palette
@@ -307,11 +329,19 @@ Public Class GuiTests
                     Assert.Contains(mlib.curblocks.Cast(Of blockC), Function(b) b.l.clas.Contains("blink"))
                     sheet.Refresh()
                     Assert.Equal("lib1", shown("importT"))
+                    ' Import: a path typed into the empty row
+                    click(row(3))
+                    g = c(top(), "varV")
+                End Sub)
+        xdo(Function() cell(g, 0, Function(x) x.IsNewRow), "type " & lib2, "key Return")
+        App.run(Sub()
+                    sheet.Refresh()
+                    Assert.Equal("lib1,lib2", shown("importT"))
                 End Sub)
         App.run(Sub()
                     definedVars.Remove("speed")
                     definedArrays.Remove("buf")
-                    importL.fileL.RemoveAll(Function(f) f.abs_file = lib1)
+                    importL.fileL.RemoveAll(Function(f) f.abs_file = lib1 OrElse f.abs_file = lib2)
                     importL.update(True, curTab.dir)
                     ready()
                 End Sub)
