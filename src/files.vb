@@ -187,7 +187,7 @@ Public Class fexeC
         Dim dir, tempxml, tfirm, tarch, tname As String
         Dim gui As blockC
         gui = Nothing
-        Dim msg As String
+        Dim msg As String, failed As Boolean
 
         For Each tb2 As blockC In globals.gettop()
             ' If several background blocks exist, the last one found is used.
@@ -283,13 +283,13 @@ Public Class fexeC
 
         Catch ex As Exception
             extd.msg("Problem saving exe file:" & ex.Message, "Error")
-            msg &= vbCrLf & "failed"
+            failed = True
         End Try
         ' The log goes to the clipboard whether packaging succeeded or threw.
         extd.setclipboardtxt(msg)
         If Directory.Exists(tname) Then Directory.Delete(tname, True)
 
-        If Not msg.EndsWith("failed") Then extd.msg("Redistributable executable with user interface and firmware saved to:" & vbCr & fn & vbCr & "Please quit 12Blocks and then launch your file", "Success!")
+        If Not failed Then extd.msg("Redistributable executable with user interface and firmware saved to:" & vbCr & fn & vbCr & "Please quit 12Blocks and then launch your file", "Success!")
 
     End Sub
 
