@@ -44,8 +44,8 @@ Public Module App
         Loop While Now < t
     End Sub
 
-    ' Lets the window handle its events until cond holds, for ms milliseconds at most.
-    Public Sub pumpUntil(cond As Func(Of Boolean), Optional ms As Integer = 5000)
+    ' Lets the window handle its events until cond holds, for ms milliseconds at most; returns whether it held.
+    Public Function pumpUntil(cond As Func(Of Boolean), Optional ms As Integer = 5000) As Boolean
         Dim t = Now.AddMilliseconds(ms)
         Dim ok As Boolean
         Do
@@ -55,7 +55,8 @@ Public Module App
                         End Sub)
             Threading.Thread.Sleep(20)
         Loop Until ok OrElse Now > t
-    End Sub
+        Return ok
+    End Function
 
     ' a mouse event of the kind down, move or up at p on the sheet, through the sheet's own handlers
     Public Sub mouse(kind As String, p As Point, Optional bt As MouseButtons = MouseButtons.Left)
@@ -95,5 +96,30 @@ Public Module App
         If _blks.Count > 0 Then form.doCmd("Delete")
         selected.Clear()
         sheet.Refresh()
+    End Sub
+
+    ' the item of the main menu reached through these texts
+    Public Function menu(ParamArray path As String()) As ToolStripMenuItem
+        Dim items As ToolStripItemCollection = form.MainMenuStrip.Items
+        Dim it As ToolStripMenuItem = Nothing
+        For Each t In path
+            it = items.OfType(Of ToolStripMenuItem).First(Function(x) x.Text.Replace("&", "") = t)
+            items = it.DropDownItems
+        Next
+        Return it
+    End Function
+
+    ' a control of a dialog f by its name (the designer's Friend members)
+    Public Function ctl(f As Object, name As String) As Object
+        Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim pi = f.GetType.GetProperty(name, NP)
+        Return If(pi IsNot Nothing, pi.GetValue(f), f.GetType.GetField(name, NP).GetValue(f))
+    End Function
+    Public Sub press(f As Object, name As String)
+        CType(ctl(f, name), Button).PerformClick()
+    End Sub
+    ' the protected On<ev> handler of control c
+    Public Sub raise(c As Object, ev As String, e As EventArgs)
+        c.GetType.GetMethod("On" & ev, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
     End Sub
 End Module

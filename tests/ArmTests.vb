@@ -1,20 +1,8 @@
-Imports System.Reflection
 ' The Arm Controller of the arm block, its code, the 3-D block with its models, and the motion blocks that move
 ' those models in a simulated run.
 Public Class ArmTests
-    Const NP = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
     Private Shared ReadOnly brd As board.StandInBoard = board.StandInBoard.the
 
-    Private Shared Function ctl(f As Object, name As String) As Object
-        Dim pi = f.GetType.GetProperty(name, NP)
-        Return If(pi IsNot Nothing, pi.GetValue(f), f.GetType.GetField(name, NP).GetValue(f))
-    End Function
-    Private Shared Sub press(f As Object, name As String)
-        CType(ctl(f, name), Button).PerformClick()
-    End Sub
-    Private Shared Sub raise(c As Object, ev As String, e As EventArgs)
-        c.GetType.GetMethod("On" & ev, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
-    End Sub
     Private Shared Function mouse(b As MouseButtons, x As Single, y As Single) As MouseEventArgs
         Return New MouseEventArgs(b, 1, CInt(x), CInt(y), 0)
     End Function

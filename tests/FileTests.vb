@@ -17,16 +17,6 @@ Public Class FileTests
         Return String.Join(";", globals._blks.Select(Function(b) b.l.clas & "(" & String.Join(",", b.bParam.Select(Function(p) p.value)) & ")"))
     End Function
 
-    ' the item of the main menu reached through these texts
-    Private Shared Function menu(ParamArray path As String()) As ToolStripMenuItem
-        Dim items As ToolStripItemCollection = App.form.MainMenuStrip.Items
-        Dim it As ToolStripMenuItem = Nothing
-        For Each t In path
-            it = items.OfType(Of ToolStripMenuItem).First(Function(x) x.Text.Replace("&", "") = t)
-            items = it.DropDownItems
-        Next
-        Return it
-    End Function
 
     ' closes the dialogs over the sheet (the Welcome screen), so the sheet and palette are drawn
     Private Shared Sub ready()

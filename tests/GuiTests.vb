@@ -48,11 +48,6 @@ Public Class GuiTests
         Return App.form.winStack(App.form.winStack.Count - 1).cc
     End Function
     Const bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
-    ' a control of a dialog (the designer's Friend members)
-    Private Shared Function c(f As Object, n As String) As Object
-        Dim p = f.GetType.GetProperty(n, bf)
-        Return If(p IsNot Nothing, p.GetValue(f), f.GetType.GetField(n, bf).GetValue(f))
-    End Function
 
     <Fact>
     Public Sub EachGuiBlockIsPlacedDrawnSavedAndReloaded()
@@ -95,14 +90,14 @@ Public Class GuiTests
                     Dim g = drop("gui", "gui.graph", New Point(300, 150))
                     click(New Point(g.cgui.rect.X + 10, g.cgui.rect.Y + 5))
                     Dim dso As dsoUI = top()
-                    c(dso, "titleT").Text = "Speed"
-                    Dim vl As CheckedListBox = c(dso, "varL")
+                    ctl(dso, "titleT").Text = "Speed"
+                    Dim vl As CheckedListBox = ctl(dso, "varL")
                     vl.SetItemChecked(vl.Items.IndexOf("x"), True)
                     vl.SelectedIndex = vl.Items.IndexOf("x")
-                    c(dso, "mtab").SelectedIndex = 1
-                    c(dso, "minT").Text = "-2"
-                    c(dso, "maxT").Text = "1234.5"
-                    c(dso, "OK_Button").PerformClick()
+                    ctl(dso, "mtab").SelectedIndex = 1
+                    ctl(dso, "minT").Text = "-2"
+                    ctl(dso, "maxT").Text = "1234.5"
+                    ctl(dso, "OK_Button").PerformClick()
                     Assert.Equal("""view=[x(min=-2,max=1234.5)],timescale=1s""", g.paramNamed("cfg").value)
                     Assert.Equal("""Speed""", g.paramNamed("title").value)
 
@@ -110,14 +105,14 @@ Public Class GuiTests
                     click(New Point(l.cgui.rect.X + 10, l.cgui.rect.Y + 5))
                     Dim lsa As guiLSA = top()
                     ' the pins of the block's setting are checked, with no names
-                    Dim pl As CheckedListBox = c(lsa, "pinL")
+                    Dim pl As CheckedListBox = ctl(lsa, "pinL")
                     Assert.Equal("2 ", pl.Items(2).ToString)
                     Assert.True(pl.GetItemChecked(3))
                     pl.SelectedIndex = 1
-                    c(lsa, "pinN").Text = "clk"
-                    c(lsa, "chPin").PerformClick()
+                    ctl(lsa, "pinN").Text = "clk"
+                    ctl(lsa, "chPin").PerformClick()
                     pl.SetItemChecked(7, True)
-                    c(lsa, "OK_Button").PerformClick()
+                    ctl(lsa, "OK_Button").PerformClick()
                     Assert.Equal("""view=io(bits=[0,1clk,2,3,7]),timescale=1ms""", l.paramNamed("cfg").value)
                     ready()
                 End Sub)
@@ -286,20 +281,20 @@ Public Class GuiTests
                     pi = drop("gui", "gui.showvars", New Point(800, 450))
                     ' Variables: a comment for x, then a new name; the code declares it under that name
                     click(row(1))
-                    g = c(top(), "varV")
+                    g = ctl(top(), "varV")
                     edit(g, 0, 1, "how fast")
                     edit(g, 0, 0, "speed")
-                    c(top(), "OK_Button").PerformClick()
+                    ctl(top(), "OK_Button").PerformClick()
                     Assert.Contains("long speed':how fast", UIcodeGen.cgd("var"))
                     ' Arrays: a name typed into the empty row (keys of a user, on the screen); one removed just after
                     click(row(2))
-                    g = c(top(), "varV")
+                    g = ctl(top(), "varV")
                 End Sub)
         xdo(Function() cell(g, 0, Function(x) x.IsNewRow), "type buf", "key Return")
         App.run(Sub()
                     click(row(2))
-                    g = c(top(), "varV")
-                    rb = c(top(), "removeB")
+                    g = ctl(top(), "varV")
+                    rb = ctl(top(), "removeB")
                 End Sub)
         ' a click on another row ends the edit; the new row is then picked and removed
         xdo(Function() cell(g, 0, Function(x) x.IsNewRow), "type tmp")
@@ -307,7 +302,7 @@ Public Class GuiTests
         xdo(Function() cell(g, 0, Function(x) "tmp".Equals(x.Cells(0).Value)))
         xdo(Function() rb.PointToScreen(New Point(rb.Width \ 2, rb.Height \ 2)))
         App.run(Sub()
-                    c(top(), "OK_Button").PerformClick()
+                    ctl(top(), "OK_Button").PerformClick()
                     sheet.Refresh()
                     Assert.Equal("buf[10]", shown("arrayT"))
                     ' Import: Browse picks a file (the file dialog answered here); its function joins the palette
@@ -322,8 +317,8 @@ Public Class GuiTests
                                              cs.OfType(Of ComboBox).First(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = lib1
                                              cs.OfType(Of Button).First(Function(x) x.Text = "Open").PerformClick()
                                          End Sub)
-                    c(top(), "browseB").PerformClick()
-                    c(top(), "OK_Button").PerformClick()
+                    ctl(top(), "browseB").PerformClick()
+                    ctl(top(), "OK_Button").PerformClick()
                     mlib.setmode("functions")
                     sheet.doUrefresh("palette")
                     Assert.Contains(mlib.curblocks.Cast(Of blockC), Function(b) b.l.clas.Contains("blink"))
@@ -331,7 +326,7 @@ Public Class GuiTests
                     Assert.Equal("lib1", shown("importT"))
                     ' Import: a path typed into the empty row
                     click(row(3))
-                    g = c(top(), "varV")
+                    g = ctl(top(), "varV")
                 End Sub)
         xdo(Function() cell(g, 0, Function(x) x.IsNewRow), "type " & lib2, "key Return")
         App.run(Sub()

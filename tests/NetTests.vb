@@ -77,15 +77,6 @@ Public Class NetTests
         placed.Add(b)
         Return b
     End Function
-    Private Shared Function waitfor(f As Func(Of Boolean), Optional ms As Integer = 8000) As Boolean
-        Dim t = Now.AddMilliseconds(ms)
-        Dim r As Boolean
-        Do
-            App.pump(50)
-            App.run(Sub() r = f())
-        Loop Until r OrElse Now > t
-        Return r
-    End Function
     Private Sub cleanup()
         App.run(Sub()
                     mm.doCmd("Stop")
@@ -96,7 +87,7 @@ Public Class NetTests
                         App.form.winStack(App.form.winStack.Count - 1).cc.close()
                     End While
                 End Sub)
-        waitfor(Function() Not emulator.run, 3000)
+        pumpUntil(Function() Not emulator.run, 3000)
         App.pump(300)
         placed.Clear()
     End Sub
@@ -252,7 +243,7 @@ Public Class NetTests
             For Each c In {"Guide", "updates", "website", "Help"}
                 App.run(Sub() mm.doCmd(c))
                 i += 1
-                waitfor(Function() IO.File.ReadAllLines(log).Length = i, 5000)
+                pumpUntil(Function() IO.File.ReadAllLines(log).Length = i, 5000)
                 App.run(Sub() Assert.Empty(App.form.winStack))
             Next
             Dim l = IO.File.ReadAllLines(log)

@@ -38,16 +38,6 @@ Public Class SimTests
     Private Shared Function term() As String
         Return extd.getterminal(0)
     End Function
-    ' pumps the window until f holds (or ms pass); returns f
-    Private Shared Function waitfor(f As Func(Of Boolean), Optional ms As Integer = 8000) As Boolean
-        Dim t = Now.AddMilliseconds(ms)
-        Dim r As Boolean
-        Do
-            App.pump(50)
-            App.run(Sub() r = f())
-        Loop Until r OrElse Now > t
-        Return r
-    End Function
 
     Private Sub run(cmd As String, Optional rt As runE = runE.sim)
         App.run(Sub()
@@ -67,7 +57,7 @@ Public Class SimTests
                     selected.AddRange(placed)
                     sheet.doCmd("Delete")
                 End Sub)
-        waitfor(Function() Not emulator.run, 3000)
+        pumpUntil(Function() Not emulator.run, 3000)
         App.pump(300)
         placed.Clear()
     End Sub
@@ -105,9 +95,9 @@ Public Class SimTests
             App.run(Sub() program("terminal.str|""hi """, "vars.set_var|x|5", "vars.add_value|2|x", "block.wait_time|200",
                                   "motion.motor.mm|100|0", "terminal.dec|x", "motion.motor.turn|90|0", "terminal.dec|x*10"))
             run("Run")
-            Assert.True(waitfor(Function() status() = "Emulating"), status())
-            Assert.True(waitfor(Function() term() = "hi 770"), term())
-            Assert.True(waitfor(Function() Not emulator.run))
+            Assert.True(pumpUntil(Function() status() = "Emulating", 8000), status())
+            Assert.True(pumpUntil(Function() term() = "hi 770", 8000), term())
+            Assert.True(pumpUntil(Function() Not emulator.run, 8000))
             ' 100 mm straight ahead (heading 0 is +x), then a quarter turn on the spot
             Assert.InRange(emu().bot.x, 5000, 30000)
             Assert.InRange(Math.Abs(emu().bot.y), 0, 1000)
@@ -127,18 +117,18 @@ Public Class SimTests
                     End Sub)
             run("Debug")
             ' paused on the breakpoint's block, drawn highlighted
-            Assert.True(waitfor(Function() term() = "a" AndAlso drw.drawPausedParams.Any(Function(p) p.myBlock Is bl(1))), term())
+            Assert.True(pumpUntil(Function() term() = "a" AndAlso drw.drawPausedParams.Any(Function(p) p.myBlock Is bl(1)), 8000), term())
             App.pump(300)
             Assert.Equal("a", term())
             run("Single Step")
-            Assert.True(waitfor(Function() term() = "ab" AndAlso status() = "Paused" AndAlso drw.drawPausedParams.Any(Function(p) p.myBlock Is bl(2))), status() & term())
+            Assert.True(pumpUntil(Function() term() = "ab" AndAlso status() = "Paused" AndAlso drw.drawPausedParams.Any(Function(p) p.myBlock Is bl(2)), 8000), status() & term())
             App.pump(300)
             Assert.Equal("ab", term())
             run("Pause")
-            Assert.True(waitfor(Function() term() = "abcd" AndAlso status() = "Emulating"), status() & term())
+            Assert.True(pumpUntil(Function() term() = "abcd" AndAlso status() = "Emulating", 8000), status() & term())
             Assert.True(emulator.run)
             run("Stop")
-            Assert.True(waitfor(Function() status() = "Stopped" AndAlso Not emulator.run), status())
+            Assert.True(pumpUntil(Function() status() = "Stopped" AndAlso Not emulator.run, 8000), status())
             run("Clear Breakpoints")
             Assert.False(bl(1).breakpoint)
         Finally
@@ -167,7 +157,7 @@ Public Class SimTests
                         place("terminal.str", tk, 0, """task """)
                     End Sub)
             run("Run")
-            Assert.True(waitfor(Function() Text.RegularExpressions.Regex.IsMatch(term(), "^three task 3[1-9]\d+$")), term())
+            Assert.True(pumpUntil(Function() Text.RegularExpressions.Regex.IsMatch(term(), "^three task 3[1-9]\d+$"), 8000), term())
         Finally
             cleanup()
         End Try
@@ -179,7 +169,7 @@ Public Class SimTests
             Dim bl As List(Of blockC) = Nothing
             App.run(Sub() bl = program("terminal.str|""x""", "block.wait_time|1000", "terminal.dec|1 +* 2", "terminal.str|""y"""))
             run("Run")
-            Assert.True(waitfor(Function() term() = "x" AndAlso Not emulator.run), term())
+            Assert.True(pumpUntil(Function() term() = "x" AndAlso Not emulator.run, 8000), term())
             App.pump(300)
             Assert.Equal("x", term())
             Assert.Contains(bl(2), drw.drawPausedParams.Select(Function(p) p.myBlock))
@@ -218,7 +208,7 @@ Public Class SimTests
                         program("pins.set_high|17", "pins.set_low|18")
                     End Sub)
             run("Run")
-            Assert.True(waitfor(Function() IO.File.Exists(IO.Path.Combine(root, "gpio18", "value"))))
+            Assert.True(pumpUntil(Function() IO.File.Exists(IO.Path.Combine(root, "gpio18", "value")), 8000))
             Assert.Equal("1", IO.File.ReadAllText(IO.Path.Combine(root, "gpio17", "value")))
             Assert.Equal("out", IO.File.ReadAllText(IO.Path.Combine(root, "gpio17", "direction")))
             Assert.Equal("0", IO.File.ReadAllText(IO.Path.Combine(root, "gpio18", "value")))

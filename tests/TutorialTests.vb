@@ -1,15 +1,6 @@
 ' Guided tutorials (File > Tutorials), the Test window (File > Test) replaying a recorded session and
 ' a file round trip, and the /run player loading an exported program.
 Public Class TutorialTests
-    Private Shared Function menu(ParamArray path As String()) As ToolStripMenuItem
-        Dim items As ToolStripItemCollection = App.form.MainMenuStrip.Items
-        Dim it As ToolStripMenuItem = Nothing
-        For Each t In path
-            it = items.OfType(Of ToolStripMenuItem).First(Function(x) x.Text.Replace("&", "") = t)
-            items = it.DropDownItems
-        Next
-        Return it
-    End Function
     Private Shared Function panel() As tutorialp
         Return sheet.Controls.OfType(Of tutorialp).FirstOrDefault()
     End Function

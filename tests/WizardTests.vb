@@ -1,10 +1,8 @@
-Imports System.Reflection
 ' The wizards of visual parameters: each opens from its block as a click on the parameter does,
 ' takes input through its own controls, and gives the block its value and code.
 Public Class WizardTests
     Implements IDisposable
     Private b As blockC, p As param
-    Const NP = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
     Private Function openw(cls As String) As Form
         drag.createfromlib(mlib.find(cls), New Point(100, 100))
@@ -23,14 +21,6 @@ Public Class WizardTests
         If p IsNot Nothing Then p.vp.deactivate()
     End Sub
 
-    Private Shared Function ctl(f As Object, name As String) As Object
-        Dim pi = f.GetType.GetProperty(name, NP)
-        Return If(pi IsNot Nothing, pi.GetValue(f), f.GetType.GetField(name, NP).GetValue(f))
-    End Function
-
-    Private Shared Sub press(f As Object, name As String)
-        CType(ctl(f, name), Button).PerformClick()
-    End Sub
 
     Private Shared Sub settext(f As Object, name As String, t As String)
         CType(ctl(f, name), TextBox).Text = t
@@ -44,10 +34,6 @@ Public Class WizardTests
 
     Private Shared Sub remove(ParamArray b() As blockC)
         Call (New addblockAct).rmb(b.ToList, Nothing, Nothing).finish(True, False)
-    End Sub
-
-    Private Shared Sub raise(c As Control, ev As String, e As EventArgs)
-        c.GetType.GetMethod("On" & ev, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
     End Sub
 
     Private Shared Function mouse(x As Integer, y As Integer) As MouseEventArgs
