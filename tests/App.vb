@@ -109,6 +109,26 @@ Public Module App
         Return it
     End Function
 
+    ' a user's input under Xvfb: each xdotool command in turn, the window handling its events after each
+    Public Sub xdotool(ParamArray cmds As String())
+        For Each c In cmds
+            Process.Start("xdotool", c).WaitForExit()
+            pump(300)
+        Next
+    End Sub
+    ' the xdotool command of a click at point p of control c
+    Public Function clickat(c As Control, p As Point) As String
+        Dim s As Point
+        run(Sub() s = c.PointToScreen(p))
+        Return String.Format("mousemove {0} {1} click 1", s.X, s.Y)
+    End Function
+    ' ... at the middle of a toolbar or menu item (of a menu that is open)
+    Public Function clickat(it As ToolStripItem) As String
+        Dim r As Rectangle
+        run(Sub() r = it.Bounds)
+        Return clickat(it.Owner, New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
+    End Function
+
     ' a control of a dialog f by its name (the designer's Friend members)
     Public Function ctl(f As Object, name As String) As Object
         Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance

@@ -10,6 +10,11 @@ Public Class DeviceTests
         Return App.form.Controls.Find(n, True)(0)
     End Function
 
+    ' the toolbar button with text t
+    Private Shared Function tool(t As String) As ToolStripItem
+        Return CType(ctl("mainToolStrip"), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = t)
+    End Function
+
     ' closes the dialogs over the sheet (the Welcome screen), opens the blink example of sample folder board in
     ' Device mode and picks port p through Device > Configure Com Port
     Private Shared rt0 As runE
@@ -246,6 +251,26 @@ Public Class DeviceTests
                     Assert.EndsWith("//#" & b.id, d.lresult.Compile.l2)
                     Assert.Same(b, drw.drawPausedParams.Single.myBlock)
                     sheet.clearbug()
+                    done()
+                End Sub)
+    End Sub
+
+    ' on the Arduino a program of more than nine blocks needs a licence: Run shows the refusal, and the status
+    ' does not say that it runs
+    <Fact>
+    Public Sub RunShowsTheLicenceRefusalOfALongProgram()
+        App.run(Sub() openblink("Board", "Nano"))
+        ' the six blocks copied beside themselves
+        App.xdotool(App.clickat(sheet, New Point(600, 400)), "key ctrl+a", "key ctrl+c", "key ctrl+v", App.clickat(tool("Run")))
+        App.run(Sub()
+                    Assert.Equal(12, globals._blks.Count)
+                    Assert.IsType(Of MessageBox2)(App.form.winStack.Single.cc)
+                    Assert.Contains("purchase a license", ctl("dialogp").Controls.OfType(Of TextBox).Single.Text)
+                    App.form.winStack.Single.cc.close()
+                End Sub)
+        App.pump(300)
+        App.run(Sub()
+                    Assert.Equal("Loaded file", status())
                     done()
                 End Sub)
     End Sub

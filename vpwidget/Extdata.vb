@@ -255,11 +255,19 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
-        ''' Logs a problem with its exception.
+        ''' Logs a problem with its exception and shows it to the user in the dialog panel, on the
+        ''' window's thread.
         ''' </summary>
         Public Sub errmsg(ByVal ex As Exception, ByVal msg As String, Optional ByVal s As String = "")
             Console.Error.WriteLine(msg & If(s > "", " " & s, ""))
             If ex IsNot Nothing Then Console.Error.WriteLine(ex.ToString)
+            Dim t As String = msg & If(s > "", " " & s, "") & If(ex IsNot Nothing, vbCrLf & ex.Message, "")
+            Dim w As Control = TryCast(mainform, Control)
+            If w IsNot Nothing AndAlso w.InvokeRequired Then
+                w.BeginInvoke(Sub() MessageBox2.Show(t, "Error", MessageBoxButtons.OK, Nothing))
+            Else
+                MessageBox2.Show(t, "Error", MessageBoxButtons.OK, Nothing)
+            End If
         End Sub
 
         Public Sub errTrace(ByVal ex As Exception)

@@ -51,11 +51,12 @@ Namespace vpwidget
             p.hl.Text = h
             cur = p
             Dim res As Integer = 0
+            Dim err As Exception = Nothing
             Dim th As New Thread(Sub()
                                      Try
                                          res = If(act(), 1, 0)
                                      Catch ex As Exception
-                                         extd.errmsg(ex, "Problem: " & title)
+                                         err = ex
                                      End Try
                                  End Sub)
             th.IsBackground = True
@@ -82,9 +83,12 @@ Namespace vpwidget
                 Application.DoEvents()
                 Thread.Sleep(20)
             End While
-            If th.IsAlive Then extd.errmsg(Nothing, "Timed out: " & title)
             If cur Is p Then cur = Nothing
             p.close()
+            ' Shown once the dialog has closed (a message shown over it would close with it), and
+            ' before fin: while a message is shown, a run's finish sets no status.
+            If th.IsAlive Then extd.errmsg(Nothing, "Timed out: " & title)
+            If err IsNot Nothing Then extd.errmsg(err, "Problem: " & title)
             If fin IsNot Nothing Then fin(res)
         End Sub
 
