@@ -34,7 +34,8 @@ Public Class servers
         rt = i
         d.toEEPROM = m = "Burn to EEPROM"
         d.compileO = m = "Compile"
-        ProgressD.run(md, m, 20000, New ProgressD.actionD(AddressOf dorun), mm.geth(), New ProgressD.finishD(AddressOf finishrun))
+        ' No time limit: a slow compile still ends with its result (an error on its block).
+        ProgressD.run(md, m, 0, New ProgressD.actionD(AddressOf dorun), mm.geth(), New ProgressD.finishD(AddressOf finishrun))
         Return True
     End Function
 

@@ -274,4 +274,34 @@ Public Class DeviceTests
                     done()
                 End Sub)
     End Sub
+
+    ' a compile that takes longer than the 20 s a run had (an avr-gcc that first waits, as on a busy machine)
+    ' still shows its error on its block
+    <Fact>
+    Public Sub ASlowCompileShowsItsErrorOnItsBlock()
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "slow" & Guid.NewGuid.ToString("N"))).FullName
+        IO.File.WriteAllText(IO.Path.Combine(dir, "avr-gcc"), "#!/bin/sh" & vbLf & "sleep 25" & vbLf & "exec /usr/bin/avr-gcc ""$@""" & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(dir, "avr-gcc")).WaitForExit()
+        Dim path = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", dir & ":" & path)
+        Dim b As blockC = Nothing, pin As Point
+        Try
+            App.run(Sub()
+                        openblink("Board", "Nano")
+                        b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
+                        pin = New Point(b.bParam(0).xv + b.bParam(0).dx \ 2, b.bParam(0).y + b.bParam(0).height \ 2)
+                    End Sub)
+            App.xdotool(App.clickat(sheet, pin), "type (13", "key Return", App.clickat(tool("Run")))
+            Assert.True(App.pumpUntil(Function() drw.drawPausedParams.Count > 0, 120000))
+            App.run(Sub()
+                        Assert.Equal("(13", b.bParam(0).value)
+                        Assert.Same(b, drw.drawPausedParams.Single.myBlock)
+                        Assert.Empty(App.form.winStack)
+                        sheet.clearbug()
+                        done()
+                    End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path)
+        End Try
+    End Sub
 End Class
