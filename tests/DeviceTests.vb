@@ -304,4 +304,25 @@ Public Class DeviceTests
             Environment.SetEnvironmentVariable("PATH", path)
         End Try
     End Sub
+
+    ' on a fresh home the Device Manager offers the NXT's sensors on each port; the one picked is kept
+    <Fact>
+    Public Sub DeviceManagerOffersTheNxtSensors()
+        App.run(Sub() openblink("Board"))
+        App.xdotool(App.clickat(ctl("liblink"), New Point(5, 5)))
+        Dim t = CType(ctl("dev_tab"), TabControl)
+        Dim r As Rectangle
+        App.run(Sub() r = t.GetTabRect(3))
+        App.xdotool(App.clickat(t, New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)))
+        Dim nxt1 = CType(ctl("nxt1"), ComboBox)
+        ' its list opened by the arrow, then its second row (the one after None)
+        App.xdotool(App.clickat(nxt1, New Point(nxt1.Width - 8, nxt1.Height \ 2)), App.clickat(nxt1, New Point(30, nxt1.Height + 22)))
+        App.run(Sub()
+                    Assert.Equal("NXT", t.SelectedTab.Text)
+                    Assert.Equal(17, nxt1.Items.Count)
+                    Assert.Equal("Touch,None,None,None", vplib.Globals.getETC("hw.nxt.sense"))
+                    App.form.winStack.Single.cc.close()
+                    done()
+                End Sub)
+    End Sub
 End Class
