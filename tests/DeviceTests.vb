@@ -325,4 +325,32 @@ Public Class DeviceTests
                     done()
                 End Sub)
     End Sub
+
+    ' Hybrid: a turn keeps the board's motors turning for the time the turn takes at the device's turn constant
+    <Fact>
+    Public Sub HybridTurnRunsTheBoardsMotorsForItsTime()
+        App.run(Sub()
+                    openblink("Board")
+                    mm.doCmd("New")
+                    drag.createfromlib(mlib.find("block.start"), New Point(100, 100))
+                    Dim st As blockC = drag.fgndItems(0)
+                    drag.createfromlib(mlib.find("motion.motor.turn"), New Point(100, 100))
+                    action.doparam(drag.fgndItems(0).bParam(0), "720", -1, True, True)
+                    action.insertb(drag.fgndItems(0), st, 0)
+                    curhw.runtype = runE.advanced
+                End Sub)
+        App.xdotool(App.clickat(tool("Run")))
+        App.run(Sub()
+                    Assert.Equal("Controlling", status())
+                    Assert.Equal(500, Math.Abs(brd.ml))
+                    Assert.Equal(-brd.ml, brd.mr)
+                End Sub)
+        ' 720 degrees at 500: 38 steps of 1/6 radian, 1.9 s
+        Assert.True(App.pumpUntil(Function() brd.ml = 0, 5000))
+        App.run(Sub()
+                    mm.doCmd("Stop")
+                    curTab.doclose(DialogResult.No)
+                    done()
+                End Sub)
+    End Sub
 End Class

@@ -70,6 +70,7 @@ Namespace vpwidget
             lnk = TryCast(myd.com, serialC)
             If lnk Is Nothing Then lnk = serialC.open(myd.portd.port)
             If lnk Is Nothing Then setProblem(Nothing, "No device found on port " & myd.portd.name)
+            turnc = vali(myd.custom.getd("_turnc", True))
         End Sub
 
         Public Overrides Sub close()
@@ -100,6 +101,14 @@ Namespace vpwidget
         Public Overrides Sub sendInts(ByVal v As Integer())
             If link() IsNot Nothing Then link.board.setints(v)
         End Sub
+
+        ''' <summary>
+        ''' Milliseconds a turn of deg takes at speed sp: 50 ms a step of (sp * 2) / 6000 radians, as
+        ''' the simulator turns, times the device's turn constant _turnc in tenths.
+        ''' </summary>
+        Public Overrides Function getmsturn(ByVal deg As Integer, ByVal sp As Integer) As Integer
+            Return CInt(Math.Abs(deg / 180 * Math.PI / ((sp * 2) / 6000))) * 50 * turnc \ 10
+        End Function
 
         Public Overrides Function getval(ByVal pt As Integer, ByVal tp As Integer, ByVal op As Integer) As Integer
             If link() Is Nothing Then Return 0
