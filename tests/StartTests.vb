@@ -130,4 +130,20 @@ Public Class StartTests
                     Assert.Contains("Unregistered", vplib.Register.rgstrgetAbout())
                 End Sub)
     End Sub
+
+    ' a first start that lies in the future gives no more days than the evaluation period (Help > About)
+    <Fact>
+    Public Sub AFirstStartInTheFutureDoesNotLengthenTheEvaluation()
+        App.run(Sub()
+                    nodialogs()
+                    vplib.Globals.setstr("firststart", Date.Today.AddDays(100).ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture))
+                End Sub)
+        App.xdotool(App.clickat(App.menu("Help")))
+        App.xdotool(App.clickat(App.menu("Help", "About")))
+        App.run(Sub()
+                    Assert.IsType(Of About)(App.form.winStack.Single.cc)
+                    Assert.Equal("Unregistered evaluation copy: 30 days left", App.form.Controls.Find("LabelVersion", True).Single.Text)
+                    nodialogs()
+                End Sub)
+    End Sub
 End Class

@@ -26,7 +26,8 @@ Namespace vplib
         Private Shared Function firststart() As Date
             Dim s As String = Globals.getstr("firststart")
             Dim dt As Date
-            If Not Date.TryParseExact(s, "yyyy-MM-dd", CultureInfo.InvariantCulture, DateTimeStyles.None, dt) Then
+            ' a first start that lies in the future counts as none: it would lengthen the period
+            If Not Date.TryParseExact(s, "yyyy-MM-dd", CultureInfo.InvariantCulture, DateTimeStyles.None, dt) OrElse dt > Date.Today Then
                 dt = Date.Today
                 Globals.setstr("firststart", dt.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture))
             End If
