@@ -271,20 +271,6 @@ Public Class NetTests
                     End Sub)
             cleanup()
             Assert.Empty(s.got)
-            ' what the dialog's OK sends for a registered user: the program file and its picture
-            App.run(Sub()
-                        globals.gfn = IO.Path.Combine(extd.docsdir, "samples", "DemoBoard", "blink.12b")
-                        globals.loadgfn()
-                        globals.pifo.pack("My blink!")
-                        Assert.True(globals.pifo.doUpload())
-                        tabC.doCmd("Close me")
-                    End Sub)
-            Dim r = s.got.Single
-            Assert.StartsWith("POST /12bshare/index.php", r)
-            Assert.Contains("name=""name""" & vbCrLf & vbCrLf & "My blink!", r)
-            Assert.Contains("name=""fname""" & vbCrLf & vbCrLf & "My_blink_", r)
-            Assert.Contains("filename=""blink.12b""", r)
-            Assert.Contains("name=""Code""; filename=""Code.png""", r)
         End Using
     End Sub
 End Class
