@@ -131,7 +131,7 @@ Public Class StartTests
                 End Sub)
     End Sub
 
-    ' a first start that lies in the future gives no more days than the evaluation period (Help > About)
+    ' a first start that lies in the future leaves no evaluation days (Help > About)
     <Fact>
     Public Sub AFirstStartInTheFutureDoesNotLengthenTheEvaluation()
         App.run(Sub()
@@ -142,7 +142,7 @@ Public Class StartTests
         App.xdotool(App.clickat(App.menu("Help", "About")))
         App.run(Sub()
                     Assert.IsType(Of About)(App.form.winStack.Single.cc)
-                    Assert.Equal("Unregistered evaluation copy: 30 days left", App.form.Controls.Find("LabelVersion", True).Single.Text)
+                    Assert.Equal("Unregistered: the evaluation period has ended", App.form.Controls.Find("LabelVersion", True).Single.Text)
                     nodialogs()
                 End Sub)
     End Sub

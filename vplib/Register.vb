@@ -26,8 +26,7 @@ Namespace vplib
         Private Shared Function firststart() As Date
             Dim s As String = Globals.getstr("firststart")
             Dim dt As Date
-            ' a first start that lies in the future counts as none: it would lengthen the period
-            If Not Date.TryParseExact(s, "yyyy-MM-dd", CultureInfo.InvariantCulture, DateTimeStyles.None, dt) OrElse dt > Date.Today Then
+            If Not Date.TryParseExact(s, "yyyy-MM-dd", CultureInfo.InvariantCulture, DateTimeStyles.None, dt) Then
                 dt = Date.Today
                 Globals.setstr("firststart", dt.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture))
             End If
@@ -35,7 +34,10 @@ Namespace vplib
         End Function
 
         Private Shared Function daysleft() As Integer
-            Return Math.Max(0, evaldays - CInt((Date.Today - firststart()).TotalDays))
+            Dim f As Date = firststart()
+            ' a first start that lies in the future would lengthen the period: it leaves none
+            If f > Date.Today Then Return 0
+            Return Math.Max(0, evaldays - CInt((Date.Today - f).TotalDays))
         End Function
 
         Private Shared Function registered() As Boolean
