@@ -253,9 +253,9 @@ Public Class fexeC
             msg &= "packaging"
             'bzr.exe
             grp.StartInfo.FileName = pcmb(extd.plugindir, "bzr.exe")
-            ' With WorkingDirectory set to appdir, "*" packs the application folder minus the -x!
-            ' exclusions, plus every file in the temp dir.
-            grp.StartInfo.Arguments = String.Format("a ""{0}"" -x!oneexe -x!plugins\bzr.exe -x!plugins\bsd.sfx -x!view -x!unins*.* -x!help -x!hardware -x!CustomGui * ""{1}*.*"" -m0=BCJ2 -m1=LZMA:d25:fb255 -m2=LZMA:d19 -m3=LZMA:d19 -mb0:1 -mb0s1:2 -mb0s2:3 -mx", tarch, tname)
+            ' Packs the application folder minus the -x! exclusions, plus every file in the temp dir.
+            ' The application folder's own device.xml gives way to the program's device copied there.
+            grp.StartInfo.Arguments = String.Format("a ""{0}"" -x!oneexe -x!plugins\bzr.exe -x!plugins\bsd.sfx -x!view -x!unins*.* -x!help -x!hardware -x!CustomGui -x!""{2}\device.xml"" ""{2}\*"" ""{1}*.*"" -m0=BCJ2 -m1=LZMA:d25:fb255 -m2=LZMA:d19 -m3=LZMA:d19 -mb0:1 -mb0s1:2 -mb0s2:3 -mx", tarch, tname, extd.appdir)
             msg &= vbCrLf & grp.StartInfo.Arguments & vbCrLf
 
             grp.StartInfo.UseShellExecute = False
@@ -268,6 +268,7 @@ Public Class fexeC
             ' stdout pipe.
             msg &= grp.StandardOutput.ReadToEnd
             grp.WaitForExit()
+            If grp.ExitCode <> 0 Then Throw New Exception("packing stopped with exit code " & grp.ExitCode)
 
             'add runable file: sfx + runtime + archive joined into result.exe
             Using outf As FileStream = File.Create(fn)

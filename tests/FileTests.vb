@@ -252,4 +252,73 @@ Public Class FileTests
                     Assert.Equal("block.wait_time", top.Single().nB(0).l.clas)
                 End Sub)
     End Sub
+
+    ' Save As .exe of a named program with a background block (the message box after it answered
+    ' OK): a packing that fails says so and leaves no file; x.exe unpacks the program with its device
+    ' into a folder app beside the program's files, and /run there plays it, sized by its background.
+    <Fact>
+    Public Sub SaveAsExePacksTheProgramThatUnpacksAndPlays()
+        Dim d = tmpdir(), x = IO.Path.Combine(d, "x.exe"), dev As String = Nothing
+        Dim u = IO.Directory.CreateDirectory(IO.Path.Combine(d, "app")).FullName
+        Dim saveAs = Function() As String
+                         ' Save As's step once its dialog gave the name
+                         App.form.BeginInvoke(Sub() codeGenC.save12b(x, extd.dir))
+                         Dim box As Form = Nothing
+                         Dim t = Now.AddSeconds(60)
+                         While box Is Nothing AndAlso Now < t
+                             Threading.Thread.Sleep(200)
+                             App.run(Sub() box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Success!" OrElse f.Text = "Error"))
+                         End While
+                         App.run(Sub() box.Controls.OfType(Of Button).Single.PerformClick())
+                         Return box.Text
+                     End Function
+        Dim sh = Function(cmd As String) As String
+                     Dim si As New ProcessStartInfo("sh", "-c '" & cmd & "'") With {.UseShellExecute = False, .WorkingDirectory = u, .RedirectStandardOutput = True}
+                     si.EnvironmentVariables("HOME") = d
+                     Using p = Process.Start(si)
+                         Return p.StandardOutput.ReadToEnd()
+                     End Using
+                 End Function
+        App.run(Sub()
+                    ready()
+                    tabC.doCmd("New")
+                    dragto(libpt("gui", "gui.background"), New Point(400, 300))
+                    codeGenC.save12b(IO.Path.Combine(d, "prog.12b"), extd.dir)
+                    curTab.setFile(IO.Path.Combine(d, "prog.12b"), extd.dir)
+                    dev = curhw.devicexml
+                End Sub)
+        ' no 7-Zip to be found
+        Dim path = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", "/nonexistent")
+        Try
+            Assert.Equal("Error", saveAs())
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path)
+        End Try
+        Assert.False(IO.File.Exists(x))
+        Assert.Equal("Success!", saveAs())
+        App.run(Sub() App.form.doCmd("Close"))
+        For Each f In IO.Directory.GetFiles(IO.Path.GetDirectoryName(extd.appdir))
+            IO.File.Copy(f, IO.Path.Combine(d, IO.Path.GetFileName(f)))
+        Next
+        sh("chmod +x ../x.exe && ../x.exe")
+        Assert.True(IO.File.Exists(IO.Path.Combine(u, "temprun.12b")))
+        Assert.Equal(IO.File.ReadAllBytes(dev), IO.File.ReadAllBytes(IO.Path.Combine(u, "device.xml")))
+        Dim ps As New ProcessStartInfo("sh", "-c 'exec mono ../blocks.exe /run temprun.12b 2>err'") With {.UseShellExecute = False, .WorkingDirectory = u}
+        ps.EnvironmentVariables("HOME") = d
+        Using p = Process.Start(ps)
+            Try
+                Dim geo = ""
+                Dim t0 = Now
+                While Not geo.Contains("Width: 400") AndAlso (Now - t0).TotalSeconds < 60 AndAlso Not p.HasExited
+                    Threading.Thread.Sleep(500)
+                    geo = sh("xwininfo -name ""12Blocks Runtime"" 2>/dev/null")
+                End While
+                Assert.Contains("Height: 300", geo)
+                Assert.DoesNotContain("Problem", IO.File.ReadAllText(IO.Path.Combine(u, "err")))
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+    End Sub
 End Class
