@@ -248,8 +248,8 @@ Public Class NetTests
             Next
             Dim l = IO.File.ReadAllLines(log)
             Assert.Equal({"http://vendor.example/products/tutorial.pdf", "http://vendor.example/products/", "http://localhost/"}, l.Take(3))
-            ' xdg-open gives a local page by its path
-            Assert.Equal(IO.Path.Combine(extd.appdir, "help", "_welcome.htm"), l(3))
+            ' xdg-open gives a local page by its path, or as a file:// address where it hands it on so
+            Assert.Equal(IO.Path.Combine(extd.appdir, "help", "_welcome.htm"), Text.RegularExpressions.Regex.Replace(l(3), "^file:/+", "/"))
         Finally
             Environment.SetEnvironmentVariable("BROWSER", Nothing)
         End Try
