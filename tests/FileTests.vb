@@ -149,13 +149,29 @@ Public Class FileTests
         Next
     End Sub
 
+    ' f dragged from another program (../shared/tools/dropfile.cs, built here, at 900,860) and dropped on the sheet
+    Private Shared Sub dropfile(f As String)
+        Dim src = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(FileTests).Assembly.Location), "..", "..", "..", "..", "shared", "tools", "dropfile.cs")
+        Dim exe = IO.Path.Combine(tmpdir(), "dropfile.exe"), at As Point
+        Process.Start("mcs", String.Format("-r:System.Windows.Forms -r:System.Drawing -out:{0} {1}", exe, src)).WaitForExit()
+        App.run(Sub() at = sheet.PointToScreen(New Point(sheet.Width \ 2, 150)))
+        Using p = Process.Start("mono", String.Format("{0} ""{1}""", exe, f))
+            Process.Start("xdotool", "search --sync --name dragsrc").WaitForExit()
+            For Each a In {"mousemove 950 900", "mousedown 1", "mousemove 900 800", String.Format("mousemove {0} {1}", at.X - 5, at.Y), String.Format("mousemove {0} {1}", at.X, at.Y), "mouseup 1"}
+                Threading.Thread.Sleep(300)
+                Process.Start("xdotool", a).WaitForExit()
+            Next
+            pumpUntil(Function() curTab.file = f)
+            p.Kill()
+        End Using
+    End Sub
+
     <Fact>
-    Public Sub AutoSaveKeepsTheSessionForTheNextStart()
+    Public Sub DroppedFileOpensAndAutoSaveKeepsTheSessionForTheNextStart()
         Dim f = example("DemoBoard", "blink.12b")
+        App.run(Sub() ready())
+        dropfile(f)
         App.run(Sub()
-                    ' dropped onto the window
-                    Dim drop = New DragEventArgs(New DataObject(DataFormats.FileDrop, {f}), 0, 300, 300, DragDropEffects.Copy, DragDropEffects.Copy)
-                    App.form.GetType().GetMethod("main_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(App.form, {App.form, drop})
                     Assert.Equal(f, curTab.file)
                     vplib.Globals.setETC("autofn", "", False)
                 End Sub)
