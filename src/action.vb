@@ -20,6 +20,8 @@ Public Class action
             t.getXmlforkids(ch, Nothing, sdom, True, False)
             If t.collapsed Then ch.SetAttribute("collapsed", "1")
         Next
+        ' a breakpoint is no part of a block's xml: the picture lists the ids of the blocks that have one
+        many.SetAttribute("brk", String.Join(",", _blks.Where(Function(b) b.breakpoint).Select(Function(b) b.id)))
         Return many
     End Function
     ' called before a change: keeps the picture of the sheet before it
@@ -37,6 +39,9 @@ Public Class action
             ' the pictures hold the positions as saved ("pos" is x - libx), so they come back at libx
             Dim b As blockC = sheet.pastechain(False, New Point(libx, 0), c)
             If b IsNot Nothing AndAlso c.GetAttribute("collapsed") = "1" Then b.collapsed = False : b.collapse()
+        Next
+        For Each b As blockC In _blks
+            b.breakpoint = x.GetAttribute("brk").Split(","c).Contains(CStr(b.id))
         Next
         For Each g As GUIBase.gui In New blksgui
             g.activate()
@@ -74,6 +79,8 @@ Public Class action
     Public Shared Sub undo(refresh As Boolean)
         setmilestone()
         If undopos < 0 OrElse undopos >= hist.Count Then Return
+        ' redo gives back the sheet as it is now, with the changes made since the step without a step of their own
+        hist(undopos).after = snapshot()
         restore(hist(undopos).before)
         undopos -= 1
         If refresh Then sheet.doUrefresh("undo")

@@ -109,6 +109,14 @@ Public Module App
         Return it
     End Function
 
+    ' xdotool commands (a user's mouse and keys), the window handling its events after each
+    Public Sub xdotool(ParamArray cmds As String())
+        For Each a In cmds
+            Process.Start("xdotool", a).WaitForExit()
+            pump(300)
+        Next
+    End Sub
+
     ' a control of a dialog f by its name (the designer's Friend members)
     Public Function ctl(f As Object, name As String) As Object
         Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance

@@ -181,6 +181,32 @@ Public Class EditBlocksTests
                 End Sub)
     End Sub
 
+    ' Ctrl+Z then Ctrl+Y (a user's keys) give back the family, comment and breakpoint set in the right-click menu
+    <Fact>
+    Public Sub UndoThenRedoGivesBackTheRightClickMenusChanges()
+        Dim b As blocks.blockC = Nothing, at As Point
+        App.run(Sub()
+                    ready()
+                    dragto(libpt("sensors", "pins.set_high"), New Point(400, 300))
+                    b = _blks.Single
+                    at = sheet.PointToScreen(onsheet(b, 3, 3))
+                End Sub)
+        For Each t In {"pin $ low", "Toggle Breakpoint", "Convert block to comment"}
+            Dim it As Point
+            xdotool(String.Format("mousemove {0} {1} click 3", at.X, at.Y))
+            App.run(Sub() it = ctxMenuStrip.PointToScreen(ctxMenuStrip.Items.Cast(Of ToolStripItem).Single(Function(x) x.Text = t).Bounds.Location + New Size(10, 5)))
+            xdotool(String.Format("mousemove {0} {1} click 1", it.X, it.Y))
+        Next
+        xdotool("key ctrl+z")
+        App.run(Sub() Assert.Empty(_blks))
+        xdotool("key ctrl+y")
+        App.run(Sub()
+                    b = _blks.Single
+                    Assert.Equal({"pin $ low", "True", "True"}, {b.nameArg, CStr(b.breakpoint), CStr(b.commented)})
+                    ready()
+                End Sub)
+    End Sub
+
     <Fact>
     Public Sub FindMarksTheMatchesAndAClickScrollsTheSheet()
         App.run(Sub()
