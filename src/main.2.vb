@@ -275,7 +275,7 @@ Partial Public Class main
         action.createmoveattach(x, p1, p2)
         If b Then
             action.setmilestone()
-            sheet.dorefresh("added", True)
+            sheet.doUrefresh("added")
         End If
     End Sub
 
