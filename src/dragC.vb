@@ -607,7 +607,7 @@ Public Class dragC
         End If
         If p.X < libx Then
             Dim lb As blockC = Nothing
-            If bt = MouseButtons.Left AndAlso mlib.find(p, lb) Then
+            If bt = MouseButtons.Left AndAlso drw.libclip.Contains(p) AndAlso mlib.find(p, lb) Then
                 clickedB = lb
                 copy(True)
                 ' the copy starts where the library block is shown

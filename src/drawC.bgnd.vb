@@ -8,12 +8,13 @@ Partial Public Class drawC
         If s Is Nothing Then Return
         drawr = New Rectangle(libx, 18, Math.Max(1, s.Width - libx), Math.Max(1, s.Height - 18))
         wsheetclip = drawr
-        libclip = New Rectangle(0, 0, libx, s.Height)
+        ' the palette's blocks show below its tab buttons
+        libclip = New Rectangle(0, liby, libx, Math.Max(1, s.Height - liby))
         sheetlibclip = New Rectangle(0, 0, s.Width, s.Height)
         Using g As Graphics = Graphics.FromImage(gfxBgnd)
             g.Clear(Color.White)
+            g.FillRectangle(Brushes.WhiteSmoke, 0, 0, libx, s.Height)
             g.SetClip(libclip)
-            g.FillRectangle(Brushes.WhiteSmoke, libclip)
             ' Imported (or defined) functions changed: their caller blocks join the palette first.
             If importL IsNot Nothing AndAlso (importL.updfunc OrElse curhw.hwImportL.updfunc) Then mlib.updCallerBlocks()
             If mlib.curblocks IsNot Nothing Then
@@ -22,6 +23,7 @@ Partial Public Class drawC
                     b.draw(g, 0, s.libScrollY)
                 Next
             End If
+            g.ResetClip()
             mlib.drawdevl(g)
             If mlib.buttonL IsNot Nothing Then
                 For Each t In mlib.buttonL

@@ -207,6 +207,37 @@ Public Class EditBlocksTests
                 End Sub)
     End Sub
 
+    ' In a low window with the palette scrolled (the wheel), its blocks stay below the tab buttons, and a click on a button switches tabs
+    <Fact>
+    Public Sub PaletteTabButtonSwitchesTabsWhenThePaletteIsScrolled()
+        Dim h As Integer, m, g As blibrary.tabc
+        Dim at = Function(t As blibrary.tabc) sheet.PointToScreen(t.rect.Location + New Size(20, 10))
+        App.run(Sub()
+                    ready()
+                    h = App.form.Height
+                    App.form.Height = 480
+                    m = mlib.buttonL.Find(Function(t) t.name = "motion")
+                    g = mlib.buttonL.Find(Function(t) t.name = "gui")
+                End Sub)
+        Try
+            xdotool(String.Format("mousemove {0} {1} click 1", at(m).X, at(m).Y), String.Format("mousemove {0} {1}", at(m).X, at(m).Y + 200), "click 5", "click 5", "click 5", "click 5", "click 5")
+            App.run(Sub()
+                        Assert.True(sheet.libScrollY < 0)
+                        ' no motion block shows in the gui button
+                        Dim shot As New Bitmap(g.rect.Width, g.rect.Height)
+                        Graphics.FromImage(shot).CopyFromScreen(sheet.PointToScreen(g.rect.Location), Point.Empty, shot.Size)
+                        Assert.DoesNotContain(Enumerable.Range(0, shot.Width * shot.Height), Function(i) shot.GetPixel(i Mod shot.Width, i \ shot.Width).ToArgb = m.col.ToArgb)
+                    End Sub)
+            xdotool(String.Format("mousemove {0} {1} click 1", at(g).X, at(g).Y))
+            App.run(Sub()
+                        Assert.Equal("gui", mlib.curTab)
+                        Assert.Empty(_blks)
+                    End Sub)
+        Finally
+            App.run(Sub() App.form.Height = h)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub FindMarksTheMatchesAndAClickScrollsTheSheet()
         App.run(Sub()
