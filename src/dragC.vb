@@ -70,6 +70,10 @@ Public Class dragC
                 'click down
                 If click Then
                     draggedB.cgui.OnClick(p)
+                ElseIf mode = modeE.draggui Then
+                    ' a moved gui block goes into the background it is dropped on
+                    attach(draggedB)
+                    action.setmilestone()
                 End If
 
             Case modeE.click
@@ -700,8 +704,10 @@ Public Class dragC
                 Return
             Case modeE.draggui
                 If Not clicked(p) Then
-                    draggedB.loc = New Point(draggedB.bx + p.X - mousedownPt.X, draggedB.by + p.Y - mousedownPt.Y)
-                    mousedownPt = p
+                    ' out of the background it was in, so it is drawn where it is dragged
+                    action.detach2(draggedB, True, False, Nothing)
+                    draggedB.loc = New Point(draggedB.bx + p.X - downOffsetPt.X, draggedB.by + p.Y - downOffsetPt.Y)
+                    downOffsetPt = p
                     curTab.changed()
                 End If
             Case Else

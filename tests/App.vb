@@ -117,6 +117,11 @@ Public Module App
         Next
     End Sub
 
+    ' a user's drag with the left button from screen point a to b (xdotool)
+    Public Sub xdrag(a As Point, b As Point)
+        xdotool(String.Format("mousemove {0} {1} mousedown 1", a.X, a.Y), String.Format("mousemove {0} {1}", (a.X + b.X) \ 2, (a.Y + b.Y) \ 2), String.Format("mousemove {0} {1}", b.X - 5, b.Y), String.Format("mousemove {0} {1} mouseup 1", b.X, b.Y))
+    End Sub
+
     ' a control of a dialog f by its name (the designer's Friend members)
     Public Function ctl(f As Object, name As String) As Object
         Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance

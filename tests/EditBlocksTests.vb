@@ -238,6 +238,39 @@ Public Class EditBlocksTests
         End Try
     End Sub
 
+    ' The background block (gui tab) shows its frame; a values block dragged onto it goes into it, moves
+    ' with it, and is dragged out again where the pointer leaves it (a user's drags, xdotool)
+    <Fact>
+    Public Sub BackgroundBlockIsDrawnAndTakesABlockDroppedOntoIt()
+        Dim bg, v As blocks.blockC, pt As Point()
+        Dim at = Function(x As Integer, y As Integer) sheet.PointToScreen(New Point(x, y))
+        App.run(Sub() ready())
+        App.run(Sub() pt = {sheet.PointToScreen(libpt("gui", "gui.background")), at(400, 200)})
+        xdrag(pt(0), pt(1))
+        App.run(Sub() pt = {sheet.PointToScreen(libpt("gui", "gui.values")), at(900, 600)})
+        xdrag(pt(0), pt(1))
+        App.run(Sub()
+                    bg = _blks.Single(Function(b) b.nameArg = "background")
+                    v = _blks.Single(Function(b) b.nameArg = "values")
+                    ' its top edge on the screen
+                    Dim shot As New Bitmap(100, 1)
+                    Graphics.FromImage(shot).CopyFromScreen(sheet.PointToScreen(onsheet(bg, 20, 0)), Point.Empty, shot.Size)
+                    Assert.Contains(Enumerable.Range(0, 100), Function(i) shot.GetPixel(i, 0).GetBrightness < 0.5)
+                    pt = {sheet.PointToScreen(onsheet(v, 5, 5)), at(500, 300), at(700, 480), at(800, 560)}
+                End Sub)
+        xdrag(pt(0), pt(1))
+        App.run(Sub() Assert.Same(bg, v.myContainer))
+        ' the background moved by (100, 80), then the values block dragged out to (1000, 700)
+        xdrag(pt(2), pt(3))
+        App.run(Sub() pt = {sheet.PointToScreen(onsheet(v, 5, 5)), at(1000, 700)})
+        xdrag(pt(0), pt(1))
+        App.run(Sub()
+                    Assert.Null(v.myContainer)
+                    Assert.Equal(New Point(995, 695), onsheet(v, 0, 0))
+                    ready()
+                End Sub)
+    End Sub
+
     <Fact>
     Public Sub FindMarksTheMatchesAndAClickScrollsTheSheet()
         App.run(Sub()
