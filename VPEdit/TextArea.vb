@@ -216,19 +216,15 @@ Namespace VPEdit.TextEditor
             End Try
         End Sub
 
-        ' A change made through the document: the box gets the same change and the caret goes
-        ' after the new text.
+        ' A change made through the document: the box gets the document's text and the caret goes
+        ' after the new text. (Mono's box, given a change by SelectedText beside a line break of
+        ' another kind, as after an Enter typed into a \r\n text, leaves rows on the screen that its
+        ' text no longer holds.)
         Private Sub docchanged(ByVal sender As Object, ByVal e As DocumentEventArgs)
             If syncing Then Return
             syncing = True
             Try
-                If e.Offset = 0 AndAlso e.Text.Length = doc.TextLength Then
-                    box.Text = doc.TextContent
-                Else
-                    box.Select(e.Offset, e.Length)
-                    box.SelectedText = e.Text
-                    If box.Text <> doc.TextContent Then box.Text = doc.TextContent
-                End If
+                box.Text = doc.TextContent
                 box.Select(Math.Min(e.Offset + e.Text.Length, box.TextLength), 0)
             Finally
                 syncing = False

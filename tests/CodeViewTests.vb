@@ -133,6 +133,54 @@ Public Class CodeViewTests
         End Try
     End Sub
 
+    ' An Enter and "ZZ" typed after a line of the \r\n text, Ctrl+Z twice, Ctrl+Y twice (a user's keys),
+    ' then Find: the screen shows the document's text, as the box draws it afresh
+    <Fact>
+    Public Sub TypingUndoRedoAndFindShowTheDocumentsText()
+        Dim box As TextBox = Nothing, at As Point, t0 As String = Nothing, t1 As String = Nothing
+        Dim shot = Function() As Bitmap
+                       Dim b As New Bitmap(box.ClientSize.Width - 30, box.ClientSize.Height - 30)
+                       Graphics.FromImage(b).CopyFromScreen(box.PointToScreen(Point.Empty), Point.Empty, b.Size)
+                       Return b
+                   End Function
+        Try
+            App.run(Sub()
+                        ready()
+                        loadblink()
+                        form.doCmd("Code")
+                        t0 = form.vs.txt
+                        box = member(form.vs.np.ActiveTextAreaControl.TextArea, "box")
+                        at = box.PointToScreen(New Point(100, 5))
+                    End Sub)
+            xdotool(String.Format("mousemove {0} {1} click 1", at.X, at.Y), "key ctrl+Home", "key Down Down Down Down Down Down Down End", "key Return", "type ZZ")
+            App.run(Sub() t1 = form.vs.txt)
+            xdotool("key ctrl+z", "key ctrl+z")
+            App.run(Sub() Assert.Equal(t0, form.vs.txt))
+            xdotool("key ctrl+y", "key ctrl+y")
+            App.run(Sub()
+                        Assert.Equal(t1, form.vs.txt)
+                        Assert.Contains("long _io", t1.Substring(0, t1.IndexOf("ZZ")))
+                        form.doCmd("Find")
+                        Dim ff As VPEdit.TextEditor.FindAndReplaceForm = member(form.vs, "_findForm")
+                        ff.LookFor = "OBJ"
+                        ff.Controls.OfType(Of Button).First(Function(b) b.Text = "Find next").PerformClick()
+                        Assert.Equal("OBJ", selected())
+                    End Sub)
+            App.pump(500)
+            App.run(Sub()
+                        Dim a As Bitmap = shot()
+                        box.Invalidate()
+                        box.Update()
+                        Dim b As Bitmap = shot()
+                        ' the same but for the caret
+                        Assert.InRange(Enumerable.Range(0, a.Width * a.Height).Count(Function(i) a.GetPixel(i Mod a.Width, i \ a.Width) <> b.GetPixel(i Mod a.Width, i \ a.Width)), 0, box.Font.Height * 2)
+                        CType(member(form.vs, "_findForm"), Form).Hide()
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SavedCodeIsLoadedBackAsBlocks()
         Try
