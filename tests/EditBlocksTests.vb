@@ -293,9 +293,16 @@ Public Class EditBlocksTests
 
     <Fact>
     Public Sub DebugInsertTerminalPutsTheTerminalOnTheSheet()
+        Dim before As List(Of blocks.blockC) = Nothing, m, it As Point
         App.run(Sub()
-                    Dim before = ready()
-                    menu("Debug", "Insert Terminal").PerformClick()
+                    before = ready()
+                    m = App.form.MainMenuStrip.PointToScreen(menu("Debug").Bounds.Location + New Size(10, 5))
+                End Sub)
+        ' Debug > Insert Terminal, clicked as a user does
+        xdotool(String.Format("mousemove {0} {1} click 1", m.X, m.Y))
+        App.run(Sub() it = menu("Debug").DropDown.PointToScreen(menu("Debug", "Insert Terminal").Bounds.Location + New Size(20, 5)))
+        xdotool(String.Format("mousemove {0} {1} click 1", it.X, it.Y))
+        App.run(Sub()
                     Dim t = _blks.Find(Function(b) Not before.Contains(b))
                     Assert.Equal("terminal", t.nameArg)
                     Assert.NotNull(t.cgui)
