@@ -157,16 +157,17 @@ Public Class CodeViewTests
             xdotool("key ctrl+z", "key ctrl+z")
             App.run(Sub() Assert.Equal(t0, form.vs.txt))
             xdotool("key ctrl+y", "key ctrl+y")
+            Dim ff As VPEdit.TextEditor.FindAndReplaceForm = Nothing
             App.run(Sub()
                         Assert.Equal(t1, form.vs.txt)
                         Assert.Contains("long _io", t1.Substring(0, t1.IndexOf("ZZ")))
                         form.doCmd("Find")
-                        Dim ff As VPEdit.TextEditor.FindAndReplaceForm = member(form.vs, "_findForm")
-                        ff.LookFor = "OBJ"
-                        ff.Controls.OfType(Of Button).First(Function(b) b.Text = "Find next").PerformClick()
-                        Assert.Equal("OBJ", selected())
+                        ff = member(form.vs, "_findForm")
+                        at = ff.PointToScreen(New Point(150, 15))
                     End Sub)
-            App.pump(500)
+            ' "OBJ" typed into Find what, then Enter (Find next)
+            xdotool(String.Format("mousemove {0} {1} click 1", at.X, at.Y), "key ctrl+a", "type OBJ", "key Return")
+            App.run(Sub() Assert.Equal("OBJ", selected()))
             App.run(Sub()
                         Dim a As Bitmap = shot()
                         box.Invalidate()
@@ -174,7 +175,7 @@ Public Class CodeViewTests
                         Dim b As Bitmap = shot()
                         ' the same but for the caret
                         Assert.InRange(Enumerable.Range(0, a.Width * a.Height).Count(Function(i) a.GetPixel(i Mod a.Width, i \ a.Width) <> b.GetPixel(i Mod a.Width, i \ a.Width)), 0, box.Font.Height * 2)
-                        CType(member(form.vs, "_findForm"), Form).Hide()
+                        ff.Hide()
                     End Sub)
         Finally
             leave()
