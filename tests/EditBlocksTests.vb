@@ -181,6 +181,96 @@ Public Class EditBlocksTests
                 End Sub)
     End Sub
 
+    ' Ctrl+Z then Ctrl+Y (a user's keys) give back the family, comment and breakpoint set in the right-click menu
+    <Fact>
+    Public Sub UndoThenRedoGivesBackTheRightClickMenusChanges()
+        Dim b As blocks.blockC = Nothing, at As Point
+        App.run(Sub()
+                    ready()
+                    dragto(libpt("sensors", "pins.set_high"), New Point(400, 300))
+                    b = _blks.Single
+                    at = sheet.PointToScreen(onsheet(b, 3, 3))
+                End Sub)
+        For Each t In {"pin $ low", "Toggle Breakpoint", "Convert block to comment"}
+            Dim it As Point
+            xdotool(String.Format("mousemove {0} {1} click 3", at.X, at.Y))
+            App.run(Sub() it = ctxMenuStrip.PointToScreen(ctxMenuStrip.Items.Cast(Of ToolStripItem).Single(Function(x) x.Text = t).Bounds.Location + New Size(10, 5)))
+            xdotool(String.Format("mousemove {0} {1} click 1", it.X, it.Y))
+        Next
+        xdotool("key ctrl+z")
+        App.run(Sub() Assert.Empty(_blks))
+        xdotool("key ctrl+y")
+        App.run(Sub()
+                    b = _blks.Single
+                    Assert.Equal({"pin $ low", "True", "True"}, {b.nameArg, CStr(b.breakpoint), CStr(b.commented)})
+                    ready()
+                End Sub)
+    End Sub
+
+    ' In a low window with the palette scrolled (the wheel), its blocks stay below the tab buttons, and a click on a button switches tabs
+    <Fact>
+    Public Sub PaletteTabButtonSwitchesTabsWhenThePaletteIsScrolled()
+        Dim h As Integer, m, g As blibrary.tabc
+        Dim at = Function(t As blibrary.tabc) sheet.PointToScreen(t.rect.Location + New Size(20, 10))
+        App.run(Sub()
+                    ready()
+                    h = App.form.Height
+                    App.form.Height = 480
+                    m = mlib.buttonL.Find(Function(t) t.name = "motion")
+                    g = mlib.buttonL.Find(Function(t) t.name = "gui")
+                End Sub)
+        Try
+            xdotool(String.Format("mousemove {0} {1} click 1", at(m).X, at(m).Y), String.Format("mousemove {0} {1}", at(m).X, at(m).Y + 200), "click 5", "click 5", "click 5", "click 5", "click 5")
+            App.run(Sub()
+                        Assert.True(sheet.libScrollY < 0)
+                        ' no motion block shows in the gui button
+                        Dim shot As New Bitmap(g.rect.Width, g.rect.Height)
+                        Graphics.FromImage(shot).CopyFromScreen(sheet.PointToScreen(g.rect.Location), Point.Empty, shot.Size)
+                        Assert.DoesNotContain(Enumerable.Range(0, shot.Width * shot.Height), Function(i) shot.GetPixel(i Mod shot.Width, i \ shot.Width).ToArgb = m.col.ToArgb)
+                    End Sub)
+            xdotool(String.Format("mousemove {0} {1} click 1", at(g).X, at(g).Y))
+            App.run(Sub()
+                        Assert.Equal("gui", mlib.curTab)
+                        Assert.Empty(_blks)
+                    End Sub)
+        Finally
+            App.run(Sub() App.form.Height = h)
+        End Try
+    End Sub
+
+    ' The background block (gui tab) shows its frame; a values block dragged onto it goes into it, moves
+    ' with it, and is dragged out again where the pointer leaves it (a user's drags, xdotool)
+    <Fact>
+    Public Sub BackgroundBlockIsDrawnAndTakesABlockDroppedOntoIt()
+        Dim bg, v As blocks.blockC, pt As Point()
+        Dim at = Function(x As Integer, y As Integer) sheet.PointToScreen(New Point(x, y))
+        App.run(Sub() ready())
+        App.run(Sub() pt = {sheet.PointToScreen(libpt("gui", "gui.background")), at(400, 200)})
+        xdrag(pt(0), pt(1))
+        App.run(Sub() pt = {sheet.PointToScreen(libpt("gui", "gui.values")), at(900, 600)})
+        xdrag(pt(0), pt(1))
+        App.run(Sub()
+                    bg = _blks.Single(Function(b) b.nameArg = "background")
+                    v = _blks.Single(Function(b) b.nameArg = "values")
+                    ' its top edge on the screen
+                    Dim shot As New Bitmap(100, 1)
+                    Graphics.FromImage(shot).CopyFromScreen(sheet.PointToScreen(onsheet(bg, 20, 0)), Point.Empty, shot.Size)
+                    Assert.Contains(Enumerable.Range(0, 100), Function(i) shot.GetPixel(i, 0).GetBrightness < 0.5)
+                    pt = {sheet.PointToScreen(onsheet(v, 5, 5)), at(500, 300), at(700, 480), at(800, 560)}
+                End Sub)
+        xdrag(pt(0), pt(1))
+        App.run(Sub() Assert.Same(bg, v.myContainer))
+        ' the background moved by (100, 80), then the values block dragged out to (1000, 700)
+        xdrag(pt(2), pt(3))
+        App.run(Sub() pt = {sheet.PointToScreen(onsheet(v, 5, 5)), at(1000, 700)})
+        xdrag(pt(0), pt(1))
+        App.run(Sub()
+                    Assert.Null(v.myContainer)
+                    Assert.Equal(New Point(995, 695), onsheet(v, 0, 0))
+                    ready()
+                End Sub)
+    End Sub
+
     <Fact>
     Public Sub FindMarksTheMatchesAndAClickScrollsTheSheet()
         App.run(Sub()
@@ -203,12 +293,23 @@ Public Class EditBlocksTests
 
     <Fact>
     Public Sub DebugInsertTerminalPutsTheTerminalOnTheSheet()
+        Dim before As List(Of blocks.blockC) = Nothing, m, it As Point
         App.run(Sub()
-                    Dim before = ready()
-                    App.form.doCmd("Insert Terminal")
+                    before = ready()
+                    m = App.form.MainMenuStrip.PointToScreen(menu("Debug").Bounds.Location + New Size(10, 5))
+                End Sub)
+        ' Debug > Insert Terminal, clicked as a user does
+        xdotool(String.Format("mousemove {0} {1} click 1", m.X, m.Y))
+        App.run(Sub() it = menu("Debug").DropDown.PointToScreen(menu("Debug", "Insert Terminal").Bounds.Location + New Size(20, 5)))
+        xdotool(String.Format("mousemove {0} {1} click 1", it.X, it.Y))
+        App.run(Sub()
                     Dim t = _blks.Find(Function(b) Not before.Contains(b))
                     Assert.Equal("terminal", t.nameArg)
                     Assert.NotNull(t.cgui)
+                    ' the screen shows its frame at once
+                    Dim shot As New Bitmap(100, 40)
+                    Graphics.FromImage(shot).CopyFromScreen(sheet.PointToScreen(onsheet(t, 0, 0)), Point.Empty, shot.Size)
+                    Assert.Contains(Enumerable.Range(0, shot.Width * shot.Height), Function(i) shot.GetPixel(i Mod shot.Width, i \ shot.Width).GetBrightness < 0.5)
                     App.form.doCmd("Undo")
                     Assert.Equal(before.Count, _blks.Count)
                 End Sub)
