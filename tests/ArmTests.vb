@@ -256,4 +256,45 @@ Public Class ArmTests
             curhw.runtype = rt
         End Sub)
     End Sub
+
+    ' the run of a sheet with a program info block, a terminal, the 3-D arm and two stacks, one of them printing without
+    ' a pause: the window goes on answering, the arm blocks move the arm and both stacks print
+    <Fact>
+    Public Sub SimulatedRunWithProgramInfoAndTwoStacks()
+        Dim rt As runE, ok As Boolean, hi = 0, t0 = Now
+        App.run(Sub()
+            rt = curhw.runtype
+            program("motion.tarm.go|0|90|0|0|50", "motion.tarm.sweep|0|0|0|0|50|3000", "terminal.str|""hello""")
+            Dim at = Function(c As String, x As Integer, y As Integer) As blockC
+                         drag.createfromlib(mlib.find(c), New Point(x, y))
+                         Return drag.fgndItems(0)
+                     End Function
+            at("gui.showvars", 400, 400)
+            at("gui.terminal", 100, 600)
+            action.doparam(at("gui.sim2", 400, 100).bParam(2), "Robot Arm", -1, True, True)
+            Dim rp = at("block.repeat", 100, 400), pn = at("terminal.dec", 100, 400)
+            action.insertb(rp, at("block.start", 100, 400), 0)
+            action.doparam(pn.bParam(0), "0", -1, True, True)
+            action.insertb(pn, rp, 1)
+            drag.fgndItems.Clear()
+            curhw.runtype = runE.sim
+            mm.doCmd("Run")
+        End Sub)
+        Do
+            Dim r = App.form.BeginInvoke(Sub()
+                                             Application.DoEvents()
+                                             hi = Math.Max(hi, arm.getj(1))
+                                             ok = arm.getj.SequenceEqual({0, 0, 0, 0, 50}) AndAlso extd.getterminal(0).Contains("0hello0")
+                                         End Sub)
+            Assert.True(r.AsyncWaitHandle.WaitOne(10000), "the window stopped answering")
+            Threading.Thread.Sleep(50)
+        Loop Until ok OrElse Now > t0.AddSeconds(20)
+        Assert.True(ok)
+        Assert.InRange(hi, 45, 90)
+        App.run(Sub()
+            mm.doCmd("Stop")
+            curTab.doclose(DialogResult.No)
+            curhw.runtype = rt
+        End Sub)
+    End Sub
 End Class

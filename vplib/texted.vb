@@ -102,7 +102,8 @@ Namespace vplib
             Dim y As Integer = r.Y
             Using b As New SolidBrush(ForeColor)
                 For i As Integer = first To lines.Length - 1
-                    g.DrawString(lines(i), Font, b, r.X, y)
+                    ' no character is narrower than a pixel: the rest of a long line lies past the right edge
+                    g.DrawString(Strings.Left(lines(i), r.Width), Font, b, r.X, y)
                     y += h
                 Next
             End Using
