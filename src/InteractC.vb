@@ -12,6 +12,8 @@ Public Class InteractC : Implements hform
 
     Public Event hclose() Implements vpwidget.hform.hclose
     Sub close() Implements vpwidget.hform.close
+        ' the sensor display stops with the dialog (under Mono its panel is still painted once closed)
+        timer1.Stop()
         MyBase.Close()
         RaiseEvent hclose()
     End Sub
