@@ -55,7 +55,8 @@ End Class
 ''' <summary>
 ''' Integer expression evaluator of the emulator. Numbers (decimal, $hex, %binary, 0x..), names
 ''' (read through the ctxC), parentheses, unary - ! ~ not, * / // % mod, + -, &lt;&lt; &gt;&gt;, &amp; | ^,
-''' comparisons (= == &lt;&gt; != &lt; &gt; &lt;= =&lt; &gt;= =&gt;) giving -1/0, and/&amp;&amp;, or/||.
+''' comparisons (= == &lt;&gt; != &lt; &gt; &lt;= =&lt; &gt;= =&gt;) giving 1/0 (true is 1, as the emulator
+''' reads conditions), and/&amp;&amp;, or/||.
 ''' </summary>
 Public Class eval
     Private c As ctxC, s As String, i As Integer
@@ -91,7 +92,7 @@ Public Class eval
         Dim r As Integer = andx()
         While take("||", "or") IsNot Nothing
             Dim b As Integer = andx()
-            r = If(r <> 0 Or b <> 0, -1, 0)
+            r = If(r <> 0 Or b <> 0, 1, 0)
         End While
         Return r
     End Function
@@ -99,7 +100,7 @@ Public Class eval
         Dim r As Integer = cmpx()
         While take("&&", "and") IsNot Nothing
             Dim b As Integer = cmpx()
-            r = If(r <> 0 And b <> 0, -1, 0)
+            r = If(r <> 0 And b <> 0, 1, 0)
         End While
         Return r
     End Function
@@ -110,12 +111,12 @@ Public Class eval
             If o Is Nothing Then Return r
             Dim b As Integer = bitx()
             Select Case o
-                Case "==", "=" : r = If(r = b, -1, 0)
-                Case "<>", "!=" : r = If(r <> b, -1, 0)
-                Case "<=", "=<" : r = If(r <= b, -1, 0)
-                Case ">=", "=>" : r = If(r >= b, -1, 0)
-                Case "<" : r = If(r < b, -1, 0)
-                Case ">" : r = If(r > b, -1, 0)
+                Case "==", "=" : r = If(r = b, 1, 0)
+                Case "<>", "!=" : r = If(r <> b, 1, 0)
+                Case "<=", "=<" : r = If(r <= b, 1, 0)
+                Case ">=", "=>" : r = If(r >= b, 1, 0)
+                Case "<" : r = If(r < b, 1, 0)
+                Case ">" : r = If(r > b, 1, 0)
             End Select
         Loop
     End Function
@@ -173,7 +174,7 @@ Public Class eval
             Case "-" : Return -r
             Case "~" : Return Not r
             Case "+" : Return r
-            Case Else : Return If(r = 0, -1, 0)
+            Case Else : Return If(r = 0, 1, 0)
         End Select
     End Function
     Private Function prim() As Integer
@@ -217,7 +218,7 @@ Public Class eval
                 take("]")
                 nm = nm & "[" & ix & "]"
             End If
-            If nm.ToLower = "true" Then Return -1
+            If nm.ToLower = "true" Then Return 1
             If nm.ToLower = "false" Then Return 0
             Dim v As String = c(nm)
             If v = "" Then Return 0

@@ -163,6 +163,26 @@ Public Class SimTests
         End Try
     End Sub
 
+    ' conditions give what the interpreter reads as true: loops while and until, a when block
+    <Fact>
+    Public Sub WhileUntilAndWhenConditionsHold()
+        Try
+            App.run(Sub()
+                        Dim s = program("vars.set_var|x|0", "vars.set_var|y|0")
+                        Dim w = place("block.repeat_while", s(1), 0, "x < 5")
+                        place("vars.add_value", w, 1, "1", "x")
+                        Dim u = place("block.repeat_until", w, 0, "x > 7")
+                        place("vars.add_value", u, 1, "1", "x")
+                        place("terminal.dec", place("block.wait_time", u, 0, "300"), 0, "x * 10 + y")
+                        place("vars.set_var", place("block.event", Nothing, 0, "x = 8"), 0, "y", "1")
+                    End Sub)
+            run("Run")
+            Assert.True(pumpUntil(Function() term() = "81", 8000), term())
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ProblemIsShownOnItsBlock()
         Try
