@@ -184,6 +184,33 @@ Public Class GuiTests
         App.run(Sub() ready())
     End Sub
 
+    ' toolbar Pause, then Pause again: the same run goes on, its output and live values stay
+    <Fact>
+    Public Sub PauseAndResumeGoOnWithTheSameRun()
+        Dim vb As blockC = Nothing
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    curhw.runtype = runE.sim
+                    Dim s = add("terminal.str", add("vars.set_var", add("block.start", Nothing, 0), 0, "x", "11"), 0, """hi """)
+                    add("block.wait_time", add("terminal.dec", add("block.wait_time", s, 0, "1500"), 0, "x"), 0, "5000")
+                    vb = drop("gui", "gui.values", New Point(550, 150))
+                    drop("gui", "gui.terminal", New Point(550, 450))
+                    mm.doCmd("Run")
+                End Sub)
+        Assert.True(App.pumpUntil(Function() extd.getterminal(0) = "hi "), extd.getterminal(0))
+        App.run(Sub() mm.pauseb.PerformClick())
+        App.pump(500)
+        App.run(Sub() mm.pauseb.PerformClick())
+        Assert.True(App.pumpUntil(Function() extd.getterminal(0) = "hi 11"), extd.getterminal(0))
+        App.run(Sub()
+                    Assert.True(count(shot(), vb.cgui.rect, Color.Yellow) > 100, "values")
+                    srv.dostop()
+                End Sub)
+        App.pump(1500)
+        App.run(Sub() ready())
+    End Sub
+
     <Fact>
     Public Sub TerminalBlockShowsWhatEachRunPrints()
         Dim t As blockC = Nothing

@@ -462,13 +462,15 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
-        ''' Starts (again) the exchange of live values with the current device.
+        ''' Starts (again) the exchange of live values with the current device. Without b the paused
+        ''' run goes on: its output and live values stay.
         ''' </summary>
         Public Sub connectProp(Optional ByVal b As Boolean = True)
             running = True
             If b Then paused = 0
-            If d.com IsNot Nothing Then d.com.InitStream()
-            If TypeOf d.com Is serialC Then d.connected = True
+            If b AndAlso d.com IsNot Nothing Then d.com.InitStream()
+            If TypeOf d.com Is serialC OrElse TypeOf d.com Is simulateC Then d.connected = True
+            d.livevalues = d.haslivevalues
         End Sub
 
         ''' <summary>
