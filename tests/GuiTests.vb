@@ -118,6 +118,56 @@ Public Class GuiTests
                 End Sub)
     End Sub
 
+    ' a graph of a counting x: a range set during the run holds, and the next run starts a new trace
+    <Fact>
+    Public Sub GraphKeepsASetRangeAndStartsEachRunAfresh()
+        Dim g As blockC = Nothing
+        ' blue pixels in the part of the graph's area from fx to tx (fractions of its width), in its top half or all of it
+        Dim blue = Function(fx As Double, tx As Double, upper As Boolean)
+                       Dim n As Integer
+                       App.run(Sub()
+                                   Dim r = g.cgui.rct
+                                   n = count(shot(), New Rectangle(r.X + CInt(r.Width * fx), r.Y, CInt(r.Width * (tx - fx)), If(upper, r.Height \ 2, r.Height)), Color.Blue)
+                               End Sub)
+                       Return n
+                   End Function
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    curhw.runtype = runE.sim
+                    add("block.wait_time", add("vars.set_var", add("block.repeat", add("block.start", Nothing, 0), 0), 1, "x", "x+1"), 0, "20")
+                    UIcodeGen.quickMakeCG()
+                    g = drop("gui", "gui.graph", New Point(300, 150))
+                    click(New Point(g.cgui.rect.X + 10, g.cgui.rect.Y + 5))
+                    Dim vl As CheckedListBox = ctl(top(), "varL")
+                    vl.SetItemChecked(vl.Items.IndexOf("x"), True)
+                    ctl(top(), "OK_Button").PerformClick()
+                    mm.doCmd("Run")
+                End Sub)
+        App.pump(6000)
+        ' the trace, a sample each time the sheet is drawn, reaches beyond the first twentieth of the width
+        Assert.True(blue(0.05, 1, False) > 0, "trace")
+        App.run(Sub()
+                    ' autoscale off, 0 to 1234: x (some hundreds) is drawn in the lower half
+                    click(New Point(g.cgui.rect.X + 10, g.cgui.rect.Y + 5))
+                    ctl(top(), "mtab").SelectedIndex = 1
+                    ctl(top(), "autoC").Checked = False
+                    ctl(top(), "minT").Text = "0"
+                    ctl(top(), "maxT").Text = "1234"
+                    ctl(top(), "OK_Button").PerformClick()
+                End Sub)
+        App.pump(2000)
+        Assert.Equal(0, blue(0, 1, True))
+        App.run(Sub() srv.dostop())
+        App.pump(1500)
+        App.run(Sub() mm.doCmd("Run"))
+        Assert.True(App.pumpUntil(Function() state2 = "running"))
+        Assert.Equal(0, blue(0.05, 1, False))
+        App.run(Sub() srv.dostop())
+        App.pump(1500)
+        App.run(Sub() ready())
+    End Sub
+
     <Fact>
     Public Sub BlocksShowLiveDataOfASimulatedRunAndTakeInput()
         Dim t As blockC = Nothing, vb As blockC = Nothing

@@ -21,6 +21,7 @@ Namespace vpwidget
 
         Public Sub New()
             tr.g = Me
+            extd.allgraphs.Add(Me)
         End Sub
 
         ''' <summary>
@@ -30,7 +31,7 @@ Namespace vpwidget
             If cfg Is Nothing Then Return
             Dim c As New U_cfg
             If cfg.ContainsKey("view") Then
-                view.Clear() : mins.Clear() : maxs.Clear() : fixedscale.Clear() : bits.Clear()
+                view.Clear() : mins.Clear() : maxs.Clear() : fixedscale.Clear() : bits.Clear() : autos.Clear()
                 For Each x As String In c.splitparens(c.stripBracket(cfg("view")))
                     Dim n As String = ""
                     Dim dd = c.parsenamedetail(x, n)
