@@ -647,11 +647,17 @@ Public Module globals
 
     ''' <summary>
     ''' Returns True when the key was handled. The topmost open dialog gets Enter (accept button)
-    ''' and Escape (cancel button) before any other handling.
+    ''' and Escape (cancel button) before any other handling, but for the Enter of a text box.
     ''' </summary>
     Public Function dokey(ByRef res As Boolean, ByVal fm As Form, ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
         Dim c As Control
         Try
+            c = getactive(fm)
+            ' A text box other than the sheet's parameter box and a grid's cell takes Enter and Tab
+            ' itself, before a dialog's buttons: its own KeyDown, then the next field.
+            If TypeOf (c) Is TextBox AndAlso c IsNot tb AndAlso Not TypeOf (c) Is IDataGridViewEditingControl Then
+                If keyData = Keys.Enter OrElse keyData = Keys.Tab Then Return False
+            End If
             If mm.winStack.Count > 0 Then
                 With mm.winStack(mm.winStack.Count - 1)
                     Select Case keyData
@@ -665,7 +671,6 @@ Public Module globals
 
                 End With
             End If
-            c = getactive(fm)
             If (keyData And Keys.Alt) > 0 Then
                 Select Case (keyData And Keys.KeyCode)
                     Case Keys.D0

@@ -755,6 +755,8 @@ Public Class main
     ''' </summary>
     Private Sub runOnce()
         mediadir = pcmb(extd.userdir, "media")
+        ' the wizards (vector, sprite) save their drawings there
+        IO.Directory.CreateDirectory(mediadir)
         tabC.createNewTab()
         sheet.doResiz(Nothing, Nothing)
         Tracer("runonce:" & globals.curhw.name)

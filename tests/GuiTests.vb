@@ -192,21 +192,21 @@ Public Class GuiTests
                     Assert.True(count(bm, gr, Color.Blue) > 20, "graph trace")
                     Assert.True(count(bm, vb.cgui.rect, Color.Yellow) > 100, "values")
                     Assert.True(count(bm, _blks.First(Function(b) b.nameArg = "logic analyser").cgui.rect, Color.Green) > 3, "logic trace")
-                    ' a click on the value of x opens a text box on it; Enter sends the new value
-                    Dim row = 1 + CType(extd.obj("extra"), vplib.extra).overview.FindIndex(Function(c) d.dat.ch(c).name = "x")
-                    click(New Point(vb.cgui.rect.Right - 20, vb.cgui.rct.Y + (row - 1) * vb.cgui.myFont.Height + 3))
-                    Dim tb = sheet.Controls.OfType(Of TextBox).Last(Function(c) c.Visible AndAlso vb.cgui.rect.Contains(c.Location))
-                    tb.Text = "42"
-                    tb.GetType.GetMethod("OnKeyDown", bf).Invoke(tb, {New KeyEventArgs(Keys.Enter)})
-                    Assert.True(vali(d.dat.lookup("x", False).strval) >= 42)
                 End Sub)
+        ' a click on the value of x opens a text box on it; the number typed and Enter set x in the running program
+        xdo(Function()
+                Dim row = 1 + CType(extd.obj("extra"), vplib.extra).overview.FindIndex(Function(c) d.dat.ch(c).name = "x")
+                Return sheet.PointToScreen(New Point(vb.cgui.rect.Right - 20, vb.cgui.rct.Y + (row - 1) * vb.cgui.myFont.Height + 3))
+            End Function, "type 5000", "key Return")
+        App.run(Sub() Assert.True(vali(d.dat.lookup("x", False).strval) >= 5000))
         App.pump(800)
+        Dim tp As Point
         App.run(Sub()
                     Dim te = CType(t.cgui, terminalGUI).te
-                    Assert.True(vali(d.dat.lookup("x", False).strval) > 42)
-                    Assert.Contains("4", extd.getterminal(0))
+                    Assert.True(vali(d.dat.lookup("x", False).strval) > 5000)
+                    Assert.Contains("500", extd.getterminal(0))
                     ' the terminal menu of a right-click on the block: Copy takes its text, Clear empties it, Paste types
-                    Dim tp As New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40)
+                    tp = New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40)
                     Dim menu = Sub(s As String)
                                    mouse("down", tp, MouseButtons.Right)
                                    mouse("up", tp, MouseButtons.Right)
@@ -219,14 +219,16 @@ Public Class GuiTests
                     Assert.StartsWith(Clipboard.GetText, extd.getterminal(0))
                     menu("Clear terminal")
                     te.doupd()
-                    Assert.DoesNotContain("42", te.Text & CStr(te.GetType.GetField("shown", bf).GetValue(te)))
+                    Assert.DoesNotContain("5000", te.Text & CStr(te.GetType.GetField("shown", bf).GetValue(te)))
                     Clipboard.SetText("p")
                     menu("Paste to terminal")
                     Assert.Equal(AscW("p"c), CType(d.com, simulateC).charin())
-                    ' a click gives the terminal the keyboard: keys go to the running program
-                    click(tp)
+                End Sub)
+        ' a click gives the terminal the keyboard: keys go to the running program
+        xdo(Function() sheet.PointToScreen(tp), "type k")
+        App.run(Sub()
+                    Dim te = CType(t.cgui, terminalGUI).te
                     Assert.True(sheet.Controls.Contains(te) AndAlso te.Visible)
-                    te.GetType.GetMethod("OnKeyPress", bf).Invoke(te, {New KeyPressEventArgs("k"c)})
                     Assert.Equal(AscW("k"c), CType(d.com, simulateC).charin())
                     srv.dostop()
                 End Sub)
@@ -286,6 +288,8 @@ Public Class GuiTests
 
     <Fact>
     Public Sub BackgroundVideoAndProgramInfoDrawAndOpenTheirDialogs()
+        Dim pi As blockC = Nothing
+        Dim row = Function(i As Integer) New Point(pi.cgui.rect.X + 20, pi.cgui.rect.Y + pi.cgui.myFont.Height + 6 + i * pi.cgui.myFont.Height)
         App.run(Sub() ready())
         App.pump(600)
         App.run(Sub()
@@ -306,17 +310,13 @@ Public Class GuiTests
                     extd.tv.data = New Byte() {}
                     extd.tv.len = 0
                     ' the program info's More opens its dialog; the title takes a text box
-                    Dim pi = drop("gui", "gui.showvars", New Point(800, 450))
-                    Dim row = Function(i As Integer) New Point(pi.cgui.rect.X + 20, pi.cgui.rect.Y + pi.cgui.myFont.Height + 6 + i * pi.cgui.myFont.Height)
+                    pi = drop("gui", "gui.showvars", New Point(800, 450))
                     click(row(4))
                     Assert.IsType(GetType(guiInfo), top())
                     top().close()
-                    click(row(0))
-                    Dim tb = sheet.Controls.OfType(Of TextBox).Last()
-                    tb.Text = "Rover"
-                    tb.GetType.GetMethod("OnKeyDown", bf).Invoke(tb, {New KeyEventArgs(Keys.Enter)})
-                    Assert.Equal("Rover", pifo.name)
                 End Sub)
+        xdo(Function() sheet.PointToScreen(row(0)), "type Rover", "key Return")
+        App.run(Sub() Assert.Equal("Rover", pifo.name))
         App.run(Sub() ready())
     End Sub
 
