@@ -67,9 +67,9 @@ Public Class emulator
     End Sub
     Private Sub turn(ByVal deg As Integer, ByVal right As Integer)
         If deg = 0 Then Exit Sub
-        ' A positive right flag flips the sign; a positive deg spins with the left wheel
-        ' forward and the right wheel backward.
-        If right > 0 Then
+        ' A positive deg spins with the left wheel forward and the right wheel backward, a turn to
+        ' the right; without the right flag the sign flips.
+        If right <= 0 Then
             deg = -deg
         End If
         If bot.turn(deg) Then Exit Sub

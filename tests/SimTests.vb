@@ -183,6 +183,35 @@ Public Class SimTests
         End Try
     End Sub
 
+    ' the move block as the palette gives it, then the turn that Control's Left writes and Insert puts on the sheet
+    <Fact>
+    Public Sub MoveGoesAheadAndControlsLeftTurnsLeft()
+        Try
+            Dim mv As blockC = Nothing
+            App.run(Sub() mv = program("motion.motor.mm")(0))
+            run("Control")
+            Assert.True(pumpUntil(Function() App.form.winStack.Count > 0 AndAlso TypeOf App.form.winStack.Last.cc Is InteractC, 8000))
+            App.run(Sub()
+                        Dim f = App.form.winStack.Last.cc
+                        press(f, "Button5")
+                        press(f, "insertB")
+                        press(f, "OK_Button")
+                        Dim t = _blks.Last(Function(b) b.l.clas = "motion.motor.turn")
+                        placed.Add(t)
+                        Assert.Equal("left", t.bParam(1).value)
+                        action.insertb(t, mv, 0)
+                    End Sub)
+            run("Run")
+            Assert.True(pumpUntil(Function() Not emulator.run, 8000))
+            ' 100 mm straight ahead (heading 0 is +x), then 100 degrees to the left (counter-clockwise on the field)
+            Assert.InRange(emu().bot.x, 5000, 30000)
+            Assert.InRange(Math.Abs(emu().bot.y), 0, 1000)
+            Assert.InRange(emu().bot.dir, -2.0, -1.5)
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ProblemIsShownOnItsBlock()
         Try

@@ -25,14 +25,15 @@ void _VPMove::drive(int l, int r, long ms) {
   brake(1);
 }
 
-void _VPMove::mm(long dist, int speed) {
-  if (speed == 0) speed = _cruise;
-  drive(speed, speed, abs(dist) * _mc * 100 / abs(speed));
+// the pins give the motors no direction, so every heading drives both wheels ahead
+void _VPMove::mm(long dist, int heading) {
+  drive(_cruise, _cruise, abs(dist) * _mc * 100 / abs(_cruise));
 }
 
-void _VPMove::deg(long angle, int speed) {
-  if (speed == 0) speed = _cruise;
-  drive(angle > 0 ? speed : 0, angle > 0 ? 0 : speed, abs(angle) * _tc * 100 / abs(speed));
+// a turn to the right drives the left wheel, one to the left the right wheel
+void _VPMove::deg(long angle, int right) {
+  bool r = (right != 0) == (angle > 0);
+  drive(r ? _cruise : 0, r ? 0 : _cruise, abs(angle) * _tc * 100 / abs(_cruise));
 }
 
 void _VPMove::cruise(int speed) {
