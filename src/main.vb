@@ -64,6 +64,8 @@ Public Class main
         For Each m As ToolStripMenuItem In txtmodedim
             m.Enabled = True
         Next
+        ' the code's text box took the keyboard focus with it: the menus take no key that goes there
+        unfocusTxt()
     End Sub
     Private Sub closeb_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles closeb.Click
         myc2.close()

@@ -71,6 +71,45 @@ Public Class CodeViewTests
         End Try
     End Sub
 
+    ' after View > Code and View > Blocks, clicked on the screen, the window's shortcut keys work at once
+    <Fact>
+    Public Sub ShortcutsWorkAfterTheCodeView()
+        ' the screen point of the middle of item it of the main menu
+        Dim at = Function(it As ToolStripItem)
+                     Dim p As Point
+                     App.run(Sub() p = it.Owner.PointToScreen(New Point(it.Bounds.X + it.Bounds.Width \ 2, it.Bounds.Y + it.Bounds.Height \ 2)))
+                     Return String.Format("mousemove {0} {1} click 1", p.X, p.Y)
+                 End Function
+        Dim x = Sub(k As String)
+                    Process.Start("xdotool", k).WaitForExit()
+                    App.pump(400)
+                End Sub
+        Try
+            App.run(Sub()
+                        ' the Welcome screen closed first, as a user does
+                        While form.winStack.Count > 0
+                            form.winStack.Last.cc.close()
+                        End While
+                        loadblink()
+                    End Sub)
+            For Each item In {"Code", "Blocks"}
+                x(at(menu("View")))
+                x(at(menu("View", item)))
+            Next
+            App.run(Sub() globals.selected.Clear())
+            x("key ctrl+a")
+            x("key ctrl+f")
+            App.run(Sub()
+                        Assert.NotEmpty(globals.selected)
+                        Assert.Equal(_blks.Count, globals.selected.Count)
+                        Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is findC AndAlso f.Visible)
+                        Application.OpenForms.OfType(Of findC).First.Hide()
+                    End Sub)
+        Finally
+            leave()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub EditCommandsChangeTheText()
         Try
