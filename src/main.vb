@@ -64,6 +64,8 @@ Public Class main
         For Each m As ToolStripMenuItem In txtmodedim
             m.Enabled = True
         Next
+        ' the code's text box took the keyboard focus with it: the menus take no key that goes there
+        unfocusTxt()
     End Sub
     Private Sub closeb_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles closeb.Click
         myc2.close()
@@ -755,6 +757,8 @@ Public Class main
     ''' </summary>
     Private Sub runOnce()
         mediadir = pcmb(extd.userdir, "media")
+        ' the wizards (vector, sprite) save their drawings there
+        IO.Directory.CreateDirectory(mediadir)
         tabC.createNewTab()
         sheet.doResiz(Nothing, Nothing)
         Tracer("runonce:" & globals.curhw.name)
