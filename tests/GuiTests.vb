@@ -236,6 +236,33 @@ Public Class GuiTests
         App.run(Sub() ready())
     End Sub
 
+    ' repeat until a character waits: a key typed into the terminal block ends the loop
+    <Fact>
+    Public Sub RepeatUntilACharacterWaitsEndsWhenAKeyIsTyped()
+        Dim t As blockC = Nothing
+        App.run(Sub() ready())
+        App.pump(600)
+        App.run(Sub()
+                    curhw.runtype = runE.sim
+                    Dim u = add("block.repeat_until", add("block.start", Nothing, 0), 0)
+                    add("block.wait_time", u, 1, "50")
+                    drag.createfromlib(mlib.find("terminal.rxavailable"), New Point(1000, 600))
+                    action.insertb(drag.fgndItems(0), u.bParam(0))
+                    drag.clear()
+                    add("terminal.str", u, 0, """got""")
+                    t = drop("gui", "gui.terminal", New Point(550, 450))
+                    mm.doCmd("Run")
+                End Sub)
+        App.pump(1000)
+        App.run(Sub() Assert.Equal("", extd.getterminal(0)))
+        xdo(Function() sheet.PointToScreen(New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40)), "type k")
+        Assert.True(App.pumpUntil(Function() extd.getterminal(0) = "got"), extd.getterminal(0))
+        App.run(Sub()
+                    srv.dostop()
+                    ready()
+                End Sub)
+    End Sub
+
     ' toolbar Pause, then Pause again: the same run goes on, its output and live values stay
     <Fact>
     Public Sub PauseAndResumeGoOnWithTheSameRun()

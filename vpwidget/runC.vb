@@ -233,9 +233,10 @@ Namespace vpwidget
             End SyncLock
         End Function
 
-        Public Function hasdata() As Boolean
+        ' 1 while a character waits: the emulator reads a condition as true when it is 1
+        Public Function hasdata() As Integer
             SyncLock rxq
-                Return rxq.Count > 0
+                Return If(rxq.Count > 0, 1, 0)
             End SyncLock
         End Function
     End Class
