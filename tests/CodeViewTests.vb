@@ -74,16 +74,6 @@ Public Class CodeViewTests
     ' after View > Code and View > Blocks, clicked on the screen, the window's shortcut keys work at once
     <Fact>
     Public Sub ShortcutsWorkAfterTheCodeView()
-        ' the screen point of the middle of item it of the main menu
-        Dim at = Function(it As ToolStripItem)
-                     Dim p As Point
-                     App.run(Sub() p = it.Owner.PointToScreen(New Point(it.Bounds.X + it.Bounds.Width \ 2, it.Bounds.Y + it.Bounds.Height \ 2)))
-                     Return String.Format("mousemove {0} {1} click 1", p.X, p.Y)
-                 End Function
-        Dim x = Sub(k As String)
-                    Process.Start("xdotool", k).WaitForExit()
-                    App.pump(400)
-                End Sub
         Try
             App.run(Sub()
                         ' the Welcome screen closed first, as a user does
@@ -93,12 +83,11 @@ Public Class CodeViewTests
                         loadblink()
                     End Sub)
             For Each item In {"Code", "Blocks"}
-                x(at(menu("View")))
-                x(at(menu("View", item)))
+                App.xdotool(App.clickat(menu("View")))
+                App.xdotool(App.clickat(menu("View", item)))
             Next
             App.run(Sub() globals.selected.Clear())
-            x("key ctrl+a")
-            x("key ctrl+f")
+            App.xdotool("key ctrl+a", "key ctrl+f")
             App.run(Sub()
                         Assert.NotEmpty(globals.selected)
                         Assert.Equal(_blks.Count, globals.selected.Count)

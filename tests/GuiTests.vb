@@ -364,10 +364,7 @@ Public Class GuiTests
     Private Shared Sub xdo(at As Func(Of Point), ParamArray k() As String)
         Dim p As Point
         App.run(Sub() p = at())
-        For Each a In {String.Format("mousemove {0} {1} click 1", p.X, p.Y)}.Concat(k)
-            Process.Start("xdotool", a).WaitForExit()
-            App.pump(300)
-        Next
+        App.xdotool({String.Format("mousemove {0} {1} click 1", p.X, p.Y)}.Concat(k).ToArray)
     End Sub
 
     <Fact>

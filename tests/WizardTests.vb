@@ -272,13 +272,6 @@ Public Class WizardTests
         End Sub)
     End Sub
 
-    ' xdotool commands, as a user's keys and clicks on the screen
-    Private Shared Sub xdo(ParamArray a() As String)
-        For Each c In a
-            Process.Start("xdotool", c).WaitForExit()
-            App.pump(300)
-        Next
-    End Sub
     ' a click at (px, py) in the control n of dialog f
     Private Shared Function clickat(f As Form, n As String, px As Integer, py As Integer) As String
         Dim pt As Point
@@ -292,9 +285,9 @@ Public Class WizardTests
         Dim f As Form = Nothing
         App.run(Sub() f = openw("ui.vector"))
         ' the window has the keyboard, as a window manager gives it to the window clicked
-        xdo("windowfocus " & App.form.Handle.ToString, clickat(f, "filen", 5, 5), "type wizstar", "key Return")
+        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "filen", 5, 5), "type wizstar", "key Return")
         Assert.IsType(Of pickVec)(App.form.winStack.Last.cc)
-        xdo(clickat(f, "pic", 30, 30), clickat(f, "pic", 120, 60), clickat(f, "OK_Button", 5, 5))
+        App.xdotool(clickat(f, "pic", 30, 30), clickat(f, "pic", 120, 60), clickat(f, "OK_Button", 5, 5))
         App.run(Sub()
                     Assert.Equal("wizstar", p.value)
                     Assert.Equal(3 * 4 + 2, IO.File.ReadAllBytes(IO.Path.Combine(mediadir, "wizstar.vector")).Length)
