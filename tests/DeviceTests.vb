@@ -151,9 +151,10 @@ Public Class DeviceTests
         Return GetType(emulator).Assembly.GetType("blocks.emulatorglob").GetField("emu").GetValue(Nothing)
     End Function
 
-    ' Hybrid: the blocks run here, the tone is played by the board
+    ' Hybrid: the blocks run here, the tone is played by the board, and a turn keeps the board's motors turning
+    ' for the time it takes at the device's turn constant
     <Fact>
-    Public Sub HybridModePlaysOnTheBoard()
+    Public Sub HybridModePlaysAndTurnsOnTheBoard()
         App.run(Sub()
                     openblink("Board")
                     mm.doCmd("New")
@@ -163,14 +164,22 @@ Public Class DeviceTests
                     Dim t As blockC = drag.fgndItems(0)
                     action.doparam(t.bParam(0), "880", -1, True, True)
                     action.insertb(t, st, 0)
+                    drag.createfromlib(mlib.find("motion.motor.turn"), New Point(100, 100))
+                    action.doparam(drag.fgndItems(0).bParam(0), "720", -1, True, True)
+                    action.insertb(drag.fgndItems(0), t, 0)
                     curhw.runtype = runE.advanced
-                    mm.doCmd("Run")
                 End Sub)
-        App.pump(1000)
+        App.xdotool(App.clickat(tool("Run")))
         App.run(Sub()
                     Assert.Equal("Controlling", status())
                     Assert.IsType(Of boardrunC)(emu.bot)
                     Assert.Equal(880, brd.tone)
+                    Assert.Equal(500, Math.Abs(brd.ml))
+                    Assert.Equal(-brd.ml, brd.mr)
+                End Sub)
+        ' 720 degrees at 500: 38 steps of 1/6 radian, 1.9 s
+        Assert.True(App.pumpUntil(Function() brd.ml = 0, 5000))
+        App.run(Sub()
                     mm.doCmd("Stop")
                     curTab.doclose(DialogResult.No)
                     done()
@@ -322,34 +331,6 @@ Public Class DeviceTests
                     Assert.Equal(17, nxt1.Items.Count)
                     Assert.Equal("Touch,None,None,None", vplib.Globals.getETC("hw.nxt.sense"))
                     App.form.winStack.Single.cc.close()
-                    done()
-                End Sub)
-    End Sub
-
-    ' Hybrid: a turn keeps the board's motors turning for the time the turn takes at the device's turn constant
-    <Fact>
-    Public Sub HybridTurnRunsTheBoardsMotorsForItsTime()
-        App.run(Sub()
-                    openblink("Board")
-                    mm.doCmd("New")
-                    drag.createfromlib(mlib.find("block.start"), New Point(100, 100))
-                    Dim st As blockC = drag.fgndItems(0)
-                    drag.createfromlib(mlib.find("motion.motor.turn"), New Point(100, 100))
-                    action.doparam(drag.fgndItems(0).bParam(0), "720", -1, True, True)
-                    action.insertb(drag.fgndItems(0), st, 0)
-                    curhw.runtype = runE.advanced
-                End Sub)
-        App.xdotool(App.clickat(tool("Run")))
-        App.run(Sub()
-                    Assert.Equal("Controlling", status())
-                    Assert.Equal(500, Math.Abs(brd.ml))
-                    Assert.Equal(-brd.ml, brd.mr)
-                End Sub)
-        ' 720 degrees at 500: 38 steps of 1/6 radian, 1.9 s
-        Assert.True(App.pumpUntil(Function() brd.ml = 0, 5000))
-        App.run(Sub()
-                    mm.doCmd("Stop")
-                    curTab.doclose(DialogResult.No)
                     done()
                 End Sub)
     End Sub
