@@ -187,7 +187,7 @@ Public Class UIarm
             baseB.Value = uiarmm.armmod.segments(0).deg
             gripB.Value = uiarmm.armmod.segments(4).deg
             timePanel.Refresh()
-            If uiarmm.uu IsNot Nothing Then uiarmm.uu.Refresh()
+            If uiarmm.uu IsNot Nothing Then uiarmm.uu.GlControl1.Refresh()
             Panel2.Refresh()
 
             ' Servo values are sent only when doupd is set. Any exception in this method is
@@ -460,6 +460,7 @@ Public Class UIarm
         animatec = True
         loopc = False
         uiarmm.timel.curt = 0
+        atend = False
     End Sub
 
     Private Sub clearB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles clearB.Click

@@ -23,11 +23,11 @@ Public Class ArmTests
             App.form.winStack(App.form.winStack.Count - 1).cc.close()
         End While
         mm.doCmd("New")
-        drag.createfromlib(mlib.find("block.start"), New Point(100, 100))
+        drag.createfromlib(mlib.find("block.start"), New Point(300, 150))
         Dim prev As blockC = drag.fgndItems(0)
         For Each c In cls
             Dim parts = c.Split("|"c)
-            drag.createfromlib(mlib.find(parts(0)), New Point(100, 100))
+            drag.createfromlib(mlib.find(parts(0)), New Point(300, 150))
             Dim b As blockC = drag.fgndItems(0)
             For i = 1 To parts.Length - 1
                 action.doparam(b.bParam(i - 1), parts(i), -1, True, True)
@@ -58,6 +58,35 @@ Public Class ArmTests
             Next
         Next
         Return n & ":" & sum
+    End Function
+
+    ' a user's click on the block's arm parameter (xdotool): the Arm Controller it opens
+    Private Shared Function clickarm(b As blockC) As Form
+        Dim n = 0, p = b.bParam(0)
+        App.run(Sub()
+                    n = App.form.winStack.Count
+                    sheet.Refresh()
+                End Sub)
+        xdotool(clickat(sheet, New Point(p.xv + sheet.X + 5, p.y + sheet.Y + 5)))
+        Return CType(App.form.winStack(n).cc, Form)
+    End Function
+    ' a user's click on the middle of a control of the dialog f
+    Private Shared Sub click(f As Form, name As String)
+        Dim c As Control = ctl(f, name)
+        xdotool(clickat(c, New Point(c.Width \ 2, c.Height \ 2)))
+    End Sub
+    ' the pixels of the dialog's "3D Model" box as the screen shows them
+    Private Shared Function boxshot(f As Form) As String
+        Dim r = ""
+        App.run(Sub()
+                    Dim g As Control = ctl(f, "GroupBox1")
+                    Dim b As New Bitmap(g.Width, g.Height)
+                    Graphics.FromImage(b).CopyFromScreen(g.PointToScreen(Point.Empty), Point.Empty, b.Size)
+                    Dim ms As New IO.MemoryStream
+                    b.Save(ms, Imaging.ImageFormat.Bmp)
+                    r = Convert.ToBase64String(ms.ToArray)
+                End Sub)
+        Return r
     End Function
 
     ' the numbers between the brackets of a line of code
@@ -296,5 +325,95 @@ Public Class ArmTests
             curTab.doclose(DialogResult.No)
             curhw.runtype = rt
         End Sub)
+    End Sub
+
+    ' two frames made in the controller (Clear, Add, Add, the base turned) are in the file after Save, come back on
+    ' Open, and a simulated run plays them on the sheet's 3-D arm
+    <Fact>
+    Public Sub ArmFramesAreKeptInTheFileAndPlayedInARun()
+        Dim b As blockC = Nothing, f As Form, fr As String = Nothing, before As String = Nothing, rt = curhw.runtype
+        Dim fn = IO.Path.Combine(IO.Path.GetTempPath(), "armframes.12b")
+        App.run(Sub() b = program("ui.arm"))
+        f = clickarm(b)
+        click(f, "clearB")
+        click(f, "addB")
+        click(f, "addB")
+        Dim bb As Control = ctl(f, "baseB")
+        xdotool(clickat(bb, New Point(bb.Width - 25, bb.Height \ 2)), clickat(bb, New Point(bb.Width - 25, bb.Height \ 2)))
+        App.run(Sub()
+                    fr = CType(ctl(f, "framesT"), TextBox).Text
+                    Assert.Equal(2, timel.states.Count)
+                    Assert.NotEqual(timel.states(0).trn(0), timel.states(1).trn(0))
+                End Sub)
+        click(f, "OK_Button")
+        ' Save As's step once its dialog gave the name, then File > Save
+        App.run(Sub() curTab.setFile(fn, extd.dir))
+        xdotool(clickat(menu("File")))
+        xdotool(clickat(menu("File", "Save")))
+        App.run(Sub()
+                    mm.doCmd("Close")
+                    globals.parseCommandLine({"blocks.exe", fn}, True)
+                    b = _blks.Single(Function(x) x.l.clas = "ui.arm")
+                    Assert.StartsWith("frame=" & fr.Replace(vbCrLf, ";"), b.bParam(0).value)
+                    drag.createfromlib(mlib.find("gui.sim2"), New Point(600, 100))
+                    Dim g As blockC = drag.fgndItems(0)
+                    drag.fgndItems.Clear()
+                    action.doparam(g.bParam(2), "Robot Arm", -1, True, True)
+                    arm.setj(0, 0, 0, 0, 50)
+                    before = shot()
+                    curhw.runtype = runE.sim
+                    mm.doCmd("Run")
+                End Sub)
+        Assert.True(pumpUntil(Function() emulator.run))
+        Assert.True(pumpUntil(Function() Not emulator.run, 15000))
+        App.run(Sub()
+                    ' the arm ends in the pose of the last frame
+                    Dim w = fr.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)(1).Split(" "c)
+                    For i = 0 To 3
+                        Assert.InRange(arm.segments(i).deg, (CInt(w(i + 1)) + 180) Mod 360 - 182, (CInt(w(i + 1)) + 180) Mod 360 - 178)
+                    Next
+                    Assert.NotEqual(before, shot())
+                    mm.doCmd("Stop")
+                    curTab.doclose(DialogResult.No)
+                    curhw.runtype = rt
+                End Sub)
+    End Sub
+
+    ' the dialog's own 3-D model follows Play and the base slider
+    <Fact>
+    Public Sub ArmControllers3DModelFollowsPlayAndSlider()
+        Dim b As blockC = Nothing
+        App.run(Sub() b = program("ui.arm"))
+        Dim f = clickarm(b)
+        ' the time put at the start with a click on the timeline
+        xdotool(clickat(ctl(f, "timePanel"), New Point(10, 100)))
+        Dim s0 = boxshot(f)
+        click(f, "playB")
+        App.pump(1000)
+        click(f, "pauseB")
+        Dim s1 = boxshot(f)
+        Assert.NotEqual(s0, s1)
+        Dim bb As Control = ctl(f, "baseB")
+        xdotool(clickat(bb, New Point(bb.Width - 25, bb.Height \ 2)))
+        Assert.NotEqual(s1, boxshot(f))
+        click(f, "Cancel_Button")
+        App.run(Sub() curTab.doclose(DialogResult.No))
+    End Sub
+
+    ' Restart, once Play has reached the end, plays from the beginning again
+    <Fact>
+    Public Sub ArmRestartAfterTheEndPlaysAgain()
+        Dim b As blockC = Nothing
+        App.run(Sub() b = program("ui.arm|frame=0.1 10 20 30 40 1;2 50 60 70 80 1 length=3 4.75 4.75 5.75 1.0 name=_a_ servo=0 -90 90;1 -90 90;2 -90 90;3 -90 90;4 -90 90"))
+        Dim f = clickarm(b)
+        click(f, "playB")
+        Assert.True(pumpUntil(Function() CType(f, UIarm).atend))
+        click(f, "restartB")
+        App.run(Sub()
+                    Assert.InRange(timel.curt, 0.02, 1.5)
+                    Assert.False(CType(f, UIarm).atend)
+                End Sub)
+        click(f, "Cancel_Button")
+        App.run(Sub() curTab.doclose(DialogResult.No))
     End Sub
 End Class
