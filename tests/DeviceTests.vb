@@ -186,6 +186,31 @@ Public Class DeviceTests
                 End Sub)
     End Sub
 
+    ' Device mode after a simulator run: Run loads the board on the port, not the simulated link
+    <Fact>
+    Public Sub DeviceRunAfterASimulatorRunLoadsTheBoard()
+        Dim n As Integer
+        App.run(Sub()
+                    openblink("Board")
+                    curhw.runtype = runE.sim
+                End Sub)
+        App.xdotool(App.clickat(tool("Run")))
+        App.run(Sub() Assert.IsType(Of simulateC)(d.com))
+        App.xdotool(App.clickat(tool("Stop")))
+        App.run(Sub()
+                    curhw.runtype = runE.device
+                    n = brd.loads
+                End Sub)
+        App.xdotool(App.clickat(tool("Run")))
+        App.pumpUntil(Function() status() = "Running")
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Equal(n + 1, brd.loads)
+                    mm.doCmd("Stop")
+                    done()
+                End Sub)
+    End Sub
+
     ' RobotSim: the runner links to the simulator at the address of the setting simaddr
     <Fact>
     Public Sub RobotSimRunsAtTheAddressOfItsSetting()

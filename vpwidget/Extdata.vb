@@ -445,18 +445,13 @@ Namespace vpwidget
         End Sub
 
         ''' <summary>
-        ''' The link to device d: the simulated one when it already has it, else the serial link to
-        ''' the board on its port (opening it resets the board), else the plain link (no device is
-        ''' connected).
+        ''' The link to device d: the serial link to the board on its port (opening it resets the
+        ''' board), else the plain link (no device is connected). A simulator run puts its
+        ''' simulated link in place of it.
         ''' </summary>
         Public Function getcom(ByVal d As compilerC) As U_com
-            Dim c As U_com
-            If d.com IsNot Nothing AndAlso TypeOf d.com Is simulateC Then
-                c = d.com
-            Else
-                c = serialC.open(d.portd.port)
-                If c Is Nothing Then c = New U_com
-            End If
+            Dim c As U_com = serialC.open(d.portd.port)
+            If c Is Nothing Then c = New U_com
             c.myd = d
             Return c
         End Function
