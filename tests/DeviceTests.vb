@@ -289,6 +289,46 @@ Public Class DeviceTests
                 End Sub)
     End Sub
 
+    ' GUI blocks (Debug > Insert) are comments in the Arduino's and the NXT's code: the program compiles on both,
+    ' the terminal shows the board's answer, and the program's file reopens with both blocks
+    <Fact>
+    Public Sub GuiBlocksCompileOnTheArduinoAndTheNxtAndReopen()
+        Dim f = IO.Path.Combine(IO.Path.GetTempPath, "gui" & Guid.NewGuid.ToString("N") & ".12b")
+        App.run(Sub()
+                    openblink("Board", "Nano")
+                    mm.doCmd("New")
+                    drag.createfromlib(mlib.find("block.start"), New Point(400, 300))
+                    Dim st As blockC = drag.fgndItems(0)
+                    For i = 1 To 2
+                        drag.createfromlib(mlib.find("block.wait_time"), New Point(400, 300))
+                        action.insertb(drag.fgndItems(0), st, 0)
+                    Next
+                End Sub)
+        For Each item In {"Insert Terminal", "Insert View Values"}
+            App.xdotool(App.clickat(menu("Debug")))
+            App.xdotool(App.clickat(menu("Debug", item)))
+        Next
+        App.xdotool(App.clickat(tool("Run")))
+        App.pumpUntil(Function() status() = "Running" OrElse drw.drawPausedParams.Count > 0, 60000)
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Contains("program started (", extd.getterminal(0))
+                    codeGenC.save12b(f, extd.dir)
+                    curTab.doclose(DialogResult.No)
+                    globals.gfn = f
+                    globals.loadgfn()
+                    Assert.Equal({"block.start", "gui.terminal", "gui.values"}, gettop.Select(Function(b) b.l.clas).OrderBy(Function(c) c))
+                    mm.doCmd("Hardware Manager")
+                    CType(ctl("dev_tab"), TabControl).SelectedIndex = 3
+                    CType(ctl("OK_Button"), Button).PerformClick()
+                    mm.doCmd("Run")
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
+                    curTab.doclose(DialogResult.No)
+                    done()
+                End Sub)
+    End Sub
+
     ' on the Arduino a program of more than nine blocks needs a licence: Run shows the refusal, and the status
     ' does not say that it runs
     <Fact>
