@@ -255,8 +255,9 @@ Public Class InteractC : Implements hform
                 action.attachblock2(selected(0), cur)
             End If
             cur = selected(0)
-            cur.bParam(pnum).value = val
-            If vnum > 0 Then cur.bParam(vnum).value = vals
+            ' set as a typed value is, so a visual parameter (the turn's angle) shows it too
+            cur.bParam(pnum).setcode(Nothing, val)
+            If vnum > 0 Then cur.bParam(vnum).setcode(Nothing, vals)
         Next
         action.setmilestone()
         drag.clear()

@@ -647,22 +647,24 @@ Public Module globals
 
     ''' <summary>
     ''' Returns True when the key was handled. The topmost open dialog gets Enter (accept button)
-    ''' and Escape (cancel button) before any other handling, but for the Enter of a text box.
+    ''' and Escape (cancel button) before any other handling.
     ''' </summary>
     Public Function dokey(ByRef res As Boolean, ByVal fm As Form, ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
         Dim c As Control
         Try
             c = getactive(fm)
-            ' A text box other than the sheet's parameter box and a grid's cell takes Enter and Tab
-            ' itself, before a dialog's buttons: its own KeyDown, then the next field.
+            ' A text box other than the sheet's parameter box and a grid's cell takes Tab itself,
+            ' and Enter with no dialog open: its own KeyDown, then the next field.
             If TypeOf (c) Is TextBox AndAlso c IsNot tb AndAlso Not TypeOf (c) Is IDataGridViewEditingControl Then
-                If keyData = Keys.Enter OrElse keyData = Keys.Tab Then Return False
+                If keyData = Keys.Tab OrElse (keyData = Keys.Enter AndAlso mm.winStack.Count = 0) Then Return False
             End If
             If mm.winStack.Count > 0 Then
                 With mm.winStack(mm.winStack.Count - 1)
                     Select Case keyData
                         Case Keys.Enter
                             If .acb Is Nothing Then Exit Select
+                            ' a multiline box that accepts Return takes the line break (below)
+                            If TypeOf (c) Is TextBox AndAlso CType(c, TextBox).Multiline AndAlso CType(c, TextBox).AcceptsReturn Then Exit Select
                             .acb.PerformClick()
                             Return True
                         Case Keys.Escape

@@ -134,12 +134,24 @@ Public Class DeviceTests
                     brd.setsensor(2, 77)
                 End Sub)
         App.pump(800)
+        Dim n As Integer
         App.run(Sub()
                     Assert.Equal("77", emu.bot.sensors(2).val)
                     brd.setsensor(2, 0)
-                    Dim n = globals._blks.Count
-                    CType(ctl("insertB"), Button).PerformClick()
-                    Assert.Equal(n + 2, globals._blks.Count)
+                    n = globals._blks.Count
+                End Sub)
+        ' Forward, Right, Forward and Insert: the turn block shows the angle its code and the simulator use
+        Dim bt = Function(c As String) App.clickat(ctl(c), New Point(5, 5))
+        App.xdotool("windowfocus " & App.form.Handle.ToString, bt("Button2"), bt("Button1"), bt("Button2"), bt("insertB"))
+        App.run(Sub()
+                    Assert.Equal(n + 5, globals._blks.Count)
+                    Dim turn = globals._blks.Single(Function(b) b.nameArg = "turn $ degrees at $").bParam(0)
+                    Assert.Equal("100", turn.value)
+                    Assert.Equal("100", turn.vp.value)
+                End Sub)
+        ' the last move runs out (1 s) and stops the motors
+        Assert.True(App.pumpUntil(Function() brd.ml = 0, 5000))
+        App.run(Sub()
                     CType(ctl("OK_Button"), Button).PerformClick()
                     Assert.Equal(0, App.form.winStack.Count)
                     done()

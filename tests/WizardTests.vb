@@ -127,17 +127,34 @@ Public Class WizardTests
         End Sub)
     End Sub
 
+    ' the tune wizard: F# from its keyboard, "ab" typed and Enter press OK; the tune's string stays on one line
     <Fact>
-    Public Sub MoveAndVisionWizardsSetTheValue()
+    Public Sub ScoreEnterPressesOKAndTheTuneStaysOnOneLine()
+        Dim f As Form = Nothing
+        App.run(Sub() f = openw("sound.play_score"))
+        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "keyboardP", 155, 20), clickat(f, "scoreT", 400, 40), "type ab", "key Return")
         App.run(Sub()
-            For Each cls In {"motion.motor.turn", "ui.opencv"}
-                    Dim f = openw(cls)
-                settext(f, "valueT", "45")
-                press(f, "OK_Button")
-                Assert.Equal("45", p.value)
-                remove(b)
-            Next
-        End Sub)
+                    Assert.DoesNotContain(App.form.winStack, Function(x) x.cc Is f)
+                    Assert.Equal("""cdefgf#ab""", p.value)
+                    Dim fn = IO.Path.Combine(IO.Path.GetTempPath(), "wiz-tune.12b")
+                    codeGenC.save12b(fn, vpwidget.globals.extd.dir)
+                    Assert.Contains("_snd.play(string(""cdefgf#ab""))", IO.File.ReadAllText(fn))
+                End Sub)
+    End Sub
+
+    ' the move, vision and colour wizards: a number typed into the box and Enter press OK, the block keeps it
+    <Fact>
+    Public Sub MoveVisionAndColourWizardsTakeANumberAndEnter()
+        For Each w In {({"motion.motor.turn", "valueT"}), ({"ui.opencv", "valueT"}), ({"create.color", "colorT"})}
+            Dim f As Form = Nothing
+            App.run(Sub() f = openw(w(0)))
+            App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, w(1), 5, 5), "key ctrl+a", "type 45", "key Return")
+            App.run(Sub()
+                        Assert.DoesNotContain(App.form.winStack, Function(x) x.cc Is f)
+                        Assert.Equal("45", p.value)
+                        remove(b)
+                    End Sub)
+        Next
     End Sub
 
     <Fact>
@@ -279,16 +296,18 @@ Public Class WizardTests
         Return String.Format("mousemove {0} {1} click 1", pt.X, pt.Y)
     End Function
 
-    ' The vector wizard: a name and Enter load that drawing, the points clicked next are saved under the name at OK.
+    ' The vector wizard: a name and Tab load that drawing, the points clicked next are saved under the name when
+    ' Enter in the name box presses OK.
     <Fact>
-    Public Sub VectorNameTakesEnterAndTheDrawingMadeNextIsSaved()
+    Public Sub VectorNameTabLoadsAndEnterSavesTheDrawing()
         Dim f As Form = Nothing
         App.run(Sub() f = openw("ui.vector"))
         ' the window has the keyboard, as a window manager gives it to the window clicked
-        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "filen", 5, 5), "type wizstar", "key Return")
+        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "filen", 5, 5), "type wizstar", "key Tab")
         Assert.IsType(Of pickVec)(App.form.winStack.Last.cc)
-        App.xdotool(clickat(f, "pic", 30, 30), clickat(f, "pic", 120, 60), clickat(f, "OK_Button", 5, 5))
+        App.xdotool(clickat(f, "pic", 30, 30), clickat(f, "pic", 120, 60), clickat(f, "filen", 5, 5), "key Return")
         App.run(Sub()
+                    Assert.DoesNotContain(App.form.winStack, Function(x) x.cc Is f)
                     Assert.Equal("wizstar", p.value)
                     Assert.Equal(3 * 4 + 2, IO.File.ReadAllBytes(IO.Path.Combine(mediadir, "wizstar.vector")).Length)
                 End Sub)
@@ -312,12 +331,13 @@ Public Class WizardTests
         End Sub)
     End Sub
 
+    ' the simulator's field: Enter starts the next wall's line, OK keeps them all
     <Fact>
     Public Sub SimulatorWallsOnePerLine()
+        Dim f As Form = Nothing
+        App.run(Sub() f = openw("ui.sim"))
+        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "TextBox1", 5, 5), "key ctrl+a", "type ""line 0,0 50,0""", "key Return", "type ""line 0,0 0,50""", clickat(f, "OK_Button", 5, 5))
         App.run(Sub()
-            Dim f = openw("ui.sim")
-            settext(f, "TextBox1", "line 0,0 50,0" & vbLf & "line 0,0 0,50")
-            press(f, "OK_Button")
             Assert.Equal("line 0,0 50,0;line 0,0 0,50", p.value)
             Assert.Equal(2, CType(ctl(p.vp, "diteml"), IList).Count)
         End Sub)
