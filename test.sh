@@ -15,7 +15,7 @@ export MONO_IOMAP=all
 # Each test class runs in a program of its own, started afresh, as its jobs begin from the program's start.
 # A runner is stopped once it has printed its summary: a thread the program leaves running must not hang CI.
 total=0; failed=0
-# A class whose run Mono's runtime itself ends with a SIGSEGV (not the program's fault) runs once more.
+# A class whose run Mono's runtime itself ends with a SIGSEGV or SIGABRT (not the program's fault) runs once more.
 for cls in $(sed -nE 's/^Public Class ([A-Za-z]+Tests)$/\1/p' tests/*.vb); do
  for try in 1 2; do
   out=$(mktemp); export HOME="$(mktemp -d)"
@@ -29,7 +29,7 @@ for cls in $(sed -nE 's/^Public Class ([A-Za-z]+Tests)$/\1/p' tests/*.vb); do
   done
   kill $pid $xpid 2>/dev/null; wait $pid $xpid 2>/dev/null
   cat "$out"
-  grep -qE "Total: [0-9]+" "$out" || ! grep -q "Got a SIGSEGV" "$out" && break
+  grep -qE "Total: [0-9]+" "$out" || ! grep -qE "Got a SIG(SEGV|ABRT)" "$out" && break
  done
   line=$(grep -E "Total: [0-9]+" "$out" | tail -1)
   if [ -z "$line" ]; then failed=$((failed + 1)); echo "$cls: no result"; continue; fi
