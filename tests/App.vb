@@ -58,14 +58,36 @@ Public Module App
         Return ok
     End Function
 
-    ' a mouse event of the kind down, move or up at p on the sheet, through the sheet's own handlers
-    Public Sub mouse(kind As String, p As Point, Optional bt As MouseButtons = MouseButtons.Left)
-        Dim e As New MouseEventArgs(bt, 1, p.X, p.Y, 0)
-        Select Case kind
-            Case "down" : sheet.MouseDowne(sheet, e)
-            Case "move" : sheet.MouseMovee(sheet, e) : sheet.Refresh()
-            Case "up" : sheet.MouseUpe(sheet, e)
-        End Select
+    ' a user's mouse event of the kind down, move or up at point p of control c (the sheet unless named), sent with
+    ' xdotool; the window handles its events until c had it
+    Public Sub mouse(kind As String, p As Point, Optional bt As MouseButtons = MouseButtons.Left, Optional c As Control = Nothing)
+        Dim s As Point, b = If(bt = MouseButtons.Right, 3, If(bt = MouseButtons.Middle, 2, 1))
+        run(Sub()
+                If c Is Nothing Then c = sheet
+                s = c.PointToScreen(p)
+            End Sub)
+        If kind = "move" AndAlso Control.MousePosition = s Then Return
+        send(c, "Mouse" & StrConv(kind, VbStrConv.ProperCase) & p.ToString, String.Format("mousemove {0} {1}", s.X, s.Y) & If(kind = "move", "", String.Format(" mouse{0} {1}", kind, b)))
+    End Sub
+    Private want As Control, wantev As String, got As Boolean, hooked As New HashSet(Of Control)
+    Private Sub seen(c As Control, ev As String)
+        If c Is want AndAlso ev = wantev Then got = True
+    End Sub
+    ' sends the xdotool command cmd; the window handles its events until control c had the event ev (MouseDown,
+    ' MouseMove, MouseUp, each with its point, or KeyDown or Click), after the program's own handlers
+    Private Sub send(c As Control, ev As String, cmd As String)
+        run(Sub()
+                If hooked.Add(c) Then
+                    AddHandler c.MouseDown, Sub(o, e) seen(c, "MouseDown" & e.Location.ToString)
+                    AddHandler c.MouseMove, Sub(o, e) seen(c, "MouseMove" & e.Location.ToString)
+                    AddHandler c.MouseUp, Sub(o, e) seen(c, "MouseUp" & e.Location.ToString)
+                    AddHandler c.KeyDown, Sub() seen(c, "KeyDown")
+                    AddHandler c.Click, Sub() seen(c, "Click")
+                End If
+                want = c : wantev = ev : got = False
+            End Sub)
+        Process.Start("xdotool", cmd).WaitForExit()
+        If Not pumpUntil(Function() got) Then Throw New TimeoutException(ev & " did not reach " & c.Name & ": xdotool " & cmd)
     End Sub
 
     ' a press at a, moves in steps to b (the sheet paints between them), a release at b
@@ -140,11 +162,21 @@ Public Module App
         Dim pi = f.GetType.GetProperty(name, NP)
         Return If(pi IsNot Nothing, pi.GetValue(f), f.GetType.GetField(name, NP).GetValue(f))
     End Function
+    ' a user's click at the middle of the button name of dialog f
     Public Sub press(f As Object, name As String)
-        CType(ctl(f, name), Button).PerformClick()
+        Dim c As Button = ctl(f, name), s As Point
+        run(Sub() s = c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2)))
+        send(c, "Click", String.Format("mousemove {0} {1} click 1", s.X, s.Y))
     End Sub
-    ' the protected On<ev> handler of control c
-    Public Sub raise(c As Object, ev As String, e As EventArgs)
-        c.GetType.GetMethod("On" & ev, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
+    ' a user's input that reaches control c as its event ev: a mouse event (MouseDown, MouseMove, MouseUp) at e's
+    ' point with e's button, or KeyDown of e's key, sent with xdotool
+    Public Sub raise(c As Control, ev As String, e As EventArgs)
+        If TypeOf e Is MouseEventArgs Then
+            Dim m As MouseEventArgs = e
+            mouse(ev.Substring(5).ToLower, m.Location, m.Button, c)
+        Else
+            Dim k = CType(e, KeyEventArgs).KeyCode
+            send(c, ev, "key " & If(k >= Keys.D0 AndAlso k <= Keys.D9, CStr(k - Keys.D0), k.ToString))
+        End If
     End Sub
 End Module

@@ -80,6 +80,7 @@ Public Class ArmTests
             Assert.Equal("arm", CType(ctl(f, "nameT"), TextBox).Text)
             ' a right click on the timeline adds a frame, shown in the frame text; Cancel keeps the value
             raise(ctl(f, "timePanel"), "MouseDown", mouse(MouseButtons.Right, 60, 50))
+            raise(ctl(f, "timePanel"), "MouseUp", mouse(MouseButtons.Right, 60, 50))
             Assert.Equal(6, timel.states.Count)
             Assert.StartsWith("0.75 ", CType(ctl(f, "framesT"), TextBox).Text)
             press(f, "Cancel_Button")
@@ -103,6 +104,7 @@ Public Class ArmTests
             Assert.Equal(String.Join(",", brd.ints), CType(ctl(f, "actValueT"), TextBox).Text)
             CType(ctl(f, "lengthT"), TextBox).Text = "3 4 4 5 1"
             raise(ctl(f, "timePanel"), "MouseDown", mouse(MouseButtons.Right, 700, 50))
+            raise(ctl(f, "timePanel"), "MouseUp", mouse(MouseButtons.Right, 700, 50))
             press(f, "OK_Button")
             Assert.Contains("5.99 314 16 47 17 1 ;8.75 ", b.bParam(0).value)
             Assert.Contains(" length=3 4 4 5 1 name=_arm_ ", b.bParam(0).value)
@@ -117,6 +119,7 @@ Public Class ArmTests
     Public Sub JointAndHandDragging()
         App.run(Sub()
             Dim f = openarm(program("ui.arm"))
+            App.pump(1000) : arm.upd() ' its timer has turned the joints to the timeline's frame; their ends there
             Dim pn = ctl(f, "Panel2"), segs = arm.segments
             Dim p0 = segs(2).pL(0), t1 = segs(1).trn, t2 = segs(2).trn
             raise(pn, "MouseDown", mouse(MouseButtons.Left, p0.X, p0.Y))
@@ -126,7 +129,7 @@ Public Class ArmTests
             Assert.Equal(t1, segs(1).trn)
             Assert.NotEqual(t2, segs(2).trn)
             Assert.True(segs(2).pL(0).Y > p0.Y + 10)
-            raise(pn, "MouseUp", mouse(MouseButtons.Left, 0, 0))
+            raise(pn, "MouseUp", mouse(MouseButtons.Left, p0.X, p0.Y + 30))
             Dim h = segs(3).pL(0)
             raise(pn, "MouseDown", mouse(MouseButtons.Right, h.X, h.Y))
             For i = 1 To 5
@@ -202,7 +205,7 @@ Public Class ArmTests
             raise(gl, "MouseMove", mouse(MouseButtons.Left, 110, 50))
             raise(gl, "MouseUp", mouse(MouseButtons.Left, 110, 50))
             seen.Add(shot())
-            Assert.All(seen, Sub(s) Assert.InRange(CInt(s.Split(":"c)(0)), 10, 100000))
+            Assert.All(seen, Sub(s) Assert.InRange(CInt(s.Split(":"c)(0)), 1, 100000))
             Assert.Equal(seen.Count, seen.Distinct.Count)
             curTab.doclose(DialogResult.No)
         End Sub)

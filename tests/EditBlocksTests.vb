@@ -1,5 +1,5 @@
-' Editing blocks on the sheet as a user does it: drags from the palette through the sheet's own
-' mouse handlers, the Edit menu commands, the right-click menu and the Find window.
+' Editing blocks on the sheet as a user does it: drags from the palette with the mouse (xdotool),
+' the Edit menu commands, the right-click menu and the Find window.
 Public Class EditBlocksTests
     Private Shared Function onsheet(b As blocks.blockC, dx As Integer, dy As Integer) As Point
         Return New Point(b.bx + sheet.X + dx, b.by + sheet.Y + dy)

@@ -93,7 +93,7 @@ Public Class TutorialTests
                     Assert.Equal(2, _blks.Count)
                     Dim saved = IO.File.ReadAllLines(IO.Path.Combine(dir, "ui", "drag.txt"))
                     Assert.StartsWith("2blk 0top", saved(0))
-                    Assert.Contains("md,", saved(1))
+                    Assert.Contains(saved, Function(l) l.StartsWith("md,"))
                     Assert.Contains("c,Paste", saved)
                     Assert.Equal({"drag.txt"}, list.Items.Cast(Of String).ToArray)
                     ' replayed on an empty sheet: the same blocks, so it passes

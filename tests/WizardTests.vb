@@ -45,7 +45,7 @@ Public Class WizardTests
         App.run(Sub()
             Dim f = openw("create.color")
             For Each c As Control In CType(ctl(f, "HScrollBar1"), Control).Parent.Controls
-                If "red".Equals(c.Tag) Then CType(c, Button).PerformClick()
+                If "red".Equals(c.Tag) Then xdotool(App.clickat(c, New Point(5, 5)))
             Next
             press(f, "OK_Button")
             Assert.Equal("16711680", p.value)
@@ -117,6 +117,7 @@ Public Class WizardTests
                 Dim kb As Control = ctl(f, "keyboardP")
                 kb.Refresh()
                 raise(kb, "MouseDown", mouse(5, kb.Height - 5))
+                raise(kb, "MouseUp", mouse(5, kb.Height - 5))
                 CType(ctl(f, "scoreT"), TextBox).AppendText(" ")
                 press(f, "OK_Button")
                 Assert.Equal("""c """, p.value)
@@ -255,6 +256,7 @@ Public Class WizardTests
         App.run(Sub()
             IO.Directory.CreateDirectory(mediadir)
             Dim f = openw("ui.sprite")
+            raise(ctl(f, "pic"), "MouseDown", mouse(9, 1))
             raise(ctl(f, "pic"), "MouseUp", mouse(9, 1))
             settext(f, "filen", "wizspr")
             press(f, "OK_Button")
@@ -264,6 +266,7 @@ Public Class WizardTests
             Assert.Contains("wizspr.sprite", saved().OuterXml)
             remove(b)
             f = openw("ui.vector")
+            raise(ctl(f, "pic"), "MouseDown", mouse(10, 10))
             raise(ctl(f, "pic"), "MouseUp", mouse(10, 10))
             settext(f, "filen", "wizvec")
             press(f, "OK_Button")
@@ -356,11 +359,11 @@ Public Class WizardTests
                 fs.Add(drag.fgndItems(0))
             Next
             Dim f = openw("block.sync")
-            Dim rec As Button = ctl(f, "recb")
-            rec.PerformClick()
-            raise(rec, "KeyDown", New KeyEventArgs(Keys.D2))
+            xdotool(clickat(f, "eventT", 5, 5)) ' the window takes the keys once its text box was clicked
+            press(f, "recb")
+            raise(ctl(f, "recb"), "KeyDown", New KeyEventArgs(Keys.D2))
             Threading.Thread.Sleep(120)
-            raise(rec, "KeyDown", New KeyEventArgs(Keys.D1))
+            raise(ctl(f, "recb"), "KeyDown", New KeyEventArgs(Keys.D1))
             press(f, "OK_Button")
             Dim t1 = b.nB(0), t2 = t1.nB(0)
             Assert.Equal({"block.timed_task", "spin"}, {t1.l.clas, t1.bParam(1).value})
