@@ -70,44 +70,50 @@ Public Class EditBlocksTests
 
     <Fact>
     Public Sub UndoAndRedoGiveBackEachStepAlsoAfterSwitchingTabs()
-        Dim tab0 As blocks.tabC = Nothing
+        Dim tab0 As blocks.tabC = Nothing, before As List(Of blocks.blockC) = Nothing, at As Point, p As blocks.param = Nothing
+        Dim top = Function() _blks.Find(Function(b) b.nameArg = "start")
         App.run(Sub()
-                    Dim before = ready()
+                    before = ready()
                     tab0 = curTab
-                    Dim st = startwait()
-                    Dim at As Point = st.loc
-                    App.form.doCmd("Undo")
+                    at = startwait().loc
+                End Sub)
+        ' the keys go through the window's own loop, so they are sent outside App.run
+        xdotool("key ctrl+z")
+        App.run(Sub()
                     Assert.Equal(1, _blks.Count)
-                    Dim top As blocks.blockC = _blks(0)
-                    Assert.Null(top.nB(0))
-                    Assert.Equal(at, top.loc)
-                    App.form.doCmd("Redo")
-                    top = _blks.Find(Function(b) b.nameArg = "start")
-                    Assert.Equal("wait $ ms", top.nB(0).nameArg)
-                    Assert.Equal(at, top.loc)
+                    Assert.Null(_blks(0).nB(0))
+                    Assert.Equal(at, _blks(0).loc)
+                End Sub)
+        xdotool("key ctrl+y")
+        App.run(Sub()
+                    Assert.Equal("wait $ ms", top().nB(0).nameArg)
+                    Assert.Equal(at, top().loc)
                     ' an edit of the wait's parameter is one more step
-                    Dim p As blocks.param = top.nB(0).bParam(0)
+                    p = top().nB(0).bParam(0)
                     sheet.Refresh()
                     mouse("down", New Point(p.xs + 3, p.ymid))
                     mouse("up", New Point(p.xs + 3, p.ymid))
                     Assert.Same(p, drag.clickedParam)
-                    tb.Text = "250"
-                    sheet.textboxGotEnter(Nothing, Nothing)
+                End Sub)
+        xdotool("type 250", "key Return")
+        App.run(Sub()
                     Assert.Equal("250", p.value)
                     ' the value is checked by its type: a duration must be above 0
                     Assert.ThrowsAny(Of Exception)(Sub() p.setcode(Nothing, "0", True))
                     Assert.Equal("250", p.value)
                     ' another tab has a history of its own
                     blocks.tabC.createNewTab()
-                    App.form.doCmd("Undo")
+                End Sub)
+        xdotool("key ctrl+z")
+        App.run(Sub()
                     Assert.Equal(0, _blks.Count)
                     blocks.tabC.switchto(tab0)
-                    App.form.doCmd("Undo")
-                    top = _blks.Find(Function(b) b.nameArg = "start")
-                    Assert.Equal("100", top.nB(0).bParam(0).value)
-                    App.form.doCmd("Redo")
-                    top = _blks.Find(Function(b) b.nameArg = "start")
-                    Assert.Equal("250", top.nB(0).bParam(0).value)
+                End Sub)
+        xdotool("key ctrl+z")
+        App.run(Sub() Assert.Equal("100", top().nB(0).bParam(0).value))
+        xdotool("key ctrl+y")
+        App.run(Sub()
+                    Assert.Equal("250", top().nB(0).bParam(0).value)
                     ' close the other tab again (unchanged, so without a question)
                     Dim other = globals.tabL.Find(Function(t) t IsNot tab0)
                     blocks.tabC.switchto(other)
@@ -119,8 +125,9 @@ Public Class EditBlocksTests
 
     <Fact>
     Public Sub CopyPasteCutRoundTripThroughTheClipboardInBothFormats()
+        Dim before As List(Of blocks.blockC) = Nothing, n As Integer
         App.run(Sub()
-                    Dim before = ready()
+                    before = ready()
                     Dim st = startwait()
                     ' a lasso (right-drag on the sheet) selects both blocks
                     mouse("down", onsheet(st, -10, -10), MouseButtons.Right)
@@ -128,24 +135,30 @@ Public Class EditBlocksTests
                     mouse("move", onsheet(st, 120, 60), MouseButtons.Right)
                     mouse("up", onsheet(st, 120, 60), MouseButtons.Right)
                     Assert.Equal(2, selected.Count)
-                    App.form.doCmd("Copy")
+                End Sub)
+        xdotool("key ctrl+c")
+        App.run(Sub()
                     Dim d As IDataObject = Clipboard.GetDataObject()
                     ' the block XML under the program's own format, beside the text
                     Assert.Contains(d.GetFormats(), Function(f) f <> DataFormats.Text AndAlso CStr(d.GetData(f)).Contains("wait $ ms"))
                     Assert.Contains("waitcnt", CStr(d.GetData(DataFormats.Text)))
-                    Dim n = _blks.Count
-                    App.form.doCmd("Paste")
+                    n = _blks.Count
+                End Sub)
+        xdotool("key ctrl+v")
+        App.run(Sub()
                     Assert.Equal(n + 2, _blks.Count)
                     Dim copy As blocks.blockC = selected(0)
                     Assert.Equal("start", copy.nameArg)
                     Assert.Equal("wait $ ms", copy.nB(0).nameArg)
                     ' Cut takes the copy off the sheet; Undo brings it back
                     selected.Clear() : selected.Add(copy) : selected.Add(copy.nB(0))
-                    App.form.doCmd("Cut")
-                    Assert.Equal(n, _blks.Count)
-                    App.form.doCmd("Undo")
-                    Assert.Equal(n + 2, _blks.Count)
-                    App.form.doCmd("Select All")
+                End Sub)
+        xdotool("key ctrl+x")
+        App.run(Sub() Assert.Equal(n, _blks.Count))
+        xdotool("key ctrl+z")
+        App.run(Sub() Assert.Equal(n + 2, _blks.Count))
+        xdotool("key ctrl+a")
+        App.run(Sub()
                     Assert.Equal(_blks.Count, selected.Count)
                     cleanup(before)
                 End Sub)
@@ -158,23 +171,21 @@ Public Class EditBlocksTests
                     dragto(libpt("sensors", "pins.set_high"), New Point(400, 300))
                     Dim b As blocks.blockC = _blks(_blks.Count - 1)
                     Dim pt = onsheet(b, 3, 3)
-                    Dim item = Function(t As String) As ToolStripItem
+                    ' the item of the menu that a right click on the block opened, clicked
+                    Dim item = Sub(t As String)
                                    mouse("down", pt, MouseButtons.Right)
                                    mouse("up", pt, MouseButtons.Right)
-                                   For Each it As ToolStripItem In ctxMenuStrip.Items
-                                       If it.Text = t Then ctxMenuStrip.Close() : Return it
-                                   Next
-                                   ctxMenuStrip.Close()
-                                   Return Nothing
-                               End Function
-                    Assert.False(item("Paste") Is Nothing)
-                    item("pin $ low").PerformClick()
+                                   Dim it = ctxMenuStrip.Items.Cast(Of ToolStripItem).First(Function(x) x.Text = t)
+                                   If t = "Paste" Then ctxMenuStrip.Close() Else xdotool(clickat(it))
+                               End Sub
+                    item("Paste")
+                    item("pin $ low")
                     Assert.Equal("pin $ low", b.nameArg)
-                    item("Toggle Breakpoint").PerformClick()
+                    item("Toggle Breakpoint")
                     Assert.True(b.breakpoint)
-                    item("Convert block to comment").PerformClick()
+                    item("Convert block to comment")
                     Assert.True(b.commented)
-                    item("Restore block from comment").PerformClick()
+                    item("Restore block from comment")
                     Assert.False(b.commented)
                     b.breakpoint = False
                     cleanup(before)
@@ -279,7 +290,7 @@ Public Class EditBlocksTests
                     App.form.doCmd("Find")
                     Dim f As blocks.findC = Application.OpenForms.OfType(Of blocks.findC)().First()
                     f.Controls.Find("keywordT", True)(0).Text = "wait"
-                    CType(f.Controls.Find("findB", True)(0), Button).PerformClick()
+                    press(f, "findB")
                     Dim idx As New blocks.indexC("wait")
                     For Each b In _blks
                         b.matches(idx)

@@ -97,7 +97,7 @@ Public Class GuiTests
                     ctl(dso, "mtab").SelectedIndex = 1
                     ctl(dso, "minT").Text = "-2"
                     ctl(dso, "maxT").Text = "1234.5"
-                    ctl(dso, "OK_Button").PerformClick()
+                    press(dso, "OK_Button")
                     Assert.Equal("""view=[x(min=-2,max=1234.5)],timescale=1s""", g.paramNamed("cfg").value)
                     Assert.Equal("""Speed""", g.paramNamed("title").value)
 
@@ -110,9 +110,9 @@ Public Class GuiTests
                     Assert.True(pl.GetItemChecked(3))
                     pl.SelectedIndex = 1
                     ctl(lsa, "pinN").Text = "clk"
-                    ctl(lsa, "chPin").PerformClick()
+                    press(lsa, "chPin")
                     pl.SetItemChecked(7, True)
-                    ctl(lsa, "OK_Button").PerformClick()
+                    press(lsa, "OK_Button")
                     Assert.Equal("""view=io(bits=[0,1clk,2,3,7]),timescale=1ms""", l.paramNamed("cfg").value)
                     ready()
                 End Sub)
@@ -141,7 +141,7 @@ Public Class GuiTests
                     click(New Point(g.cgui.rect.X + 10, g.cgui.rect.Y + 5))
                     Dim vl As CheckedListBox = ctl(top(), "varL")
                     vl.SetItemChecked(vl.Items.IndexOf("x"), True)
-                    ctl(top(), "OK_Button").PerformClick()
+                    press(top(), "OK_Button")
                     mm.doCmd("Run")
                 End Sub)
         App.pump(6000)
@@ -154,7 +154,7 @@ Public Class GuiTests
                     ctl(top(), "autoC").Checked = False
                     ctl(top(), "minT").Text = "0"
                     ctl(top(), "maxT").Text = "1234"
-                    ctl(top(), "OK_Button").PerformClick()
+                    press(top(), "OK_Button")
                 End Sub)
         App.pump(2000)
         Assert.Equal(0, blue(0, 1, True))
@@ -385,7 +385,7 @@ Public Class GuiTests
                     g = ctl(top(), "varV")
                     edit(g, 0, 1, "how fast")
                     edit(g, 0, 0, "speed")
-                    ctl(top(), "OK_Button").PerformClick()
+                    press(top(), "OK_Button")
                     Assert.Contains("long speed':how fast", UIcodeGen.cgd("var"))
                     ' Arrays: a name typed into the empty row (keys of a user, on the screen); one removed just after
                     click(row(2))
@@ -403,7 +403,7 @@ Public Class GuiTests
         xdo(Function() cell(g, 0, Function(x) "tmp".Equals(x.Cells(0).Value)))
         xdo(Function() rb.PointToScreen(New Point(rb.Width \ 2, rb.Height \ 2)))
         App.run(Sub()
-                    ctl(top(), "OK_Button").PerformClick()
+                    press(top(), "OK_Button")
                     sheet.Refresh()
                     Assert.Equal("buf[10]", shown("arrayT"))
                     ' Import: Browse picks a file (the file dialog answered here); its function joins the palette
@@ -419,7 +419,7 @@ Public Class GuiTests
                                              cs.OfType(Of Button).First(Function(x) x.Text = "Open").PerformClick()
                                          End Sub)
                     ctl(top(), "browseB").PerformClick()
-                    ctl(top(), "OK_Button").PerformClick()
+                    press(top(), "OK_Button")
                     mlib.setmode("functions")
                     sheet.doUrefresh("palette")
                     Assert.Contains(mlib.curblocks.Cast(Of blockC), Function(b) b.l.clas.Contains("blink"))

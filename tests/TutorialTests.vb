@@ -79,7 +79,7 @@ Public Class TutorialTests
                     Dim list = ctl(Of CheckedListBox)(f, "testB")
                     ' Files: the program is reloaded, saved again, compared and compiled
                     Assert.Equal(IO.Path.Combine(dir, "files", "demo", "blink.12b"), CStr(list.Items(0)))
-                    ctl(Of Button)(f, "runB").PerformClick()
+                    press(f, "runB")
                     Assert.Equal(CheckState.Unchecked, list.GetItemCheckState(0))
                     Assert.Equal(tabs, tabL.Count)
                     ' UI: a session is recorded from the sheet's mouse and the main commands
