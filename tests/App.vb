@@ -151,6 +151,13 @@ Public Module App
         Return clickat(it.Owner, New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
     End Function
 
+    ' a user's clicks through the main menu, each item as its menu opens, to the item reached through these texts
+    Public Sub clickmenu(ParamArray path As String())
+        For i = 1 To path.Length
+            xdotool(clickat(menu(path.Take(i).ToArray)))
+        Next
+    End Sub
+
     ' a user's drag with the left button from screen point a to b (xdotool)
     Public Sub xdrag(a As Point, b As Point)
         xdotool(String.Format("mousemove {0} {1} mousedown 1", a.X, a.Y), String.Format("mousemove {0} {1}", (a.X + b.X) \ 2, (a.Y + b.Y) \ 2), String.Format("mousemove {0} {1}", b.X - 5, b.Y), String.Format("mousemove {0} {1} mouseup 1", b.X, b.Y))

@@ -190,7 +190,9 @@ Public Class ArmTests
             Dim kinds = {GetType(ui3Darm), GetType(ui3Dscara), GetType(ui3DObj)}, models = {"Robot Arm", "SCARA", objf}
             For i = 0 To 2
                 Dim n As Integer = App.form.winStack.Count
-                b.cgui.OnClick(New Point(b.cgui.rect.X + 3, b.cgui.rect.Y + 3))
+                sheet.Refresh()
+                App.mouse("down", New Point(b.cgui.rect.X + 3, b.cgui.rect.Y + 3))
+                App.mouse("up", New Point(b.cgui.rect.X + 3, b.cgui.rect.Y + 3))
                 Dim f = CType(App.form.winStack(n).cc, Form), mc = CType(ctl(f, "modelC"), ComboBox)
                 If i < 2 Then mc.SelectedItem = models(i) Else mc.SelectedIndex = -1 : mc.Text = objf
                 CType(ctl(f, "titleT"), TextBox).Text = "view " & i

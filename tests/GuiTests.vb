@@ -210,8 +210,7 @@ Public Class GuiTests
                     Dim menu = Sub(s As String)
                                    mouse("down", tp, MouseButtons.Right)
                                    mouse("up", tp, MouseButtons.Right)
-                                   globals.ctxMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = s).PerformClick()
-                                   globals.ctxMenuStrip.Close()
+                                   xdotool(clickat(globals.ctxMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = s)))
                                End Sub
                     te.doupd()
                     menu("Copy terminal content")

@@ -10,7 +10,7 @@ Public Class TutorialTests
         Dim t As tutorialp = Nothing
         App.run(Sub()
                     ready()
-                    menu("File", "Tutorials", "first.12b").PerformClick()
+                    clickmenu("File", "Tutorials", "first.12b")
                     t = panel()
                     Assert.NotNull(t)
                     ' the tutorial's own blocks became steps and left the sheet
@@ -42,7 +42,7 @@ Public Class TutorialTests
         App.run(Sub()
                     Assert.StartsWith("Congratulations", t.Controls("msg").Text)
                     ' progress.xml is written and read back into the list that More tutorials shows
-                    CType(t.Controls("moreB"), Button).PerformClick()
+                    xdotool(clickat(t.Controls("moreB"), New Point(5, 5)))
                     Assert.Null(panel())
                     Dim lv = ctl(Of ListView)(App.form, "tutChoose")
                     Assert.Equal({"first", "completed"}, {lv.Items(0).Text, lv.Items(0).SubItems(1).Text})
@@ -74,7 +74,7 @@ Public Class TutorialTests
         App.run(Sub()
                     ready()
                     tabs = tabL.Count
-                    menu("File", "Test").PerformClick()
+                    menu("File", "Test").PerformClick() ' a hidden item: no click of a user reaches it
                     f = autotestF
                     Dim list = ctl(Of CheckedListBox)(f, "testB")
                     ' Files: the program is reloaded, saved again, compared and compiled
