@@ -61,7 +61,7 @@ Public Class FileTests
                     IO.File.WriteAllText(f, IO.File.ReadAllText(f).Replace("_high(16)", "_high(17)"), Text.Encoding.Unicode)
                     IO.File.SetLastWriteTime(f, Now.AddMinutes(1))
                     curTab.checkchanged()
-                    App.form.Controls.Find("dialogp", True)(0).Controls.OfType(Of Button).Single(Function(x) x.Text = "Yes").PerformClick()
+                    xdotool(clickat(App.form.Controls.Find("dialogp", True)(0).Controls.OfType(Of Button).Single(Function(x) x.Text = "Yes"), New Point(5, 5)))
                     Assert.Contains("pins.set_high(17)", sig())
                     tabC.doCmd("Close me")
                 End Sub)
