@@ -70,9 +70,8 @@ Public Class SimTests
                             App.form.winStack.Last.cc.close()
                         End While
                         curhw.runtype = runE.device
-                        runM.portdrop.PerformClick()
                     End Sub)
-            App.pump(300)
+            xdotool(clickat(runM.portdrop))
             App.run(Sub()
                         ' it opens with the current mode checked, and stays open
                         Assert.IsType(Of runM)(App.form.winStack.Last.cc)
