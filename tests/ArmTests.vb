@@ -70,9 +70,8 @@ Public Class ArmTests
         Dim b As blockC = Nothing, f As Form = Nothing, v0 As String = Nothing, rt = curhw.runtype
         App.run(Sub()
             b = program("ui.arm")
-            For Each it As ToolStripItem In vplib.PortManager.portdrop.DropDownItems
-                If it.Text = "Board" Then it.PerformClick()
-            Next
+            xdotool(clickat(vplib.PortManager.portdrop))
+            xdotool(clickat(vplib.PortManager.portdrop.DropDownItems.Cast(Of ToolStripItem).First(Function(it) it.Text = "Board")))
             curhw.runtype = runE.device
             v0 = b.bParam(0).value
             f = openarm(b)

@@ -126,9 +126,8 @@ Public Class TutorialTests
                     bt = curTab
                     curhw.runtype = runE.device
                     mm.doCmd("Port Manager")
-                    For Each it As ToolStripItem In vplib.PortManager.portdrop.DropDownItems
-                        If it.Text = "Board" Then it.PerformClick()
-                    Next
+                    xdotool(clickat(vplib.PortManager.portdrop))
+                    xdotool(clickat(vplib.PortManager.portdrop.DropDownItems.Cast(Of ToolStripItem).First(Function(it) it.Text = "Board")))
                     App.form.doCmd("Test")
                     f = autotestF
                     ctl(Of TabControl)(f, "testType").SelectedIndex = 2
