@@ -10,7 +10,7 @@ Public Class TutorialTests
         Dim t As tutorialp = Nothing
         App.run(Sub()
                     ready()
-                    menu("File", "Tutorials", "first.12b").PerformClick()
+                    clickmenu("File", "Tutorials", "first.12b")
                     t = panel()
                     Assert.NotNull(t)
                     ' the tutorial's own blocks became steps and left the sheet
@@ -42,7 +42,7 @@ Public Class TutorialTests
         App.run(Sub()
                     Assert.StartsWith("Congratulations", t.Controls("msg").Text)
                     ' progress.xml is written and read back into the list that More tutorials shows
-                    CType(t.Controls("moreB"), Button).PerformClick()
+                    xdotool(clickat(t.Controls("moreB"), New Point(5, 5)))
                     Assert.Null(panel())
                     Dim lv = ctl(Of ListView)(App.form, "tutChoose")
                     Assert.Equal({"first", "completed"}, {lv.Items(0).Text, lv.Items(0).SubItems(1).Text})
@@ -74,12 +74,12 @@ Public Class TutorialTests
         App.run(Sub()
                     ready()
                     tabs = tabL.Count
-                    menu("File", "Test").PerformClick()
+                    menu("File", "Test").PerformClick() ' a hidden item: no click of a user reaches it
                     f = autotestF
                     Dim list = ctl(Of CheckedListBox)(f, "testB")
                     ' Files: the program is reloaded, saved again, compared and compiled
                     Assert.Equal(IO.Path.Combine(dir, "files", "demo", "blink.12b"), CStr(list.Items(0)))
-                    ctl(Of Button)(f, "runB").PerformClick()
+                    press(f, "runB")
                     Assert.Equal(CheckState.Unchecked, list.GetItemCheckState(0))
                     Assert.Equal(tabs, tabL.Count)
                     ' UI: a session is recorded from the sheet's mouse and the main commands
@@ -93,7 +93,7 @@ Public Class TutorialTests
                     Assert.Equal(2, _blks.Count)
                     Dim saved = IO.File.ReadAllLines(IO.Path.Combine(dir, "ui", "drag.txt"))
                     Assert.StartsWith("2blk 0top", saved(0))
-                    Assert.Contains("md,", saved(1))
+                    Assert.Contains(saved, Function(l) l.StartsWith("md,"))
                     Assert.Contains("c,Paste", saved)
                     Assert.Equal({"drag.txt"}, list.Items.Cast(Of String).ToArray)
                     ' replayed on an empty sheet: the same blocks, so it passes
@@ -126,9 +126,8 @@ Public Class TutorialTests
                     bt = curTab
                     curhw.runtype = runE.device
                     mm.doCmd("Port Manager")
-                    For Each it As ToolStripItem In vplib.PortManager.portdrop.DropDownItems
-                        If it.Text = "Board" Then it.PerformClick()
-                    Next
+                    xdotool(clickat(vplib.PortManager.portdrop))
+                    xdotool(clickat(vplib.PortManager.portdrop.DropDownItems.Cast(Of ToolStripItem).First(Function(it) it.Text = "Board")))
                     App.form.doCmd("Test")
                     f = autotestF
                     ctl(Of TabControl)(f, "testType").SelectedIndex = 2
