@@ -9,6 +9,11 @@ Public Class CodeViewTests
         Return o.GetType().GetField(n, f).GetValue(o)
     End Function
 
+    ' the xdotool command of a click in the code's text box
+    Private Shared Function clickbox() As String
+        Return clickat(member(form.vs.np.ActiveTextAreaControl.TextArea, "box"), New Point(100, 5))
+    End Function
+
     Private Shared Function tabs() As TabControl
         Return CType(member(form.vs, "edittabs"), TabControl)
     End Function
@@ -17,8 +22,11 @@ Public Class CodeViewTests
         Return form.vs.np.ActiveTextAreaControl.SelectionManager.SelectedText
     End Function
 
-    ''' <summary>Opens the blink example in a tab of its own, as File > Open does.</summary>
+    ''' <summary>Closes the Welcome screen, as a user does, and opens the blink example in a tab of its own, as File > Open does.</summary>
     Private Shared Sub loadblink()
+        While form.winStack.Count > 0
+            form.winStack.Last.cc.close()
+        End While
         Dim dir As String = IO.Path.Combine(extd.appdir, "docs", "samples", "DemoBoard")
         GetType(main).Assembly.GetType("blocks.files").GetMethod("load12b").Invoke(Nothing, New Object() {True, True, IO.Path.Combine(dir, "blink.12b"), dir, False, False, True})
     End Sub
@@ -26,7 +34,7 @@ Public Class CodeViewTests
     ''' <summary>Clicks the button b of the message shown in the window; False when there is none.</summary>
     Private Shared Function answer(b As String) As Boolean
         For Each c As Control In CType(member(form, "dialogp"), Control).Controls
-            If TypeOf c Is Button AndAlso c.Text = b Then CType(c, Button).PerformClick() : Return True
+            If TypeOf c Is Button AndAlso c.Text = b Then xdotool(clickat(c, New Point(c.Width \ 2, c.Height \ 2))) : Return True
         Next
         Return False
     End Function
@@ -47,25 +55,29 @@ Public Class CodeViewTests
     <Fact>
     Public Sub CodeDCodeGenCodeAndBlocks()
         Try
+            App.run(Sub() loadblink())
+            clickmenu("View", "Code")
             App.run(Sub()
-                        loadblink()
-                        Assert.True(form.doCmd("Code"))
                         Assert.True(form.intxt)
                         Assert.Same(member(form, "mainedit"), tabs().Parent)
                         Assert.Equal("blink", tabs().SelectedTab.Text)
                         Assert.Contains("waitcnt(clkfreq / 1000 * 500 + cnt)", form.vs.txt)
-                        Assert.True(form.doCmd("Blocks"))
+                    End Sub)
+            clickmenu("View", "Blocks")
+            App.run(Sub()
                         Assert.False(form.intxt)
                         Assert.Null(tabs().Parent)
-                        ' the code as it is compiled, for a debug run and for a plain one
-                        For Each c In {"DCode", "GenCode"}
-                            Assert.True(form.doCmd(c))
+                    End Sub)
+            ' the code as it is compiled, for a debug run and for a plain one
+            For Each c In {"DCode", "Code for Debugging (Expert)"}
+                clickmenu("View", c)
+                App.run(Sub()
                             Assert.True(form.intxt)
                             Assert.Equal(IO.Path.GetFileName(vpwidget.globals.d.fn), tabs().SelectedTab.Text)
                             Assert.Equal(IO.File.ReadAllText(vpwidget.globals.d.fn), form.vs.txt)
-                            form.doCmd("Blocks")
-                        Next
-                    End Sub)
+                        End Sub)
+                clickmenu("View", "Blocks")
+            Next
         Finally
             leave()
         End Try
@@ -75,16 +87,9 @@ Public Class CodeViewTests
     <Fact>
     Public Sub ShortcutsWorkAfterTheCodeView()
         Try
-            App.run(Sub()
-                        ' the Welcome screen closed first, as a user does
-                        While form.winStack.Count > 0
-                            form.winStack.Last.cc.close()
-                        End While
-                        loadblink()
-                    End Sub)
+            App.run(Sub() loadblink())
             For Each item In {"Code", "Blocks"}
-                App.xdotool(App.clickat(menu("View")))
-                App.xdotool(App.clickat(menu("View", item)))
+                clickmenu("View", item)
             Next
             App.run(Sub() globals.selected.Clear())
             App.xdotool("key ctrl+a", "key ctrl+f")
@@ -101,35 +106,38 @@ Public Class CodeViewTests
 
     <Fact>
     Public Sub EditCommandsChangeTheText()
+        Dim t0 As String = Nothing, cut As String = Nothing
+        ' the user's keys k, then the text is t
+        Dim keys = Sub(k As String, t As String)
+                       xdotool("key " & k)
+                       App.run(Sub() Assert.Equal(t, form.vs.txt))
+                   End Sub
         Try
+            App.run(Sub() loadblink())
+            clickmenu("View", "Code")
+            xdotool(clickbox())
             App.run(Sub()
-                        loadblink()
-                        form.doCmd("Code")
-                        Dim t0 As String = form.vs.txt
-                        Dim cut As String = t0.Remove(t0.IndexOf(vbLf & "CON") + 1, 3)
+                        t0 = form.vs.txt
+                        cut = t0.Remove(t0.IndexOf(vbLf & "CON") + 1, 3)
                         form.vs.goline(2)
                         Assert.Equal("CON", selected())
-                        form.doCmd("Cut")
-                        Assert.Equal(cut, form.vs.txt)
+                    End Sub)
+            keys("ctrl+x", cut)
+            App.run(Sub()
                         Assert.Equal("CON", Clipboard.GetText())
                         Assert.Equal("blink*", tabs().SelectedTab.Text)
-                        form.doCmd("Undo")
-                        Assert.Equal(t0, form.vs.txt)
-                        form.doCmd("Redo")
-                        Assert.Equal(cut, form.vs.txt)
-                        form.doCmd("Paste")
-                        Assert.Equal(t0, form.vs.txt)
-                        ' a selection over many lines (\r\n in the text)
-                        form.doCmd("Select All")
-                        Assert.Equal(t0, selected())
-                        form.doCmd("Copy")
-                        Assert.Equal(t0.Replace(vbCrLf, vbLf), Clipboard.GetText().Replace(vbCrLf, vbLf))
-                        form.doCmd("Select All")
-                        form.doCmd("Delete")
-                        Assert.Equal("", form.vs.txt)
-                        form.doCmd("Undo")
-                        Assert.Equal(t0, form.vs.txt)
                     End Sub)
+            keys("ctrl+z", t0)
+            keys("ctrl+y", cut)
+            keys("ctrl+v", t0)
+            ' a selection over many lines (\r\n in the text)
+            keys("ctrl+a", t0)
+            App.run(Sub() Assert.Equal(t0, selected()))
+            keys("ctrl+c", t0)
+            App.run(Sub() Assert.Equal(t0.Replace(vbCrLf, vbLf), Clipboard.GetText().Replace(vbCrLf, vbLf)))
+            keys("ctrl+a", t0)
+            keys("Delete", "")
+            keys("ctrl+z", t0)
         Finally
             leave()
         End Try
@@ -137,22 +145,27 @@ Public Class CodeViewTests
 
     <Fact>
     Public Sub FindSelectsTheNextPlace()
+        Dim ff As VPEdit.TextEditor.FindAndReplaceForm = Nothing, nxt As Button = Nothing, t As String = Nothing, first As Integer
         Try
+            App.run(Sub() loadblink())
+            clickmenu("View", "Code")
+            App.run(Sub() form.vs.goline(1))
+            clickmenu("Edit", "Find")
             App.run(Sub()
-                        loadblink()
-                        form.doCmd("Code")
-                        form.vs.goline(1)
-                        form.doCmd("Find")
-                        Dim ff As VPEdit.TextEditor.FindAndReplaceForm = member(form.vs, "_findForm")
+                        ff = member(form.vs, "_findForm")
                         Assert.True(ff.Visible)
                         ff.LookFor = "WAITCNT"
-                        Dim nxt As Button = ff.Controls.OfType(Of Button).First(Function(b) b.Text = "Find next")
-                        Dim t As String = form.vs.txt
-                        Dim first As Integer = t.IndexOf("waitcnt")
-                        nxt.PerformClick()
+                        nxt = ff.Controls.OfType(Of Button).First(Function(b) b.Text = "Find next")
+                        t = form.vs.txt
+                        first = t.IndexOf("waitcnt")
+                    End Sub)
+            xdotool(clickat(nxt, New Point(nxt.Width \ 2, nxt.Height \ 2)))
+            App.run(Sub()
                         Assert.Equal("waitcnt", selected())
                         Assert.Equal(first, form.vs.np.ActiveTextAreaControl.Caret.Offset)
-                        nxt.PerformClick()
+                    End Sub)
+            xdotool(clickat(nxt, New Point(nxt.Width \ 2, nxt.Height \ 2)))
+            App.run(Sub()
                         Assert.Equal(t.IndexOf("waitcnt", first + 1), form.vs.np.ActiveTextAreaControl.Caret.Offset)
                         ff.Hide()
                     End Sub)
@@ -189,7 +202,9 @@ Public Class CodeViewTests
             App.run(Sub()
                         Assert.Equal(t1, form.vs.txt)
                         Assert.Contains("long _io", t1.Substring(0, t1.IndexOf("ZZ")))
-                        form.doCmd("Find")
+                    End Sub)
+            xdotool("key ctrl+f")
+            App.run(Sub()
                         ff = member(form.vs, "_findForm")
                         at = ff.PointToScreen(New Point(150, 15))
                     End Sub)
@@ -213,19 +228,24 @@ Public Class CodeViewTests
     <Fact>
     Public Sub SavedCodeIsLoadedBackAsBlocks()
         Try
+            App.run(Sub() loadblink())
+            clickmenu("View", "Code")
+            xdotool(clickbox())
             App.run(Sub()
-                        loadblink()
-                        form.doCmd("Code")
-                        ' typed over the first wait time
                         Dim box As TextBox = member(form.vs.np.ActiveTextAreaControl.TextArea, "box")
                         box.Select(box.Text.IndexOf("* 500") + 2, 3)
-                        box.SelectedText = "250"
-                        Assert.Contains("* 250 + cnt", form.vs.txt)
-                        form.doCmd("Save")
+                    End Sub)
+            ' typed over the first wait time
+            xdotool("type 250")
+            App.run(Sub() Assert.Contains("* 250 + cnt", form.vs.txt))
+            clickmenu("File", "Save")
+            App.run(Sub()
                         Assert.Equal("blink", tabs().SelectedTab.Text)
                         Dim fn As String = curTab.viewcodef.file
                         Assert.Equal(form.vs.txt, IO.File.ReadAllText(fn))
-                        form.doCmd("Blocks")
+                    End Sub)
+            clickmenu("View", "Blocks")
+            App.run(Sub()
                         curTab.checkchanged()
                         Assert.True(answer("Yes"))
                         Dim waits = _blks.Where(Function(b) b.l.clas = "block.wait_time").Select(Function(b) b.bParam(0).value).ToList()
@@ -255,26 +275,34 @@ Public Class CodeViewTests
 
     <Fact>
     Public Sub CloseAsksForChangedTabsAndKeepsOne()
+        Dim n As Integer
         Try
             App.run(Sub()
+                        ready()
                         form.doCmd("Code")
                         form.doCmd("New")
-                        Dim n As Integer = tabs().TabCount
+                        n = tabs().TabCount
                         Assert.Equal("Untitled", tabs().SelectedTab.Text)
                         form.vs.np.Document.Insert(0, "x")
-                        form.doCmd("Close")
+                    End Sub)
+            clickmenu("File", "Close")
+            App.run(Sub()
                         Assert.Equal(n, tabs().TabCount)
                         Assert.True(answer("Cancel"))
                         Assert.Equal(n, tabs().TabCount)
-                        form.doCmd("Close")
+                    End Sub)
+            clickmenu("File", "Close")
+            App.run(Sub()
                         Assert.True(answer("No"))
                         Assert.Equal(n - 1, tabs().TabCount)
                         While tabs().TabCount > 1
                             form.doCmd("Close")
                             answer("No")
                         End While
-                        ' the last tab closed leaves an empty one
-                        form.doCmd("Close")
+                    End Sub)
+            ' the last tab closed leaves an empty one
+            clickmenu("File", "Close")
+            App.run(Sub()
                         answer("No")
                         Assert.Equal(1, tabs().TabCount)
                         Assert.Equal("Untitled", tabs().SelectedTab.Text)

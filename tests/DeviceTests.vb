@@ -30,10 +30,19 @@ Public Class DeviceTests
         globals.loadgfn()
         rt0 = curhw.runtype
         curhw.runtype = runE.device
-        mm.doCmd("Port Manager")
-        For Each it As ToolStripItem In vplib.PortManager.portdrop.DropDownItems
-            If it.Text = p Then it.PerformClick()
-        Next
+        App.xdotool(App.clickat(vplib.PortManager.portdrop))
+        App.xdotool(App.clickat(vplib.PortManager.portdrop.DropDownItems.Cast(Of ToolStripItem).First(Function(it) it.Text = p)))
+    End Sub
+    ' a user's click on tab i of the Device Manager, and on its OK when ok
+    Private Shared Sub picktab(i As Integer, Optional ok As Boolean = True)
+        Dim t = CType(ctl("dev_tab"), TabControl), r As Rectangle
+        App.run(Sub() r = t.GetTabRect(i))
+        App.xdotool(App.clickat(t, New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)))
+        If ok Then App.xdotool(App.clickat(ctl("OK_Button"), New Point(5, 5)))
+    End Sub
+    ' a user's click on the toolbar button with text t
+    Private Shared Sub click(t As String)
+        App.xdotool(App.clickat(tool(t)))
     End Sub
 
     ' the mode as it was, the example closed
@@ -47,31 +56,36 @@ Public Class DeviceTests
         App.run(Sub()
                     openblink("Board")
                     Assert.Equal("Port=Board", vplib.PortManager.portdrop.Text)
-                    mm.doCmd("Burn")
                 End Sub)
+        click("Burn")
         App.pumpUntil(Function() status() = "Running")
+        Dim burnt As Byte() = Nothing, r As Integer
         App.run(Sub()
                     Assert.Equal("Running", status())
                     Assert.Equal("SPIN", Text.Encoding.ASCII.GetString(brd.eeprom, 0, 4))
                     Assert.EndsWith("loaded into EEPROM", d.lresult.build)
                     Assert.Contains("program started", extd.getterminal(0))
-                    Dim burnt = brd.eeprom
-                    mm.doCmd("Run")
+                    burnt = brd.eeprom
+                End Sub)
+        click("Run")
+        App.run(Sub()
                     Assert.EndsWith("loaded into RAM", d.lresult.build)
                     Assert.Same(burnt, brd.eeprom)
-                    ' a reset loses the program in RAM and starts the burnt one
-                    Dim r = brd.resets
-                    mm.doCmd("Reset Hardware")
+                    r = brd.resets
+                End Sub)
+        ' a reset loses the program in RAM and starts the burnt one
+        App.clickmenu("Device", "Reset Hardware")
+        App.run(Sub()
                     Assert.Equal(r + 1, brd.resets)
                     Assert.Same(burnt, brd.ram)
-                    mm.doCmd("Disconnect")
-                    Assert.False(d.connected)
-                    mm.doCmd("Connect/Disconnect")
-                    Assert.True(d.connected)
-                    mm.doCmd("Connect/Disconnect")
-                    Assert.False(d.connected)
-                    mm.doCmd("Stop")
                 End Sub)
+        click("Disconnect")
+        App.run(Sub() Assert.False(d.connected))
+        App.clickmenu("Device", "Connect/Disconnect")
+        App.run(Sub() Assert.True(d.connected))
+        App.clickmenu("Device", "Connect/Disconnect")
+        App.run(Sub() Assert.False(d.connected))
+        click("Stop")
         App.pumpUntil(Function() status() = "Stopped")
         App.run(Sub()
                     Assert.Equal("Stopped", status())
@@ -88,9 +102,8 @@ Public Class DeviceTests
                     Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
                     action.doparam(b.bParam(0), "(16", -1, True, True)
                     n = brd.loads
-                    mm.doCmd("Run")
                 End Sub)
-        App.pump(300)
+        click("Run")
         App.run(Sub()
                     Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
                     Assert.Equal(n, brd.loads)
@@ -105,14 +118,17 @@ Public Class DeviceTests
     ' what is not loaded: a compile-only run, and a port on which no board answers
     <Fact>
     Public Sub NothingLoadsWithoutABoardOrWhenOnlyCompiling()
+        Dim n As Integer
         App.run(Sub()
                     openblink("Board")
-                    Dim n = brd.loads
+                    n = brd.loads
                     mm.doCmd("Compile")
                     Assert.Equal("", d.lresult.Compile.Error)
                     Assert.Equal(n, brd.loads)
                     d.portd = portd.findcfg("/dev/ttyS0")
-                    mm.doCmd("Run")
+                End Sub)
+        click("Run")
+        App.run(Sub()
                     Assert.StartsWith("No device found on port", d.lresult.Compile.Error)
                     Assert.Equal(n, brd.loads)
                     sheet.clearbug()
@@ -123,13 +139,13 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub ControlDeviceDrivesTheBoardAndInsertsTheScript()
+        Dim bt = Function(c As String) App.clickat(ctl(c), New Point(5, 5))
+        App.run(Sub() openblink("Board"))
+        click("Control")
+        Assert.True(App.pumpUntil(Function() App.form.Controls.Find("beepB", True).Length > 0))
+        App.xdotool("windowfocus " & App.form.Handle.ToString, bt("beepB"), App.clickat(ctl("action1T"), New Point(50, 10)), "key End BackSpace BackSpace BackSpace", "type 300", bt("action1B"))
         App.run(Sub()
-                    openblink("Board")
-                    mm.doCmd("Control Device")
-                    CType(ctl("beepB"), Button).PerformClick()
                     Assert.Equal(440, brd.tone)
-                    CType(ctl("action1T"), TextBox).Text = "300"
-                    CType(ctl("action1B"), Button).PerformClick()
                     Assert.Equal(300, brd.servos(0))
                     brd.setsensor(2, 77)
                 End Sub)
@@ -141,7 +157,6 @@ Public Class DeviceTests
                     n = globals._blks.Count
                 End Sub)
         ' Forward, Right, Forward and Insert: the turn block shows the angle its code and the simulator use
-        Dim bt = Function(c As String) App.clickat(ctl(c), New Point(5, 5))
         App.xdotool("windowfocus " & App.form.Handle.ToString, bt("Button2"), bt("Button1"), bt("Button2"), bt("insertB"))
         App.run(Sub()
                     Assert.Equal(n + 5, globals._blks.Count)
@@ -151,8 +166,8 @@ Public Class DeviceTests
                 End Sub)
         ' the last move runs out (1 s) and stops the motors
         Assert.True(App.pumpUntil(Function() brd.ml = 0, 5000))
+        App.xdotool(bt("OK_Button"))
         App.run(Sub()
-                    CType(ctl("OK_Button"), Button).PerformClick()
                     Assert.Equal(0, App.form.winStack.Count)
                     done()
                 End Sub)
@@ -181,7 +196,7 @@ Public Class DeviceTests
                     action.insertb(drag.fgndItems(0), t, 0)
                     curhw.runtype = runE.advanced
                 End Sub)
-        App.xdotool(App.clickat(tool("Run")))
+        click("Run")
         App.run(Sub()
                     Assert.Equal("Controlling", status())
                     Assert.IsType(Of boardrunC)(emu.bot)
@@ -206,14 +221,14 @@ Public Class DeviceTests
                     openblink("Board")
                     curhw.runtype = runE.sim
                 End Sub)
-        App.xdotool(App.clickat(tool("Run")))
+        click("Run")
         App.run(Sub() Assert.IsType(Of simulateC)(d.com))
-        App.xdotool(App.clickat(tool("Stop")))
+        click("Stop")
         App.run(Sub()
                     curhw.runtype = runE.device
                     n = brd.loads
                 End Sub)
-        App.xdotool(App.clickat(tool("Run")))
+        click("Run")
         App.pumpUntil(Function() status() = "Running")
         App.run(Sub()
                     Assert.Equal("", d.lresult.Compile.Error)
@@ -230,9 +245,8 @@ Public Class DeviceTests
                     openblink("Board")
                     Assert.Equal("127.0.0.1:13000,127.0.0.1:13001", vplib.Globals.simaddr)
                     curhw.runtype = runE.RS
-                    mm.doCmd("Run")
                 End Sub)
-        App.pump(500)
+        click("Run")
         App.run(Sub()
                     Assert.Equal("Simulating", status())
                     Assert.IsType(Of cogMc)(emu.bot)
@@ -243,14 +257,13 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub DeviceManagerSwitchesTheDevice()
+        App.run(Sub() openblink("Board"))
+        App.clickmenu("Device", "Device Manager")
+        App.run(Sub() Assert.Equal("Propeller", CType(ctl("dev_tab"), TabControl).SelectedTab.Text))
+        picktab(3, False)
+        App.run(Sub() Assert.StartsWith("LEGO NXT", ctl("desc").Text))
+        App.xdotool(App.clickat(ctl("OK_Button"), New Point(5, 5)))
         App.run(Sub()
-                    openblink("Board")
-                    mm.doCmd("Hardware Manager")
-                    Dim t = CType(ctl("dev_tab"), TabControl)
-                    Assert.Equal("Propeller", t.SelectedTab.Text)
-                    t.SelectedIndex = 3
-                    Assert.StartsWith("LEGO NXT", ctl("desc").Text)
-                    CType(ctl("OK_Button"), Button).PerformClick()
                     Assert.IsType(Of vplib.nxtC)(d)
                     Assert.Equal("NXT.Mindstorm", curhw.name)
                     Assert.Equal("Board", d.portd.port)
@@ -261,13 +274,16 @@ Public Class DeviceTests
                     drag.createfromlib(mlib.find("block.wait_time"), New Point(100, 100))
                     action.insertb(drag.fgndItems(0), st, 0)
                     curhw.runtype = runE.device
-                    mm.doCmd("Run")
+                End Sub)
+        click("Run")
+        App.run(Sub()
                     Assert.Equal("", d.lresult.Compile.Error)
                     Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
                     curTab.doclose(DialogResult.No)
-                    mm.doCmd("Hardware Manager")
-                    CType(ctl("dev_tab"), TabControl).SelectedIndex = 5
-                    CType(ctl("OK_Button"), Button).PerformClick()
+                End Sub)
+        App.clickmenu("Device", "Device Manager")
+        picktab(5)
+        App.run(Sub()
                     Assert.IsType(Of vplib.PropellerC)(d)
                     done()
                 End Sub)
@@ -280,8 +296,8 @@ Public Class DeviceTests
         App.run(Sub()
                     openblink("Board", "Nano")
                     Assert.IsType(Of vplib.arduinoC)(d)
-                    mm.doCmd("Burn")
                 End Sub)
+        click("Burn")
         App.pumpUntil(Function() status() = "Running")
         App.run(Sub()
                     Assert.Equal("", d.lresult.Compile.Error)
@@ -289,8 +305,8 @@ Public Class DeviceTests
                     Assert.StartsWith(":100000000C94", Text.Encoding.ASCII.GetString(brd.eeprom, 0, 13))
                     Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
                     action.doparam(b.bParam(0), "(13", -1, True, True)
-                    mm.doCmd("Run")
                 End Sub)
+        click("Run")
         App.pumpUntil(Function() drw.drawPausedParams.Count > 0)
         App.run(Sub()
                     Dim b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
@@ -320,7 +336,7 @@ Public Class DeviceTests
             App.xdotool(App.clickat(menu("Debug")))
             App.xdotool(App.clickat(menu("Debug", item)))
         Next
-        App.xdotool(App.clickat(tool("Run")))
+        click("Run")
         App.pumpUntil(Function() status() = "Running" OrElse drw.drawPausedParams.Count > 0, 60000)
         App.run(Sub()
                     Assert.Equal("", d.lresult.Compile.Error)
@@ -330,10 +346,11 @@ Public Class DeviceTests
                     globals.gfn = f
                     globals.loadgfn()
                     Assert.Equal({"block.start", "gui.terminal", "gui.values"}, gettop.Select(Function(b) b.l.clas).OrderBy(Function(c) c))
-                    mm.doCmd("Hardware Manager")
-                    CType(ctl("dev_tab"), TabControl).SelectedIndex = 3
-                    CType(ctl("OK_Button"), Button).PerformClick()
-                    mm.doCmd("Run")
+                End Sub)
+        App.clickmenu("Device", "Device Manager")
+        picktab(3)
+        click("Run")
+        App.run(Sub()
                     Assert.Equal("", d.lresult.Compile.Error)
                     Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
                     curTab.doclose(DialogResult.No)
@@ -397,9 +414,7 @@ Public Class DeviceTests
         App.run(Sub() openblink("Board"))
         App.xdotool(App.clickat(ctl("liblink"), New Point(5, 5)))
         Dim t = CType(ctl("dev_tab"), TabControl)
-        Dim r As Rectangle
-        App.run(Sub() r = t.GetTabRect(3))
-        App.xdotool(App.clickat(t, New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)))
+        picktab(3, False)
         Dim nxt1 = CType(ctl("nxt1"), ComboBox)
         ' its list opened by the arrow, then its second row (the one after None)
         App.xdotool(App.clickat(nxt1, New Point(nxt1.Width - 8, nxt1.Height \ 2)), App.clickat(nxt1, New Point(30, nxt1.Height + 22)))
