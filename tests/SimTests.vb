@@ -46,8 +46,10 @@ Public Class SimTests
                         App.form.winStack.Last.cc.close()
                     End While
                     curhw.runtype = rt
-                    mm.doCmd(cmd)
                 End Sub)
+        ' a user's click on the toolbar button cmd, else on Debug > cmd
+        Dim bt = CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = cmd)
+        If bt IsNot Nothing Then xdotool(clickat(bt)) Else clickmenu("Debug", If(cmd = "Debug", "Start Debugging", cmd))
     End Sub
 
     Private Sub cleanup()
@@ -76,7 +78,9 @@ Public Class SimTests
                         ' it opens with the current mode checked, and stays open
                         Assert.IsType(Of runM)(App.form.winStack.Last.cc)
                         Assert.True(CType(App.form.Controls.Find("RadioButton1", True).Last, RadioButton).Checked)
-                        CType(App.form.Controls.Find("RadioButton4", True).Last, RadioButton).Checked = True
+                    End Sub)
+            xdotool(clickat(App.form.Controls.Find("RadioButton4", True).Last, New Point(6, 6)))
+            App.run(Sub()
                         Assert.Equal(runE.sim, curhw.runtype)
                         Assert.Equal("Mode=Simulator", runM.portdrop.Text)
                         Assert.Empty(App.form.winStack)
