@@ -101,8 +101,8 @@ Public Class NetTests
                         place("block.repeat", place("vars.set_var", s, "x", "5"))
                         place("gui.xmlrpc", Nothing, uri, "x")
                         curhw.runtype = runE.sim
-                        mm.doCmd("Run")
                     End Sub)
+            xdotool(clickat(CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "Run")))
             Assert.Contains("<string>x</string>", rpc(uri, "list", ""))
             Dim x = ""
             For i = 1 To 80
@@ -175,9 +175,9 @@ Public Class NetTests
                         tabC.doCmd("New")
                         place("vars.set_var", place("block.start", Nothing), "x", "5")
                         curTab.web = New tabC.webc(webid("0|7|1|Lesson"))
-                        Assert.True(globals.saveOLS())
-                        Assert.Equal("Lesson", curTab.name)
                     End Sub)
+            clickmenu("File", "Online Learning")
+            App.run(Sub() Assert.Equal("Lesson", curTab.name))
             cleanup()
             App.run(Sub()
                         curTab.ischanged = False
@@ -197,15 +197,13 @@ Public Class NetTests
     <Fact>
     Public Sub ReportABugSendsTheReport()
         Using s As New server
-            App.run(Sub()
-                        mm.doCmd("Report a Bug")
-                        Dim f = CType(App.form.winStack.Last.cc, reportbug)
-                        ' its controls are shown in the main window
-                        CType(member(f, "descT"), TextBox).Text = "it broke"
-                        CType(member(f, "authorT"), TextBox).Text = "me"
-                        CType(member(f, "OK_Button"), Button).PerformClick()
-                        Assert.Empty(App.form.winStack)
-                    End Sub)
+            cleanup()
+            clickmenu("Help", "Report a Bug")
+            Dim f = CType(App.form.winStack.Last.cc, reportbug)
+            ' its controls are shown in the main window
+            xdotool(clickat(member(f, "descT"), New Point(50, 10)), "type ""it broke""", clickat(member(f, "authorT"), New Point(50, 10)), "type me")
+            press(f, "OK_Button")
+            App.run(Sub() Assert.Empty(App.form.winStack))
             Dim r = s.got.Single
             Assert.StartsWith("POST /download/mail.php", r)
             Assert.Contains("bug=it+broke", r)
@@ -241,7 +239,9 @@ Public Class NetTests
             cleanup()
             Dim i = 0
             For Each c In {"Guide", "updates", "website", "Help"}
-                App.run(Sub() mm.doCmd(c))
+                ' Help > the item of tag c
+                xdotool(clickat(menu("Help")))
+                xdotool(clickat(menu("Help").DropDownItems.Cast(Of ToolStripItem).First(Function(x) CStr(x.Tag) = c)))
                 i += 1
                 pumpUntil(Function() IO.File.ReadAllLines(log).Length = i, 5000)
                 App.run(Sub() Assert.Empty(App.form.winStack))
