@@ -22,14 +22,15 @@ Public Class StartTests
     End Sub
 
     ' answers the modal windows that action a opens, one after the other, with answer: fills in the
-    ' window's text box (if it has one) and presses its default button, else cancels it. Returns their
+    ' window's text box (if it has one) and clicks its default button, else cancels it. Returns their
     ' texts.
     Private Shared Function answering(answers As String(), a As System.Action) As List(Of String)
-        Dim seen As New List(Of String)
+        Dim seen As New List(Of String), last As Form = Nothing
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
-                                   If f Is App.form OrElse Not f.Visible OrElse seen.Count >= answers.Length Then Continue For
+                                   If f Is App.form OrElse f Is last OrElse Not f.Visible OrElse seen.Count >= answers.Length Then Continue For
+                                   last = f
                                    Dim txt As String = f.Text
                                    For Each c As Control In f.Controls
                                        txt &= "|" & c.Text
@@ -37,7 +38,8 @@ Public Class StartTests
                                    Next
                                    seen.Add(txt)
                                    If f.AcceptButton IsNot Nothing AndAlso answers(seen.Count - 1) IsNot Nothing Then
-                                       f.AcceptButton.PerformClick()
+                                       Dim b As Button = f.AcceptButton, p = b.PointToScreen(New Point(b.Width \ 2, b.Height \ 2))
+                                       Process.Start("xdotool", String.Format("mousemove {0} {1} click 1", p.X, p.Y))
                                    Else
                                        f.DialogResult = DialogResult.Cancel
                                    End If
@@ -55,23 +57,29 @@ Public Class StartTests
 
     <Fact>
     Public Sub TheSheetBackgroundFollowsTheWindowSizeAlsoUnderADialog()
-        App.run(Sub()
-                    Dim sz = App.form.Size
-                    Dim bgnd = App.form.Controls.Find("dialogbgnd", True)(0)
-                    Try
+        Dim sz As Size, bgnd As Control = Nothing
+        Try
+            App.run(Sub()
+                        nodialogs()
+                        sz = App.form.Size
+                        bgnd = App.form.Controls.Find("dialogbgnd", True)(0)
                         App.form.Size = New Size(sz.Width + 60, sz.Height + 40)
                         Assert.Equal(sheet.Size, drw.gfxBgnd.Size)
-                        mm.doCmd("About")
+                    End Sub)
+            clickmenu("Help", "About")
+            App.run(Sub()
                         App.form.Size = sz
                         Assert.Equal(sheet.Size, drw.gfxBgnd.Size)
                         ' the open dialog shows the new background, not the disposed one
                         Assert.Same(drw.gfxBgnd, bgnd.BackgroundImage)
                         bgnd.Refresh()
-                    Finally
+                    End Sub)
+        Finally
+            App.run(Sub()
                         App.form.Size = sz
-                        App.form.winStack(App.form.winStack.Count - 1).cc.close()
-                    End Try
-                End Sub)
+                        nodialogs()
+                    End Sub)
+        End Try
     End Sub
 
     <Fact>
@@ -97,11 +105,13 @@ Public Class StartTests
         App.run(Sub()
                     nodialogs()
                     App.form.Refresh()
-                    Dim p As New MouseEventArgs(MouseButtons.Left, 1, libx \ 2, drawC.ty \ 2, 0)
-                    sheet.MouseMovee(sheet, p)
-                    Assert.Equal(curhw.name, mlib.hoverbutton.name)
-                    sheet.MouseDowne(sheet, p)
-                    sheet.MouseUpe(sheet, p)
+                End Sub)
+        Dim p As New Point(libx \ 2, drawC.ty \ 2)
+        mouse("move", p)
+        App.run(Sub() Assert.Equal(curhw.name, mlib.hoverbutton.name))
+        mouse("down", p)
+        mouse("up", p)
+        App.run(Sub()
                     Assert.Equal(1, App.form.winStack.Count)
                     Assert.IsType(Of hardware)(App.form.winStack(0).cc)
                     nodialogs()
@@ -111,9 +121,9 @@ Public Class StartTests
     <Fact>
     Public Sub CancellingEditFontKeepsTheBlockFonts()
         App.run(Sub()
+                    nodialogs()
                     Dim f = vplib.Globals.bfont
-                    Dim item = CType(App.form.MainMenuStrip.Items(1), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Font")
-                    Dim seen = answering({Nothing}, Sub() item.PerformClick())
+                    Dim seen = answering({Nothing}, Sub() clickmenu("Edit", "Font"))
                     Assert.Equal(1, seen.Count)
                     Assert.Same(f, vplib.Globals.bfont)
                 End Sub)
@@ -122,7 +132,8 @@ Public Class StartTests
     <Fact>
     Public Sub HelpRegisterAsksForNameAndKeyAndTheLicenceServerRefuses()
         App.run(Sub()
-                    Dim seen = answering({"A User", "ABCD-1234", ""}, Sub() mm.doCmd("Register"))
+                    nodialogs()
+                    Dim seen = answering({"A User", "ABCD-1234", ""}, Sub() clickmenu("Help", "Register"))
                     Assert.Equal(3, seen.Count)
                     Assert.Contains("days left", seen(0))
                     Assert.Contains("Licence key", seen(1))
