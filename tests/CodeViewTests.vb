@@ -318,12 +318,17 @@ Public Class CodeViewTests
         Dim f As String = ""
         Dim started = Function(n As String) Process.GetProcessesByName("xterm").FirstOrDefault(Function(p) IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(ChrW(0) & "vi" & ChrW(0) & n & ChrW(0)))
         Try
+            Dim at As Point
             App.run(Sub()
                         loadblink()
                         f = curTab.file
-                        tabC.doCmd("Open as Text")
+                        at = New Point(libx + 8 + tabL.Skip(startt).TakeWhile(Function(x) x IsNot curTab).Sum(Function(x) x.dx) + curTab.dx \ 2, drw.drawr.Y \ 2)
                         extd.opennotepad(f & ".txt")
                     End Sub)
+            ' the tab's right-click menu (whose loop holds the window until it closes), its item Open as Text
+            mouse("down", at, MouseButtons.Right)
+            Process.Start("sh", "-c ""sleep 1; xdotool key Down Down Down Down Down Down Down Down; sleep 0.5; xdotool key Return""")
+            xdotool("mouseup 3")
             Dim t = Now.AddSeconds(10)
             While Now < t AndAlso (started(f) Is Nothing OrElse started(f & ".txt") Is Nothing)
                 Threading.Thread.Sleep(100)
