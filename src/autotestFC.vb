@@ -159,6 +159,8 @@ Public Class autotestFC
                     Case "m"c
                         'mouse
                         Dim e = New MouseEventArgs(vali(ps(3)), 0, vali(ps(1)), vali(ps(2)), 0)
+                        ' the pointer is put where it was, as Paste and the drag's auto-scroll read it
+                        Cursor.Position = sheet.PointToScreen(e.Location)
                         Select Case cmd(1)
                             Case "m"c : sheet.MouseMovee(Nothing, e)
                             Case "u"c : sheet.MouseUpe(Nothing, e)

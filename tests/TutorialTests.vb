@@ -85,11 +85,11 @@ Public Class TutorialTests
                     ' UI: a session is recorded from the sheet's mouse and the main commands
                     ctl(Of TabControl)(f, "testType").SelectedIndex = 1
                     ctl(Of TextBox)(f, "namet").Text = "drag"
-                    ctl(Of Button)(f, "recordUIB").PerformClick()
+                    press(f, "recordUIB")
                     dragto(libpt("control", "block.start"), New Point(300, 300))
                     App.form.doCmd("Copy")
                     App.form.doCmd("Paste")
-                    ctl(Of Button)(f, "stopUIB").PerformClick()
+                    press(f, "stopUIB")
                     Assert.Equal(2, _blks.Count)
                     Dim saved = IO.File.ReadAllLines(IO.Path.Combine(dir, "ui", "drag.txt"))
                     Assert.StartsWith("2blk 0top", saved(0))
@@ -99,12 +99,12 @@ Public Class TutorialTests
                     ' replayed on an empty sheet: the same blocks, so it passes
                     ready()
                     list.SetItemChecked(0, True)
-                    ctl(Of Button)(f, "runB").PerformClick()
+                    press(f, "runB")
                     Assert.EndsWith("=Passed", ctl(Of TextBox)(f, "statusT").Text)
                     Assert.Equal(CheckState.Unchecked, list.GetItemCheckState(0))
                     ' replayed over the blocks already there: another result, so it fails and stays checked
                     list.SetItemChecked(0, True)
-                    ctl(Of Button)(f, "runB").PerformClick()
+                    press(f, "runB")
                     Assert.EndsWith("=Fail", ctl(Of TextBox)(f, "statusT").Text)
                     Assert.Equal(CheckState.Checked, list.GetItemCheckState(0))
                     f.Close()
@@ -133,14 +133,13 @@ Public Class TutorialTests
                     ctl(Of TabControl)(f, "testType").SelectedIndex = 2
                     Assert.Equal(CheckState.Checked, ctl(Of CheckedListBox)(f, "testB").GetItemCheckState(0))
                 End Sub)
-        App.form.BeginInvoke(Sub() ctl(Of Button)(f, "runB").PerformClick())
+        ' Run's Click loops until Stop: the window's own loop takes the click, and the status is read from here
+        Process.Start("xdotool", clickat(ctl(Of Button)(f, "runB"), New Point(5, 5))).WaitForExit()
         Dim t0 = Now
-        Dim st As String = ""
-        While Not st.StartsWith("Result for 4:") AndAlso (Now - t0).TotalSeconds < 60
-            App.pump(200)
-            App.run(Sub() st = ctl(Of TextBox)(f, "statusT").Text)
+        While Not ctl(Of TextBox)(f, "statusT").Text.StartsWith("Result for 4:") AndAlso (Now - t0).TotalSeconds < 60
+            Threading.Thread.Sleep(200)
         End While
-        App.run(Sub() ctl(Of Button)(f, "StopB").PerformClick())
+        press(f, "StopB")
         App.pump(3000)
         App.run(Sub()
                     Dim log = Clipboard.GetText()
