@@ -39,13 +39,6 @@ Public Class ArmTests
         Return prev
     End Function
 
-    ' opens the Arm Controller as a click on the block's arm parameter does
-    Private Shared Function openarm(b As blockC) As Form
-        Dim n As Integer = App.form.winStack.Count
-        b.bParam(0).startedit(-1000, -1000)
-        Return CType(App.form.winStack(n).cc, Form)
-    End Function
-
     ' the 3-D view as the GL control draws it: how many sampled pixels are not white, and a checksum
     Private Shared Function shot() As String
         Dim gl As Object = ctl(am("uu"), "GlControl1")
@@ -70,6 +63,10 @@ Public Class ArmTests
         xdotool(clickat(sheet, New Point(p.xv + sheet.X + 5, p.y + sheet.Y + 5)))
         Return CType(App.form.winStack(n).cc, Form)
     End Function
+    ' a user's click on the toolbar's Run
+    Private Shared Sub clickrun()
+        xdotool(clickat(CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "Run")))
+    End Sub
     ' a user's click on the middle of a control of the dialog f
     Private Shared Sub click(f As Form, name As String)
         Dim c As Control = ctl(f, name)
@@ -103,7 +100,7 @@ Public Class ArmTests
             xdotool(clickat(vplib.PortManager.portdrop.DropDownItems.Cast(Of ToolStripItem).First(Function(it) it.Text = "Board")))
             curhw.runtype = runE.device
             v0 = b.bParam(0).value
-            f = openarm(b)
+            f = clickarm(b)
             Assert.Equal(5, timel.states.Count)
             Assert.Equal("arm", CType(ctl(f, "nameT"), TextBox).Text)
             ' a right click on the timeline adds a frame, shown in the frame text; Cancel keeps the value
@@ -113,7 +110,7 @@ Public Class ArmTests
             Assert.StartsWith("0.75 ", CType(ctl(f, "framesT"), TextBox).Text)
             press(f, "Cancel_Button")
             Assert.Equal(v0, b.bParam(0).value)
-            f = openarm(b)
+            f = clickarm(b)
             Assert.Equal(5, timel.states.Count)
             ' "Update Real Arm" connects to the board through the runner and sends it the arm's servo values
             brd.ints = Nothing
@@ -146,7 +143,7 @@ Public Class ArmTests
     <Fact>
     Public Sub JointAndHandDragging()
         App.run(Sub()
-            Dim f = openarm(program("ui.arm"))
+            Dim f = clickarm(program("ui.arm"))
             App.pump(1000) : arm.upd() ' its timer has turned the joints to the timeline's frame; their ends there
             Dim pn = ctl(f, "Panel2"), segs = arm.segments
             Dim p0 = segs(2).pL(0), t1 = segs(1).trn, t2 = segs(2).trn
@@ -180,9 +177,9 @@ Public Class ArmTests
     Public Sub ArmBlockGivesItsSweeps()
         App.run(Sub()
             Dim b = program("ui.arm")
-            mm.doCmd("Code")
+            clickmenu("View", "Code")
             Dim sw = form.vs.txt.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.Trim.StartsWith("_arm_sweep(")).ToList
-            mm.doCmd("Blocks")
+            clickmenu("View", "Blocks")
             Assert.Equal(50, sw.Count)
             Assert.All(sw, Sub(l) Assert.All(args(l).Take(5), Sub(v) Assert.InRange(v, 900, 2100)))
             Dim nm = d.name
@@ -257,7 +254,7 @@ Public Class ArmTests
             action.doparam(g.bParam(2), "Robot Arm", -1, True, True)
             before = shot()
             curhw.runtype = runE.sim
-            mm.doCmd("Run")
+            clickrun()
         End Sub)
         Dim sw As Integer() = Nothing
         Do
@@ -311,7 +308,7 @@ Public Class ArmTests
             action.insertb(pn, rp, 1)
             drag.fgndItems.Clear()
             curhw.runtype = runE.sim
-            mm.doCmd("Run")
+            clickrun()
         End Sub)
         Do
             Dim r = App.form.BeginInvoke(Sub()
@@ -332,7 +329,7 @@ Public Class ArmTests
     End Sub
 
     ' two frames made in the controller (Clear, Add, Add, the base turned) are in the file after Save, come back on
-    ' Open, and a simulated run plays them on the sheet's 3-D arm
+    ' File > Recent Files, and a simulated run plays them on the sheet's 3-D arm
     <Fact>
     Public Sub ArmFramesAreKeptInTheFileAndPlayedInARun()
         Dim b As blockC = Nothing, f As Form, fr As String = Nothing, before As String = Nothing, rt = curhw.runtype
@@ -352,11 +349,10 @@ Public Class ArmTests
         click(f, "OK_Button")
         ' Save As's step once its dialog gave the name, then File > Save
         App.run(Sub() curTab.setFile(fn, extd.dir))
-        xdotool(clickat(menu("File")))
-        xdotool(clickat(menu("File", "Save")))
+        clickmenu("File", "Save")
         App.run(Sub()
-                    mm.doCmd("Close")
-                    globals.parseCommandLine({"blocks.exe", fn}, True)
+                    clickmenu("File", "Close")
+                    clickmenu("File", "Recent Files", fn)
                     b = _blks.Single(Function(x) x.l.clas = "ui.arm")
                     Assert.StartsWith("frame=" & fr.Replace(vbCrLf, ";"), b.bParam(0).value)
                     drag.createfromlib(mlib.find("gui.sim2"), New Point(600, 100))
@@ -366,7 +362,7 @@ Public Class ArmTests
                     arm.setj(0, 0, 0, 0, 50)
                     before = shot()
                     curhw.runtype = runE.sim
-                    mm.doCmd("Run")
+                    clickrun()
                 End Sub)
         Assert.True(pumpUntil(Function() emulator.run))
         Assert.True(pumpUntil(Function() Not emulator.run, 15000))

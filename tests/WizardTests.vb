@@ -1,18 +1,25 @@
-' The wizards of visual parameters: each opens from its block as a click on the parameter does,
+' The wizards of visual parameters: each opens from its block with a click on the parameter,
 ' takes input through its own controls, and gives the block its value and code.
 Public Class WizardTests
     Implements IDisposable
     Private b As blockC, p As param
 
     Private Function openw(cls As String) As Form
-        drag.createfromlib(mlib.find(cls), New Point(100, 100))
+        drag.createfromlib(mlib.find(cls), New Point(400, 300))
         b = drag.fgndItems(0)
         drag.fgndItems.Clear()
         p = b.bParam.First(Function(x) x IsNot Nothing AndAlso x.vp IsNot Nothing)
-        Dim n As Integer = App.form.winStack.Count
-        p.startedit(-1000, -1000)
-        Assert.Equal(n + 1, App.form.winStack.Count)
-        Return CType(App.form.winStack(n).cc, Form)
+        Return clickp(p)
+    End Function
+    ' a user's click on the parameter q of a block on the sheet (the Welcome screen closed): the dialog it opens
+    Private Shared Function clickp(q As param) As Form
+        While App.form.winStack.Count > 0
+            App.form.winStack(App.form.winStack.Count - 1).cc.close()
+        End While
+        sheet.Refresh()
+        xdotool(App.clickat(sheet, New Point(q.xv + sheet.X + 5, q.y + sheet.Y + 5)))
+        Assert.Equal(1, App.form.winStack.Count)
+        Return CType(App.form.winStack(0).cc, Form)
     End Function
 
     ' The last block a test placed leaves the sheet with it; its poll thread (sim, tuio) stops.
@@ -179,8 +186,7 @@ Public Class WizardTests
         App.run(Sub()
             press(openw("ui.tween"), "Cancel_Button")
             p.vp.newvalue("!+1000;0..100 0,0 50,50 100,100 1000,0") ' as a file keeps it
-            p.startedit(-1000, -1000)
-            press(App.form.winStack.Last.cc, "OK_Button")
+            press(clickp(p), "OK_Button")
             Assert.Equal("!+1000;0..100 0,0 50,50 100,100 1000,0", p.value)
             Dim ll() As String = Nothing, id = ctl(p.vp, "mt").id
             CType(p.vp, gpTween).getcode(ll)
@@ -194,14 +200,14 @@ Public Class WizardTests
     <Fact>
     Public Sub SpeechParameterTakesAWordFile()
         App.run(Sub()
-            drag.createfromlib(mlib.find("sound.speak_text"), New Point(100, 100))
+            drag.createfromlib(mlib.find("sound.speak_text"), New Point(400, 300))
             b = drag.fgndItems(0) : drag.fgndItems.Clear()
-            Dim sp = b.bParam(0), n = App.form.winStack.Count
+            Dim sp = b.bParam(0)
             sp.type = "speech"
-            sp.startedit(-1000, -1000)
-            settext(App.form.winStack(n).cc, "fileN", "hello")
-            press(App.form.winStack(n).cc, "OK_Button")
-            Assert.Equal({n, "hello"}, {App.form.winStack.Count, sp.value})
+            Dim f = clickp(sp)
+            settext(f, "fileN", "hello")
+            press(f, "OK_Button")
+            Assert.Equal({0, "hello"}, {App.form.winStack.Count, sp.value})
             Assert.Contains("hello.say", saved().OuterXml)
         End Sub)
     End Sub
