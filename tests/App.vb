@@ -158,6 +158,14 @@ Public Module App
         Next
     End Sub
 
+    ' a user's click (xdotool command c; not inside run, the window's own loop shows the dialog) that opens a file
+    ' dialog, then the path f typed into it and Enter; the keyboard goes back to the main window
+    Public Sub filedialog(c As String, f As String)
+        Process.Start("xdotool", c).WaitForExit()
+        Process.Start("xdotool", "search --sync --onlyvisible --name ""^(Open|Save As)$"" windowfocus %1").WaitForExit()
+        xdotool("type " & f, "key Return", "windowfocus " & form.Handle.ToString)
+    End Sub
+
     ' a user's drag with the left button from screen point a to b (xdotool)
     Public Sub xdrag(a As Point, b As Point)
         xdotool(String.Format("mousemove {0} {1} mousedown 1", a.X, a.Y), String.Format("mousemove {0} {1}", (a.X + b.X) \ 2, (a.Y + b.Y) \ 2), String.Format("mousemove {0} {1}", b.X - 5, b.Y), String.Format("mousemove {0} {1} mouseup 1", b.X, b.Y))

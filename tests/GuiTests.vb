@@ -44,6 +44,10 @@ Public Class GuiTests
         drag.clear()
         Return b
     End Function
+    ' a user's click on the toolbar's Run
+    Private Shared Sub clickrun()
+        xdotool(clickat(CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "Run")))
+    End Sub
     Private Shared Function top() As Object
         Return App.form.winStack(App.form.winStack.Count - 1).cc
     End Function
@@ -52,7 +56,7 @@ Public Class GuiTests
     <Fact>
     Public Sub EachGuiBlockIsPlacedDrawnSavedAndReloaded()
         Dim names = {"gui.terminal", "gui.graph", "gui.logic", "gui.pins", "gui.values", "gui.background", "gui.showvars", "gui.video"}
-        Dim fn = IO.Path.Combine(IO.Path.GetTempPath, "guiblocks.12b")
+        Dim fn = IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N") & ".12b")
         Dim saved As New List(Of String)
         App.run(Sub() ready())
         App.pump(600)
@@ -69,9 +73,16 @@ Public Class GuiTests
                         Assert.True(count(bm, b.cgui.rect, Color.White) < b.cgui.rect.Width * b.cgui.rect.Height, b.nameArg)
                         saved.Add(b.nameArg & "|" & String.Join("|", b.bParam.Select(Function(p) p.value)))
                     Next
-                    codeGenC.save12b(fn, IO.Path.GetTempPath)
-                    ready()
-                    GetType(main).Assembly.GetType("blocks.files").GetMethod("load12b").Invoke(Nothing, New Object() {True, True, fn, IO.Path.GetTempPath, False, False, True})
+                    clickmenu("File")
+                End Sub)
+        ' File > Save As, File > Close and File > Open
+        filedialog(clickat(menu("File", "Save As")), fn)
+        App.run(Sub()
+                    clickmenu("File", "Close")
+                    clickmenu("File")
+                End Sub)
+        filedialog(clickat(menu("File", "Open")), fn)
+        App.run(Sub()
                     sheet.Refresh()
                     Dim back = _blks.Select(Function(b) b.nameArg & "|" & String.Join("|", b.bParam.Select(Function(p) p.value))).ToList
                     Assert.Equal(saved, back)
@@ -142,7 +153,7 @@ Public Class GuiTests
                     Dim vl As CheckedListBox = ctl(top(), "varL")
                     vl.SetItemChecked(vl.Items.IndexOf("x"), True)
                     press(top(), "OK_Button")
-                    mm.doCmd("Run")
+                    clickrun()
                 End Sub)
         App.pump(6000)
         ' the trace, a sample each time the sheet is drawn, reaches beyond the first twentieth of the width
@@ -160,7 +171,7 @@ Public Class GuiTests
         Assert.Equal(0, blue(0, 1, True))
         App.run(Sub() srv.dostop())
         App.pump(1500)
-        App.run(Sub() mm.doCmd("Run"))
+        clickrun()
         Assert.True(App.pumpUntil(Function() state2 = "running"))
         Assert.Equal(0, blue(0.05, 1, False))
         App.run(Sub() srv.dostop())
@@ -183,7 +194,7 @@ Public Class GuiTests
                     drop("gui", "gui.logic", New Point(800, 150))
                     drop("gui", "gui.pins", New Point(800, 450))
                     t = drop("gui", "gui.terminal", New Point(550, 450))
-                    mm.doCmd("Run")
+                    clickrun()
                 End Sub)
         App.pump(3000)
         App.run(Sub()
@@ -250,7 +261,7 @@ Public Class GuiTests
                     drag.clear()
                     add("terminal.str", u, 0, """got""")
                     t = drop("gui", "gui.terminal", New Point(550, 450))
-                    mm.doCmd("Run")
+                    clickrun()
                 End Sub)
         App.pump(1000)
         App.run(Sub() Assert.Equal("", extd.getterminal(0)))
@@ -274,7 +285,7 @@ Public Class GuiTests
                     add("block.wait_time", add("terminal.dec", add("block.wait_time", s, 0, "1500"), 0, "x"), 0, "5000")
                     vb = drop("gui", "gui.values", New Point(550, 150))
                     drop("gui", "gui.terminal", New Point(550, 450))
-                    mm.doCmd("Run")
+                    clickrun()
                 End Sub)
         Assert.True(App.pumpUntil(Function() extd.getterminal(0) = "hi "), extd.getterminal(0))
         xdotool(clickat(mm.pauseb))
@@ -300,7 +311,7 @@ Public Class GuiTests
                     t = drop("gui", "gui.terminal", New Point(550, 450))
                 End Sub)
         For Each r In {1, 2}
-            App.run(Sub() mm.doCmd("Run"))
+            clickrun()
             App.pump(1500)
             App.run(Sub()
                         Dim te = CType(t.cgui, terminalGUI).te
@@ -405,19 +416,12 @@ Public Class GuiTests
                     press(top(), "OK_Button")
                     sheet.Refresh()
                     Assert.Equal("buf[10]", shown("arrayT"))
-                    ' Import: Browse picks a file (the file dialog answered here); its function joins the palette
+                    ' Import: Browse picks a file (typed into the file dialog); its function joins the palette
                     click(row(3))
-                    App.form.BeginInvoke(Sub()
-                                             Dim f = Application.OpenForms.Cast(Of Form).Last
-                                             Dim all = Function(x As Control) x.Controls.Cast(Of Control)
-                                             Dim cs As New List(Of Control)(all(f))
-                                             For i = 0 To 100
-                                                 If i < cs.Count Then cs.AddRange(all(cs(i)))
-                                             Next
-                                             cs.OfType(Of ComboBox).First(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = lib1
-                                             cs.OfType(Of Button).First(Function(x) x.Text = "Open").PerformClick()
-                                         End Sub)
-                    ctl(top(), "browseB").PerformClick()
+                    rb = ctl(top(), "browseB")
+                End Sub)
+        filedialog(clickat(rb, New Point(5, 5)), lib1)
+        App.run(Sub()
                     press(top(), "OK_Button")
                     mlib.setmode("functions")
                     sheet.doUrefresh("palette")
