@@ -287,7 +287,7 @@ Public Class EditBlocksTests
         App.run(Sub()
                     Dim before = ready()
                     Dim st = startwait()
-                    App.form.doCmd("Find")
+                    clickmenu("Edit", "Find")
                     Dim f As blocks.findC = Application.OpenForms.OfType(Of blocks.findC)().First()
                     f.Controls.Find("keywordT", True)(0).Text = "wait"
                     press(f, "findB")
@@ -321,8 +321,8 @@ Public Class EditBlocksTests
                     Dim shot As New Bitmap(100, 40)
                     Graphics.FromImage(shot).CopyFromScreen(sheet.PointToScreen(onsheet(t, 0, 0)), Point.Empty, shot.Size)
                     Assert.Contains(Enumerable.Range(0, shot.Width * shot.Height), Function(i) shot.GetPixel(i Mod shot.Width, i \ shot.Width).GetBrightness < 0.5)
-                    App.form.doCmd("Undo")
-                    Assert.Equal(before.Count, _blks.Count)
                 End Sub)
+        xdotool("key ctrl+z")
+        App.run(Sub() Assert.Equal(before.Count, _blks.Count))
     End Sub
 End Class

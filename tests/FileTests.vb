@@ -46,8 +46,8 @@ Public Class FileTests
                     tabC.doCmd("Copy Code Image")
                     Assert.True(Clipboard.ContainsImage())
                     tabC.doCmd("Collapse All")
-                    App.form.doCmd("Save")
-                    tabC.doCmd("Close me")
+                    clickmenu("File", "Save")
+                    clickmenu("File", "Close")
                     Assert.DoesNotContain(tabL, Function(t) t.file = f)
                 End Sub)
         App.pump()
@@ -89,16 +89,17 @@ Public Class FileTests
                     Assert.False(curTab.named)
                 End Sub)
         App.pump()
-        App.run(Sub()
-                    Try
-                        For Each e In {ext, ".xml", ".png"}
-                            codeGenC.save12b(IO.Path.Combine(d, "out" & e), d)
-                        Next
-                    Finally
+        Try
+            For Each e In {ext, ".xml", ".png"}
+                App.run(Sub() clickmenu("File"))
+                filedialog(clickat(menu("File", "Save As")), IO.Path.Combine(d, "out" & e))
+            Next
+        Finally
+            App.run(Sub()
                         tabC.doCmd("Close me")
                         device("Propeller.DemoBoard")
-                    End Try
-                End Sub)
+                    End Sub)
+        End Try
         Assert.Contains(line, IO.File.ReadAllText(IO.Path.Combine(d, "out" & ext)))
         Dim x As New Xml.XmlDocument
         x.Load(IO.Path.Combine(d, "out.xml"))
@@ -112,23 +113,30 @@ Public Class FileTests
     <Fact>
     Public Sub ArduinoCodeOfMoreThanNineBlocksNeedsALicence()
         Dim f = IO.Path.Combine(tmpdir(), "big.cpp")
-        App.run(Sub()
-                    device("Arduino.Nano")
-                    Try
+        Try
+            App.run(Sub()
+                        device("Arduino.Nano")
                         globals.parseCommandLine({"blocks.exe", example("Nano", "blink.12b")}, True)
                         sheet.doCmd("Select All")
                         sheet.doCmd("Copy")
                         sheet.doCmd("Paste")
                         Assert.True(_blks.Count > 9)
-                        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() codeGenC.save12b(f, IO.Path.GetDirectoryName(f)))
-                        Assert.Contains("purchase a license", ex.Message)
-                        Assert.False(IO.File.Exists(f))
+                        clickmenu("File")
+                    End Sub)
+            ' File > Save As: an error box says so, its OK closes it
+            filedialog(clickat(menu("File", "Save As")), f)
+            Assert.True(pumpUntil(Function() App.form.winStack.Any(Function(w) CType(w.cc, Form).Text = "Error")))
+            Dim dp = App.form.Controls.Find("dialogp", True)(0)
+            Assert.Contains("purchase a license", dp.Controls.OfType(Of TextBox).Single.Text)
+            xdotool(clickat(dp.Controls.OfType(Of Button).Single, New Point(5, 5)))
+            Assert.False(IO.File.Exists(f))
+        Finally
+            App.run(Sub()
                         curTab.ischanged = False
-                    Finally
                         tabC.doCmd("Close me")
                         device("Propeller.DemoBoard")
-                    End Try
-                End Sub)
+                    End Sub)
+        End Try
     End Sub
 
     ' blocks.exe /png file and /xml file, from a shell
@@ -219,7 +227,7 @@ Public Class FileTests
                             Assert.Contains("motors.forward", palette())
                             Assert.Contains("motors.halt", palette())
                             Assert.Contains("beeper.beep", palette())
-                            App.form.doCmd("Save")
+                            clickmenu("File", "Save")
                         Finally
                             tabC.doCmd("Close me")
                         End Try
@@ -233,16 +241,19 @@ Public Class FileTests
     Public Sub ArduinoFunctionArgumentsWithoutATypeAreDeclaredInt()
         Dim f = IO.Path.Combine(tmpdir(), "fn.12b")
         IO.File.WriteAllLines(f, {"'**hardware=Arduino.Nano:0**'", "VAR", "PUB main'*(240,40)", "  _init", "PUB twice(x, y)'*(240,200)", "  return x", "DAT"}, Text.Encoding.Unicode)
-        App.run(Sub()
-                    device("Arduino.Nano")
-                    Try
+        Try
+            App.run(Sub()
+                        device("Arduino.Nano")
                         globals.parseCommandLine({"blocks.exe", f}, True)
-                        codeGenC.save12b(f & ".cpp", IO.Path.GetDirectoryName(f))
-                    Finally
+                        clickmenu("File")
+                    End Sub)
+            filedialog(clickat(menu("File", "Save As")), f & ".cpp")
+        Finally
+            App.run(Sub()
                         tabC.doCmd("Close me")
                         device("Propeller.DemoBoard")
-                    End Try
-                End Sub)
+                    End Sub)
+        End Try
         Assert.Matches("int twice\(int x, *int +y\)", IO.File.ReadAllText(f & ".cpp"))
     End Sub
 
@@ -257,11 +268,15 @@ Public Class FileTests
                     Dim st As blocks.blockC = _blks(_blks.Count - 1)
                     Dim g = libpt("control", "block.wait_time")
                     dragto(New Point(g.X + 18, g.Y + 6), New Point(st.bx + sheet.X + 22, st.by + sheet.Y + st.bLength + 9))
-                    ' Save As's steps once its dialog gave the name, Close, Open
-                    codeGenC.save12b(f, extd.dir)
-                    curTab.setFile(f, extd.dir)
-                    App.form.doCmd("Close")
-                    globals.parseCommandLine({"blocks.exe", f}, True)
+                    clickmenu("File")
+                End Sub)
+        filedialog(clickat(menu("File", "Save As")), f)
+        App.run(Sub()
+                    clickmenu("File", "Close")
+                    clickmenu("File")
+                End Sub)
+        filedialog(clickat(menu("File", "Open")), f)
+        App.run(Sub()
                     Dim top = gettop()
                     App.form.doCmd("Close")
                     Assert.Equal("block.wait_time", top.Single().nB(0).l.clas)
@@ -276,15 +291,15 @@ Public Class FileTests
         Dim d = tmpdir(), x = IO.Path.Combine(d, "x.exe"), dev As String = Nothing
         Dim u = IO.Directory.CreateDirectory(IO.Path.Combine(d, "app")).FullName
         Dim saveAs = Function() As String
-                         ' Save As's step once its dialog gave the name
-                         App.form.BeginInvoke(Sub() codeGenC.save12b(x, extd.dir))
+                         App.run(Sub() clickmenu("File"))
+                         filedialog(clickat(menu("File", "Save As")), x)
                          Dim box As Form = Nothing
                          Dim t = Now.AddSeconds(60)
                          While box Is Nothing AndAlso Now < t
                              Threading.Thread.Sleep(200)
                              App.run(Sub() box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Success!" OrElse f.Text = "Error"))
                          End While
-                         App.run(Sub() box.Controls.OfType(Of Button).Single.PerformClick())
+                         xdotool(clickat(box.Controls.OfType(Of Button).Single, New Point(5, 5)))
                          Return box.Text
                      End Function
         Dim sh = Function(cmd As String) As String
@@ -298,13 +313,14 @@ Public Class FileTests
                     ready()
                     tabC.doCmd("New")
                     dragto(libpt("gui", "gui.background"), New Point(400, 300))
-                    codeGenC.save12b(IO.Path.Combine(d, "prog.12b"), extd.dir)
-                    curTab.setFile(IO.Path.Combine(d, "prog.12b"), extd.dir)
+                    clickmenu("File")
                     dev = curhw.devicexml
                 End Sub)
-        ' no 7-Zip to be found
+        filedialog(clickat(menu("File", "Save As")), IO.Path.Combine(d, "prog.12b"))
+        ' no 7-Zip to be found (xdotool is)
         Dim path = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", "/nonexistent")
+        Process.Start("ln", "-s /usr/bin/xdotool " & d).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", d)
         Try
             Assert.Equal("Error", saveAs())
         Finally
