@@ -144,7 +144,8 @@ Public Class ArmTests
     Public Sub JointAndHandDragging()
         App.run(Sub()
             Dim f = clickarm(program("ui.arm"))
-            App.pump(1000) : arm.upd() ' its timer has turned the joints to the timeline's frame; their ends there
+            ' the arm put at the pose of a time on the timeline, clicked
+            xdotool(clickat(ctl(f, "timePanel"), New Point(60, 100)))
             Dim pn = ctl(f, "Panel2"), segs = arm.segments
             Dim p0 = segs(2).pL(0), t1 = segs(1).trn, t2 = segs(2).trn
             raise(pn, "MouseDown", mouse(MouseButtons.Left, p0.X, p0.Y))
