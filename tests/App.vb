@@ -166,6 +166,23 @@ Public Module App
         xdotool("type " & f, "key Return", "windowfocus " & form.Handle.ToString)
     End Sub
 
+    ' the toolbar's button with text t (Nothing when it has none)
+    Public Function toolbar(t As String) As ToolStripItem
+        Return CType(form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = t)
+    End Function
+    ' a user's click on the toolbar's Run
+    Public Sub clickrun()
+        xdotool(clickat(toolbar("Run")))
+    End Sub
+    ' File > Save As with the path f, File > Close, File > Open of f: a user's clicks and typing (not inside run)
+    Public Sub saveCloseOpen(f As String)
+        clickmenu("File")
+        filedialog(clickat(menu("File", "Save As")), f)
+        clickmenu("File", "Close")
+        clickmenu("File")
+        filedialog(clickat(menu("File", "Open")), f)
+    End Sub
+
     ' a user's drag with the left button from screen point a to b (xdotool)
     Public Sub xdrag(a As Point, b As Point)
         xdotool(String.Format("mousemove {0} {1} mousedown 1", a.X, a.Y), String.Format("mousemove {0} {1}", (a.X + b.X) \ 2, (a.Y + b.Y) \ 2), String.Format("mousemove {0} {1}", b.X - 5, b.Y), String.Format("mousemove {0} {1} mouseup 1", b.X, b.Y))

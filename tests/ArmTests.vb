@@ -63,15 +63,6 @@ Public Class ArmTests
         xdotool(clickat(sheet, New Point(p.xv + sheet.X + 5, p.y + sheet.Y + 5)))
         Return CType(App.form.winStack(n).cc, Form)
     End Function
-    ' a user's click on the toolbar's Run
-    Private Shared Sub clickrun()
-        xdotool(clickat(CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "Run")))
-    End Sub
-    ' a user's click on the middle of a control of the dialog f
-    Private Shared Sub click(f As Form, name As String)
-        Dim c As Control = ctl(f, name)
-        xdotool(clickat(c, New Point(c.Width \ 2, c.Height \ 2)))
-    End Sub
     ' the pixels of the dialog's "3D Model" box as the screen shows them
     Private Shared Function boxshot(f As Form) As String
         Dim r = ""
@@ -337,9 +328,9 @@ Public Class ArmTests
         Dim fn = IO.Path.Combine(IO.Path.GetTempPath(), "armframes.12b")
         App.run(Sub() b = program("ui.arm"))
         f = clickarm(b)
-        click(f, "clearB")
-        click(f, "addB")
-        click(f, "addB")
+        press(f, "clearB")
+        press(f, "addB")
+        press(f, "addB")
         Dim bb As Control = ctl(f, "baseB")
         xdotool(clickat(bb, New Point(bb.Width - 25, bb.Height \ 2)), clickat(bb, New Point(bb.Width - 25, bb.Height \ 2)))
         App.run(Sub()
@@ -347,7 +338,7 @@ Public Class ArmTests
                     Assert.Equal(2, timel.states.Count)
                     Assert.NotEqual(timel.states(0).trn(0), timel.states(1).trn(0))
                 End Sub)
-        click(f, "OK_Button")
+        press(f, "OK_Button")
         ' Save As's step once its dialog gave the name, then File > Save
         App.run(Sub() curTab.setFile(fn, extd.dir))
         clickmenu("File", "Save")
@@ -389,15 +380,15 @@ Public Class ArmTests
         ' the time put at the start with a click on the timeline
         xdotool(clickat(ctl(f, "timePanel"), New Point(10, 100)))
         Dim s0 = boxshot(f)
-        click(f, "playB")
+        press(f, "playB")
         App.pump(1000)
-        click(f, "pauseB")
+        press(f, "pauseB")
         Dim s1 = boxshot(f)
         Assert.NotEqual(s0, s1)
         Dim bb As Control = ctl(f, "baseB")
         xdotool(clickat(bb, New Point(bb.Width - 25, bb.Height \ 2)))
         Assert.NotEqual(s1, boxshot(f))
-        click(f, "Cancel_Button")
+        press(f, "Cancel_Button")
         App.run(Sub() curTab.doclose(DialogResult.No))
     End Sub
 
@@ -407,14 +398,14 @@ Public Class ArmTests
         Dim b As blockC = Nothing
         App.run(Sub() b = program("ui.arm|frame=0.1 10 20 30 40 1;2 50 60 70 80 1 length=3 4.75 4.75 5.75 1.0 name=_a_ servo=0 -90 90;1 -90 90;2 -90 90;3 -90 90;4 -90 90"))
         Dim f = clickarm(b)
-        click(f, "playB")
+        press(f, "playB")
         Assert.True(pumpUntil(Function() CType(f, UIarm).atend))
-        click(f, "restartB")
+        press(f, "restartB")
         App.run(Sub()
                     Assert.InRange(timel.curt, 0.02, 1.5)
                     Assert.False(CType(f, UIarm).atend)
                 End Sub)
-        click(f, "Cancel_Button")
+        press(f, "Cancel_Button")
         App.run(Sub() curTab.doclose(DialogResult.No))
     End Sub
 End Class

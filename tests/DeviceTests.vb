@@ -10,11 +10,6 @@ Public Class DeviceTests
         Return App.form.Controls.Find(n, True)(0)
     End Function
 
-    ' the toolbar button with text t
-    Private Shared Function tool(t As String) As ToolStripItem
-        Return CType(ctl("mainToolStrip"), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = t)
-    End Function
-
     ' closes the dialogs over the sheet (the Welcome screen), opens the blink example of sample folder board in
     ' Device mode and picks port p through Device > Configure Com Port
     Private Shared rt0 As runE
@@ -42,7 +37,7 @@ Public Class DeviceTests
     End Sub
     ' a user's click on the toolbar button with text t
     Private Shared Sub click(t As String)
-        App.xdotool(App.clickat(tool(t)))
+        App.xdotool(App.clickat(toolbar(t)))
     End Sub
 
     ' the mode as it was, the example closed
@@ -364,7 +359,7 @@ Public Class DeviceTests
     Public Sub RunShowsTheLicenceRefusalOfALongProgram()
         App.run(Sub() openblink("Board", "Nano"))
         ' the six blocks copied beside themselves
-        App.xdotool(App.clickat(sheet, New Point(600, 400)), "key ctrl+a", "key ctrl+c", "key ctrl+v", App.clickat(tool("Run")))
+        App.xdotool(App.clickat(sheet, New Point(600, 400)), "key ctrl+a", "key ctrl+c", "key ctrl+v", App.clickat(toolbar("Run")))
         App.run(Sub()
                     Assert.Equal(12, globals._blks.Count)
                     Assert.IsType(Of MessageBox2)(App.form.winStack.Single.cc)
@@ -394,7 +389,7 @@ Public Class DeviceTests
                         b = globals._blks.First(Function(x) x.l.clas = "pins.set_high")
                         pin = New Point(b.bParam(0).xv + b.bParam(0).dx \ 2, b.bParam(0).y + b.bParam(0).height \ 2)
                     End Sub)
-            App.xdotool(App.clickat(sheet, pin), "type (13", "key Return", App.clickat(tool("Run")))
+            App.xdotool(App.clickat(sheet, pin), "type (13", "key Return", App.clickat(toolbar("Run")))
             Assert.True(App.pumpUntil(Function() drw.drawPausedParams.Count > 0, 120000))
             App.run(Sub()
                         Assert.Equal("(13", b.bParam(0).value)

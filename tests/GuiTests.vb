@@ -44,10 +44,6 @@ Public Class GuiTests
         drag.clear()
         Return b
     End Function
-    ' a user's click on the toolbar's Run
-    Private Shared Sub clickrun()
-        xdotool(clickat(CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "Run")))
-    End Sub
     Private Shared Function top() As Object
         Return App.form.winStack(App.form.winStack.Count - 1).cc
     End Function
@@ -73,15 +69,8 @@ Public Class GuiTests
                         Assert.True(count(bm, b.cgui.rect, Color.White) < b.cgui.rect.Width * b.cgui.rect.Height, b.nameArg)
                         saved.Add(b.nameArg & "|" & String.Join("|", b.bParam.Select(Function(p) p.value)))
                     Next
-                    clickmenu("File")
                 End Sub)
-        ' File > Save As, File > Close and File > Open
-        filedialog(clickat(menu("File", "Save As")), fn)
-        App.run(Sub()
-                    clickmenu("File", "Close")
-                    clickmenu("File")
-                End Sub)
-        filedialog(clickat(menu("File", "Open")), fn)
+        saveCloseOpen(fn)
         App.run(Sub()
                     sheet.Refresh()
                     Dim back = _blks.Select(Function(b) b.nameArg & "|" & String.Join("|", b.bParam.Select(Function(p) p.value))).ToList

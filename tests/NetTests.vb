@@ -102,7 +102,7 @@ Public Class NetTests
                         place("gui.xmlrpc", Nothing, uri, "x")
                         curhw.runtype = runE.sim
                     End Sub)
-            xdotool(clickat(CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "Run")))
+            clickrun()
             Assert.Contains("<string>x</string>", rpc(uri, "list", ""))
             Dim x = ""
             For i = 1 To 80

@@ -48,7 +48,7 @@ Public Class SimTests
                     curhw.runtype = rt
                 End Sub)
         ' a user's click on the toolbar button cmd, else on Debug > cmd
-        Dim bt = CType(App.form.Controls.Find("mainToolStrip", True)(0), ToolStrip).Items.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = cmd)
+        Dim bt = toolbar(cmd)
         If bt IsNot Nothing Then xdotool(clickat(bt)) Else clickmenu("Debug", If(cmd = "Debug", "Start Debugging", cmd))
     End Sub
 
