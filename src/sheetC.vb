@@ -739,6 +739,8 @@ Partial Public Class sheetC
     End Sub
     'on sheet refresh bg
     Sub dorefresh(ByVal s As String, Optional ByVal imd As Boolean = False)
+        ' A run's threads repaint through the window's thread, as center does (Mono's controls are not thread-safe).
+        If InvokeRequired Then BeginInvoke(New MethodInvoker(Sub() dorefresh(s, imd))) : Return
         If imd Then
             Refresh()
         Else
