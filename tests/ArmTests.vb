@@ -17,7 +17,9 @@ Public Class ArmTests
         Return am("timel")
     End Function
 
-    ' a new program: a start block and below it the blocks "class|value|value..."; the Welcome screen closed
+    ' a new program: a start block and below it the blocks "class|value|value..."; the Welcome screen closed; its
+    ' autosave done at once (File > AutoSave), so that the 10-s autosave thread, which makes the arm block's code
+    ' from the timeline the Arm Controller edits, has nothing to save while a test's controller is open
     Private Shared Function program(ParamArray cls() As String) As blockC
         While App.form.winStack.Count > 0
             App.form.winStack(App.form.winStack.Count - 1).cc.close()
@@ -36,6 +38,7 @@ Public Class ArmTests
             prev = b
         Next
         drag.fgndItems.Clear()
+        mm.doCmd("AutoSave")
         Return prev
     End Function
 
