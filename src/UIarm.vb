@@ -104,7 +104,7 @@ Public Class UIarm
         ' If the stored value does not match, every group's Value is an empty string and all four
         ' boxes start empty. Setting the text boxes raises their TextChanged handlers, which parse
         ' them into the model.
-        a = Regex.Match(b, "frame=(.+) length=(.+) name=_(.+)_ servo=(.+)")
+        a = Regex.Match(b, "frame=(.*) length=(.+) name=_(.+)_ servo=(.+)")
         framesT.Text = a.Groups(1).Value.Replace(";", vbCr & vbLf)
         lengthT.Text = a.Groups(2).Value.Replace(";", vbCr & vbLf)
         servoMap.Text = a.Groups(4).Value.Replace(";", vbCr & vbLf)

@@ -46,7 +46,7 @@ Public Class timec
 
     Public Function getall(s As String) As String()
         Dim res As New List(Of String)
-        Dim m As Match = Regex.Match(s, "frame=(.+) length=(.+) name=_(.+)_ servo=(.+)")
+        Dim m As Match = Regex.Match(s, "frame=(.*) length=(.+) name=_(.+)_ servo=(.+)")
         timel.parse(m.Groups(1).Value.Replace(";", vbCr & vblf), Nothing)
         armmod.length(m.Groups(2).Value.Replace(";", vbCr & vblf), Nothing)
         armmod.servos(m.Groups(4).Value.Replace(";", vbCr & vblf))
@@ -84,7 +84,7 @@ Public Class timec
     End Function
 
     Sub doall(s As String)
-        Dim m As Match = Regex.Match(s, "frame=(.+) length=(.+) name=_(.+)_ servo=(.+)")
+        Dim m As Match = Regex.Match(s, "frame=(.*) length=(.+) name=_(.+)_ servo=(.+)")
         timel.parse(m.Groups(1).Value.Replace(";", vbCr & vblf), Nothing)
         armmod.length(m.Groups(2).Value.Replace(";", vbCr & vblf), Nothing)
         armmod.servos(m.Groups(4).Value.Replace(";", vbCr & vblf))

@@ -277,7 +277,7 @@ Public Class gpArm
     End Sub
     Public Overrides Sub setvalue(ByVal newvalue As String)
         ' The value is stored even if the pattern does not match.
-        Dim ma As Match = Regex.Match(newvalue, "frame=(.+) length=(.+) name=_(.+)_ servo=(.+) ")
+        Dim ma As Match = Regex.Match(newvalue, "frame=(.*) length=(.+) name=_(.+)_ servo=(.+) ")
         nm = ma.Groups(3).Value
         value = newvalue
     End Sub

@@ -411,4 +411,47 @@ Public Class ArmTests
         press(f, "Cancel_Button")
         App.run(Sub() curTab.doclose(DialogResult.No))
     End Sub
+
+    ' Clear, then OK: the arm block keeps an empty frame list and gives no sweep, the sheet's 3-D view comes back;
+    ' saved, closed and opened again, the controller shows no frames and Add starts a new list; a simulated run
+    ' goes on with the rest of its stack
+    <Fact>
+    Public Sub ClearedArmIsKeptSavedAndRun()
+        Dim b As blockC = Nothing, rt As runE
+        Dim fn = IO.Path.Combine(IO.Path.GetTempPath(), "armclear" & Guid.NewGuid.ToString("N") & ".12b")
+        App.run(Sub()
+                    rt = curhw.runtype
+                    program("ui.arm", "terminal.str|""done""")
+                    drag.createfromlib(mlib.find("gui.sim2"), New Point(600, 100))
+                    action.doparam(drag.fgndItems(0).bParam(2), "Robot Arm", -1, True, True)
+                    drag.fgndItems.Clear()
+                    mm.doCmd("AutoSave")
+                End Sub)
+        Dim f = clickarm(_blks.Single(Function(x) x.l.clas = "ui.arm"))
+        press(f, "clearB")
+        press(f, "OK_Button")
+        App.run(Sub()
+                    b = _blks.Single(Function(x) x.l.clas = "ui.arm")
+                    Assert.StartsWith("frame= length=", b.bParam(0).value)
+                    Assert.Empty(CType(b.bParam(0).vp, gpArm).getcode(Nothing))
+                    Assert.Same(sheet, CType(am("uu"), Control).Parent)
+                End Sub)
+        saveCloseOpen(fn)
+        f = clickarm(_blks.Single(Function(x) x.l.clas = "ui.arm"))
+        App.run(Sub()
+                    Assert.Equal("", CType(ctl(f, "framesT"), TextBox).Text)
+                    Assert.Equal("3 4.75 4.75 5.75 1.0", CType(ctl(f, "lengthT"), TextBox).Text)
+                End Sub)
+        press(f, "addB")
+        App.run(Sub() Assert.Equal(1, timel.states.Count))
+        press(f, "Cancel_Button")
+        App.run(Sub() curhw.runtype = runE.sim)
+        clickrun()
+        Assert.True(pumpUntil(Function() extd.getterminal(0).Contains("done"), 15000), extd.getterminal(0))
+        App.run(Sub()
+                    mm.doCmd("Stop")
+                    curTab.doclose(DialogResult.No)
+                    curhw.runtype = rt
+                End Sub)
+    End Sub
 End Class
