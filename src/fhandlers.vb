@@ -93,9 +93,11 @@ Public Class fnxcC
         Next
 
         tmp = joinc(prgs, ",")
-        ' With an mctr of 3, this gives "Precedes(_task_0,_task_1,_task_2);".
-        cg.cgd("precede").Add(String.Format("Precedes({0});", tmp))
-        cg.cgd("follow").Add(String.Format("Follows({0});", tmp))
+        ' With an mctr of 3, this gives "Precedes(_task_0,_task_1,_task_2);"; with no start block, none.
+        If mctr > 0 Then
+            cg.cgd("precede").Add(String.Format("Precedes({0});", tmp))
+            cg.cgd("follow").Add(String.Format("Follows({0});", tmp))
+        End If
         Dim inf2 As List(Of String) = cg.cgd("info")
         inf2.Clear()
         Dim e As XmlElement

@@ -134,9 +134,13 @@ Partial Public Class main
                     incmd = False
                     srv.dostop()
                 Case "Reset Hardware"
-                    ' Opening the port again resets the device.
-                    vpwidget.globals.d.com.Close()
-                    vpwidget.globals.d.com = extd.getcom(vpwidget.globals.d)
+                    ' Opening the port again resets the device; a simulator run keeps its simulated link.
+                    If TypeOf vpwidget.globals.d.com Is simulateC Then
+                        extd.getcom(vpwidget.globals.d)
+                    Else
+                        vpwidget.globals.d.com.Close()
+                        vpwidget.globals.d.com = extd.getcom(vpwidget.globals.d)
+                    End If
                 Case "Connect/Disconnect"
                     If vpwidget.globals.d.connected Then
                         extd.disconnectProp()

@@ -10,10 +10,10 @@ Public Class DeviceTests
         Return App.form.Controls.Find(n, True)(0)
     End Function
 
-    ' closes the dialogs over the sheet (the Welcome screen), opens the blink example of sample folder board in
+    ' closes the dialogs over the sheet (the Welcome screen), opens the example f (blink) of sample folder board in
     ' Device mode and picks port p through Device > Configure Com Port
     Private Shared rt0 As runE
-    Private Shared Sub openblink(p As String, Optional board As String = "DemoBoard")
+    Private Shared Sub openblink(p As String, Optional board As String = "DemoBoard", Optional f As String = "blink.12b")
         While App.form.winStack.Count > 0
             App.form.winStack(App.form.winStack.Count - 1).cc.close()
         End While
@@ -21,7 +21,7 @@ Public Class DeviceTests
         ' dialog it closed without its close event would leave the state of an open one
         tabC.closeal = False
         extd.stresult = stresults.ok
-        globals.gfn = IO.Path.Combine(extd.docsdir, "samples", board, "blink.12b")
+        globals.gfn = IO.Path.Combine(extd.docsdir, "samples", board, f)
         globals.loadgfn()
         rt0 = curhw.runtype
         curhw.runtype = runE.device
@@ -271,6 +271,7 @@ Public Class DeviceTests
                     curhw.runtype = runE.device
                 End Sub)
         click("Run")
+        App.pumpUntil(Function() status() = "Running", 60000)
         App.run(Sub()
                     Assert.Equal("", d.lresult.Compile.Error)
                     Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
@@ -280,6 +281,61 @@ Public Class DeviceTests
         picktab(5)
         App.run(Sub()
                     Assert.IsType(Of vplib.PropellerC)(d)
+                    done()
+                End Sub)
+    End Sub
+
+    ' on the NXT, Stop compiles and loads the stop program (a task main without blocks) as Run loaded the program
+    <Fact>
+    Public Sub NxtStopLoadsTheStopProgram()
+        Dim img As Byte() = Nothing
+        App.run(Sub() openblink("Board", "Mindstorm", "beep.12b"))
+        click("Run")
+        Assert.True(App.pumpUntil(Function() status() = "Running", 60000), status())
+        App.run(Sub() img = brd.ram)
+        click("Stop")
+        Assert.True(App.pumpUntil(Function() status() = "Stopped", 60000), d.lresult.Compile.Error)
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
+                    Assert.InRange(brd.ram.Length, 1, img.Length - 1)
+                    done()
+                End Sub)
+    End Sub
+
+    ' Reset Hardware during a simulator run resets the board on the port; the run keeps its simulated link and
+    ' goes on printing
+    <Fact>
+    Public Sub ResetHardwareDuringASimulatorRunKeepsTheRun()
+        Dim r, n As Integer
+        App.run(Sub()
+                    openblink("Board")
+                    mm.doCmd("New")
+                    Dim blk = Function(c As String) As blockC
+                                  drag.createfromlib(mlib.find(c), New Point(400, 300))
+                                  Return drag.fgndItems(0)
+                              End Function
+                    Dim rp = blk("block.repeat"), pr = blk("terminal.str")
+                    action.insertb(rp, blk("block.start"), 0)
+                    action.insertb(pr, rp, 1)
+                    action.doparam(pr.bParam(0), """hi""", -1, True, True)
+                    action.insertb(blk("block.wait_time"), pr, 0)
+                    drag.fgndItems.Clear()
+                    curhw.runtype = runE.sim
+                End Sub)
+        click("Run")
+        Assert.True(App.pumpUntil(Function() extd.getterminal(0).Contains("hi")))
+        App.run(Sub() r = brd.resets)
+        App.clickmenu("Device", "Reset Hardware")
+        App.run(Sub()
+                    Assert.Equal(r + 1, brd.resets)
+                    n = extd.getterminal(0).Length
+                End Sub)
+        Assert.True(App.pumpUntil(Function() extd.getterminal(0).Length > n + 4), extd.getterminal(0))
+        App.run(Sub()
+                    Assert.Empty(drw.drawPausedParams)
+                    Assert.Equal("Emulating", status())
+                    mm.doCmd("Stop")
                     done()
                 End Sub)
     End Sub
@@ -345,6 +401,7 @@ Public Class DeviceTests
         App.clickmenu("Device", "Device Manager")
         picktab(3)
         click("Run")
+        App.pumpUntil(Function() status() = "Running", 60000)
         App.run(Sub()
                     Assert.Equal("", d.lresult.Compile.Error)
                     Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
