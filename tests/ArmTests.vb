@@ -42,6 +42,13 @@ Public Class ArmTests
         Return prev
     End Function
 
+    ' the run stopped, the program closed and the mode rt it had before
+    Private Shared Sub stopclose(rt As runE)
+        mm.doCmd("Stop")
+        curTab.doclose(DialogResult.No)
+        curhw.runtype = rt
+    End Sub
+
     ' the 3-D view as the GL control draws it: how many sampled pixels are not white, and a checksum
     Private Shared Function shot() As String
         Dim gl As Object = ctl(am("uu"), "GlControl1")
@@ -276,9 +283,7 @@ Public Class ArmTests
                 Assert.InRange(j(i), 50 + 10 * i - 4, 50 + 10 * i + 4)
             Next
             Assert.NotEqual(before, shot())
-            mm.doCmd("Stop")
-            curTab.doclose(DialogResult.No)
-            curhw.runtype = rt
+            stopclose(rt)
         End Sub)
     End Sub
 
@@ -316,11 +321,7 @@ Public Class ArmTests
         Loop Until ok OrElse Now > t0.AddSeconds(20)
         Assert.True(ok)
         Assert.InRange(hi, 45, 90)
-        App.run(Sub()
-            mm.doCmd("Stop")
-            curTab.doclose(DialogResult.No)
-            curhw.runtype = rt
-        End Sub)
+        App.run(Sub() stopclose(rt))
     End Sub
 
     ' two frames made in the controller (Clear, Add, Add, the base turned) are in the file after Save, come back on
@@ -368,9 +369,7 @@ Public Class ArmTests
                         Assert.InRange(arm.segments(i).deg, (CInt(w(i + 1)) + 180) Mod 360 - 182, (CInt(w(i + 1)) + 180) Mod 360 - 178)
                     Next
                     Assert.NotEqual(before, shot())
-                    mm.doCmd("Stop")
-                    curTab.doclose(DialogResult.No)
-                    curhw.runtype = rt
+                    stopclose(rt)
                 End Sub)
     End Sub
 
@@ -448,10 +447,6 @@ Public Class ArmTests
         App.run(Sub() curhw.runtype = runE.sim)
         clickrun()
         Assert.True(pumpUntil(Function() extd.getterminal(0).Contains("done"), 15000), extd.getterminal(0))
-        App.run(Sub()
-                    mm.doCmd("Stop")
-                    curTab.doclose(DialogResult.No)
-                    curhw.runtype = rt
-                End Sub)
+        App.run(Sub() stopclose(rt))
     End Sub
 End Class

@@ -40,6 +40,16 @@ Public Class DeviceTests
         App.xdotool(App.clickat(toolbar(t)))
     End Sub
 
+    ' a user's click on Run of an NXT program; once it runs, nbc's .rxe is on the board
+    Private Shared Sub runnxt()
+        click("Run")
+        Assert.True(App.pumpUntil(Function() status() = "Running", 60000), status())
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
+                End Sub)
+    End Sub
+
     ' the mode as it was, the example closed
     Private Shared Sub done()
         curhw.runtype = rt0
@@ -270,13 +280,8 @@ Public Class DeviceTests
                     action.insertb(drag.fgndItems(0), st, 0)
                     curhw.runtype = runE.device
                 End Sub)
-        click("Run")
-        App.pumpUntil(Function() status() = "Running", 60000)
-        App.run(Sub()
-                    Assert.Equal("", d.lresult.Compile.Error)
-                    Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
-                    curTab.doclose(DialogResult.No)
-                End Sub)
+        runnxt()
+        App.run(Sub() curTab.doclose(DialogResult.No))
         App.clickmenu("Device", "Device Manager")
         picktab(5)
         App.run(Sub()
@@ -290,8 +295,7 @@ Public Class DeviceTests
     Public Sub NxtStopLoadsTheStopProgram()
         Dim img As Byte() = Nothing
         App.run(Sub() openblink("Board", "Mindstorm", "beep.12b"))
-        click("Run")
-        Assert.True(App.pumpUntil(Function() status() = "Running", 60000), status())
+        runnxt()
         App.run(Sub() img = brd.ram)
         click("Stop")
         Assert.True(App.pumpUntil(Function() status() = "Stopped", 60000), d.lresult.Compile.Error)
@@ -400,11 +404,8 @@ Public Class DeviceTests
                 End Sub)
         App.clickmenu("Device", "Device Manager")
         picktab(3)
-        click("Run")
-        App.pumpUntil(Function() status() = "Running", 60000)
+        runnxt()
         App.run(Sub()
-                    Assert.Equal("", d.lresult.Compile.Error)
-                    Assert.Equal("MindstormsNXT", Text.Encoding.ASCII.GetString(brd.ram, 0, 13))
                     curTab.doclose(DialogResult.No)
                     done()
                 End Sub)
