@@ -37,7 +37,7 @@ Public Class UIarm
         timer2.Stop()
         MyBase.Close()
         RaiseEvent hclose()
-        Dim txt As String = String.Format("frame={0} length={1} name=_{3}_ servo={2}", framesT.Text.Replace(vbCrLf, ";"), lengthT.Text.Replace(vbCrLf, ";"), servoMap.Text.Replace(vbCrLf, ";"), nameT.Text)
+        Dim txt As String = String.Format("frame={0} length={1} name=_{3}_ servo={2}", framesT.Text.Replace(vbCrLf, ";").Replace(vbLf, ";"), lengthT.Text.Replace(vbCrLf, ";").Replace(vbLf, ";"), servoMap.Text.Replace(vbCrLf, ";").Replace(vbLf, ";"), nameT.Text)
         If Not cancelled Then CType(Tag, gpArm).newvalue(txt)
 
         ' olduul is empty only when this form created the 3D view, so that view is dropped.

@@ -46,8 +46,9 @@ Public Class timec
 
     Public Function getall(s As String) As String()
         Dim res As New List(Of String)
-        Dim m As Match = Regex.Match(s, "frame=(.*) length=(.+) name=_(.+)_ servo=(.+)")
-        timel.parse(m.Groups(1).Value.Replace(";", vbCr & vblf), Nothing)
+        ' an arm of its own: an open Arm Controller edits the shared one while the autosave makes this code
+        Dim m As Match = Regex.Match(s, "frame=(.*) length=(.+) name=_(.+)_ servo=(.+)"), armmod As New armC
+        parse(m.Groups(1).Value.Replace(";", vbCr & vblf), Nothing)
         armmod.length(m.Groups(2).Value.Replace(";", vbCr & vblf), Nothing)
         armmod.servos(m.Groups(4).Value.Replace(";", vbCr & vblf))
         updtext(Nothing)
@@ -267,7 +268,7 @@ Public Class timec
             If sd.t = st.t Then act = st
         Next
         If Not act Is timel.emptys Then act.activate()
-        timel.updtext(ui)
+        updtext(ui)
         If ui IsNot Nothing Then ui.refr()
     End Sub
 

@@ -260,7 +260,7 @@ Public Class gpArm
         timel.doall(value)
     End Sub
     Public Overrides Function getcode(ByRef ll() As String) As String()
-        Return timel.getall(value)
+        Return New timec(10).getall(value) ' not the timeline that an open Arm Controller edits
     End Function
     Public Overrides Sub getcode(ByRef c2 As String, ByRef rval As String)
         rval = value

@@ -17,9 +17,7 @@ Public Class ArmTests
         Return am("timel")
     End Function
 
-    ' a new program: a start block and below it the blocks "class|value|value..."; the Welcome screen closed; its
-    ' autosave done at once (File > AutoSave), so that the 10-s autosave thread, which makes the arm block's code
-    ' from the timeline the Arm Controller edits, has nothing to save while a test's controller is open
+    ' a new program: a start block and below it the blocks "class|value|value..."; the Welcome screen closed
     Private Shared Function program(ParamArray cls() As String) As blockC
         While App.form.winStack.Count > 0
             App.form.winStack(App.form.winStack.Count - 1).cc.close()
@@ -38,7 +36,6 @@ Public Class ArmTests
             prev = b
         Next
         drag.fgndItems.Clear()
-        mm.doCmd("AutoSave")
         Return prev
     End Function
 
@@ -424,7 +421,6 @@ Public Class ArmTests
                     drag.createfromlib(mlib.find("gui.sim2"), New Point(600, 100))
                     action.doparam(drag.fgndItems(0).bParam(2), "Robot Arm", -1, True, True)
                     drag.fgndItems.Clear()
-                    mm.doCmd("AutoSave")
                 End Sub)
         Dim f = clickarm(_blks.Single(Function(x) x.l.clas = "ui.arm"))
         press(f, "clearB")
@@ -448,5 +444,51 @@ Public Class ArmTests
         clickrun()
         Assert.True(pumpUntil(Function() extd.getterminal(0).Contains("done"), 15000), extd.getterminal(0))
         App.run(Sub() stopclose(rt))
+    End Sub
+
+    ' frames added and the base turned in the controller of a block just placed, across the 10-s autosave of the
+    ' changed program, all stay: in the controller, after OK, and after Save, Close and Open
+    <Fact>
+    Public Sub ArmFramesMadeAcrossTheAutosaveStay()
+        Dim b As blockC = Nothing, fr As String = Nothing
+        App.run(Sub() b = program("ui.arm"))
+        Dim f = clickarm(b), bb As Control = ctl(f, "baseB")
+        press(f, "clearB")
+        For i = 0 To 1
+            press(f, "addB")
+            xdotool(clickat(bb, New Point(bb.Width - 25, bb.Height \ 2)))
+            App.pump(6000)
+        Next
+        App.run(Sub()
+                    Assert.Equal(2, timel.states.Count)
+                    Assert.NotEqual(0, timel.states(1).trn(0))
+                    fr = CType(ctl(f, "framesT"), TextBox).Text
+                End Sub)
+        press(f, "OK_Button")
+        saveCloseOpen(IO.Path.Combine(IO.Path.GetTempPath(), "armtick" & Guid.NewGuid.ToString("N") & ".12b"))
+        f = clickarm(_blks.Single(Function(x) x.l.clas = "ui.arm"))
+        App.run(Sub() Assert.Equal(fr, CType(ctl(f, "framesT"), TextBox).Text))
+        press(f, "Cancel_Button")
+        App.run(Sub() curTab.doclose(DialogResult.No))
+    End Sub
+
+    ' a frame line typed into the frames box after Ctrl+Enter is kept on OK (no exception, the program stays open)
+    ' and is a frame of the reopened controller
+    <Fact>
+    Public Sub TypedFrameLineIsAFrameAfterOK()
+        Dim b As blockC = Nothing
+        App.run(Sub() b = program("ui.arm"))
+        Dim f = clickarm(b), n = 0
+        App.run(Sub() n = timel.states.Count)
+        xdotool(clickat(ctl(f, "framesT"), New Point(5, 5)), "key ctrl+End", "key ctrl+Return", "type ""9.50 120 20 20 20 1""")
+        press(f, "OK_Button")
+        App.run(Sub() b = _blks.Single(Function(x) x.l.clas = "ui.arm"))
+        f = clickarm(b)
+        App.run(Sub()
+                    Assert.Equal(n + 1, timel.states.Count)
+                    Assert.Equal(9.5, timel.states.Last.t)
+                End Sub)
+        press(f, "Cancel_Button")
+        App.run(Sub() curTab.doclose(DialogResult.No))
     End Sub
 End Class
