@@ -16,6 +16,8 @@ Partial Public Class drawC
             g.FillRectangle(Brushes.WhiteSmoke, 0, 0, libx, s.Height)
             g.SetClip(libclip)
             ' Imported (or defined) functions changed: their caller blocks join the palette first.
+            If importL IsNot Nothing AndAlso importL.refactfunctions IsNot Nothing Then importL.refactor()
+            If importL IsNot Nothing AndAlso importL.checkfunctions Then importL.updLocalFunc() : importL.updcolor()
             If importL IsNot Nothing AndAlso (importL.updfunc OrElse curhw.hwImportL.updfunc) Then mlib.updCallerBlocks()
             If mlib.curblocks IsNot Nothing Then
                 For Each b As blockC In mlib.curblocks

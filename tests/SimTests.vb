@@ -215,6 +215,63 @@ Public Class SimTests
         End Try
     End Sub
 
+    ' a function made on the sheet with a user's drags, clicks and keys: its calls run it, the functions tab offers
+    ' it with its parameter, a rename renames its calls, and all of it stays after Save, Close and Open
+    <Fact>
+    Public Sub FunctionOnTheSheetIsCalledOfferedRenamedAndKept()
+        Dim f = IO.Path.Combine(IO.Path.GetTempPath(), "fn" & Guid.NewGuid.ToString("N") & ".12b")
+        Dim fn As blockC = Nothing, pr As blockC = Nothing, pt As Point
+        Dim below = Function(b As blockC) New Point(b.bx + sheet.X + 2, b.by + sheet.Y + b.bLength + 2)
+        Dim callers = Function() String.Join(",", mlib.tabL("functions").secL("").blkL.Where(Function(b) b.iscaller).Select(Function(b) b.nameArg))
+        ' a click on parameter i of block b, then v typed and Enter
+        Dim edit = Sub(b As blockC, i As Integer, v As String)
+                       App.run(Sub()
+                                   sheet.Refresh()
+                                   pt = New Point(b.bParam(i).xs + 3, b.bParam(i).ymid)
+                               End Sub)
+                       xdotool(clickat(sheet, pt), "type """ & v & """", "key Return")
+                   End Sub
+        Dim runs = Sub(t As String)
+                       run("Run")
+                       Assert.True(pumpUntil(Function() term() = t AndAlso Not emulator.run, 15000), term())
+                   End Sub
+        Try
+            App.run(Sub()
+                        App.ready()
+                        dragto(libpt("functions", "block.function"), New Point(300, 60))
+                        fn = _blks.Last
+                        dragto(libpt("functions", "block.return"), below(fn))
+                        dragto(libpt("control", "block.start"), New Point(300, 200))
+                        Dim st = _blks.Last
+                        dragto(libpt("terminal", "terminal.dec"), below(st))
+                        pr = st.nB(0)
+                        dragto(libpt("terminal", "terminal.dec"), below(pr))
+                    End Sub)
+            edit(fn, 0, "dbl")
+            edit(fn, 1, "n")
+            edit(fn.nB(0), 0, "n * 2")
+            edit(pr, 0, "dbl(21)")
+            App.run(Sub()
+                        Assert.Equal("dbl($)", callers())
+                        Dim p = pr.nB(0).bParam(0), c = mlib.find("functions::dbl($)")
+                        dragto(libpt("functions", "functions::dbl($)"), New Point(p.xmid - c.bWidth \ 2 + 2, p.ymid - c.bTopHeight \ 2 + 2))
+                    End Sub)
+            edit(pr.nB(0).bParam(0).iblock(0), 0, "5")
+            runs("4210")
+            edit(fn, 0, "twice")
+            Assert.Equal("twice($)", pr.bParam(0).iblock(0).nameArg)
+            runs("4210")
+            saveCloseOpen(f)
+            App.run(Sub() Assert.Equal("twice($)", callers()))
+            runs("4210")
+        Finally
+            App.run(Sub()
+                        mm.doCmd("Stop")
+                        App.ready()
+                    End Sub)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ProblemIsShownOnItsBlock()
         Try
