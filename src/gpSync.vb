@@ -12,11 +12,11 @@ Public Class gpSync
         g.DrawString(value, vplib.Globals.bfont, Brushes.Black, x, y)
     End Sub
     ''' <summary>
-    ''' The argument is ignored. The value is the start time of the last timed_task in the chain, or
-    ''' 0 if there is none.
+    ''' The value is the start time of the last timed_task in the chain or, with none yet (a file
+    ''' being read), the seconds given.
     ''' </summary>
     Public Overrides Sub setvalue(newvalue As String)
-        Dim t As Integer
+        Dim t As Integer = CInt(vpwidget.globals.pval(newvalue) * 1000)
         Dim b = mblock.nB(0)
         Do While Not (b Is Nothing)
             If (b.l.clas = "block.timed_task") Then

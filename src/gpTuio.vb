@@ -77,10 +77,11 @@ Public Class tuirows
         Set(ByVal value As String)
             Dim p As String
             all.Clear()
-            ' An empty string or a trailing ';' still adds a row that failed the pattern.
+            ' A part that fails the pattern (an empty string, a trailing ';') gives no row.
             For Each p In value.Split(";"c)
                 all.Add(New tuirow(p))
             Next
+            all.RemoveAll(Function(r) r.s(0) Is Nothing)
         End Set
     End Property
 End Class

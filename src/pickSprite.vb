@@ -73,8 +73,9 @@ Public Class pickSprite
     End Sub
 
     Private Sub filen_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filen.Leave
-        ' A file that was read counts as edited, so OK writes it back to the media folder.
-        edited = didread(filen.Text)
+        ' A file that was read counts as edited, so OK writes it back to the media folder; a name
+        ' with no file yet keeps what was drawn.
+        edited = didread(filen.Text) OrElse edited
         pic.Refresh()
     End Sub
 

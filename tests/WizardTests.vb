@@ -256,6 +256,23 @@ Public Class WizardTests
         Assert.Equal("3=500,250,90", vp.all.all(0).str)
     End Sub
 
+    ' a tuio block dropped from the palette under start, left without rows, then Run on the board: it runs
+    <Fact>
+    Public Sub TuioFromThePaletteUnderStartRuns()
+        App.run(Sub()
+            App.ready()
+            dragto(libpt("control", "block.start"), New Point(300, 300))
+            Dim st As blockC = _blks.Last
+            dragto(libpt("wizards", "ui.tuio"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
+            b = st : p = st.nB(0).bParam(0)
+            xdotool(App.clickat(vplib.PortManager.portdrop))
+            xdotool(App.clickat(vplib.PortManager.portdrop.DropDownItems.Cast(Of ToolStripItem).First(Function(it) it.Text = "Board")))
+        End Sub)
+        clickrun()
+        Assert.True(App.pumpUntil(Function() App.form.Controls.Find("statusL", True)(0).Text = "Running", 60000))
+        xdotool(App.clickat(toolbar("Stop")))
+    End Sub
+
     <Fact>
     Public Sub LcdPictureDrawsPixelsIntoItsBytes()
         App.run(Sub()
@@ -296,6 +313,25 @@ Public Class WizardTests
             Assert.Equal("wizvec", p.value)
             Assert.True(IO.File.Exists(IO.Path.Combine(mediadir, "wizvec.vector")))
         End Sub)
+    End Sub
+
+    ' the sprite wizard: a new name typed, six cells clicked, OK: the sprite is written, shown on its block and
+    ' in the dialog opened again
+    <Fact>
+    Public Sub SpriteDrawnUnderANewNameIsSavedOnOK()
+        Dim f As Form = Nothing
+        App.run(Sub() f = openw("ui.sprite"))
+        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "filen", 5, 5), "type ship")
+        For i = 0 To 5
+            App.xdotool(clickat(f, "pic", 8 * i + 4, 4))
+        Next
+        App.xdotool(clickat(f, "OK_Button", 5, 5))
+        App.run(Sub()
+                    Assert.Equal("ship", p.value)
+                    Assert.Equal({1, 8, 0, 0, &H50, &H55}, IO.File.ReadAllBytes(IO.Path.Combine(mediadir, "ship.sprite")).Take(6).Select(Function(x) CInt(x)))
+                    Dim cells = Function(o As Object) CType(o, pickSprite.px).pix.Count(Function(x) x > 0)
+                    Assert.Equal({6, 6}, {cells(ctl(p.vp, "v")), cells(ctl(clickp(p), "pxx"))})
+                End Sub)
     End Sub
 
     ' a click at (px, py) in the control n of dialog f
@@ -398,5 +434,39 @@ Public Class WizardTests
             Assert.True(CDbl(p.value) < 1) ' the slot: the last start, in seconds
             remove(fs.ToArray)
         End Sub)
+    End Sub
+
+    ' timed tasks recorded with keys, then File > Save As, Close and Open: the same blocks and times come back,
+    ' and the code waits for each task's time, counted from the timed tasks block, before it starts the task
+    <Fact>
+    Public Sub TimedTasksComeBackAfterSaveCloseOpenAndStartAtTheirTimes()
+        Dim fn = IO.Path.Combine(IO.Path.GetTempPath(), "wiz-timed" & Guid.NewGuid.ToString("N") & ".12b"), f As Form = Nothing, was As String = Nothing
+        Dim chain = Function()
+                        Dim l As New List(Of String), k = _blks.Find(Function(x) x.l.clas = "block.sync")
+                        While k IsNot Nothing
+                            l.Add(k.l.clas & ":" & String.Join(",", k.bParam.Select(Function(q) q.value))) : k = k.nB(0)
+                        End While
+                        Return String.Join(";", l)
+                    End Function
+        App.run(Sub()
+            App.ready()
+            For Each n In {"f", "g"}
+                drag.createfromlib(mlib.find("block.function"), New Point(300, 100 + 100 * _blks.Count))
+                drag.fgndItems(0).bParam(0).value = n
+            Next
+            f = openw("block.sync")
+        End Sub)
+        App.xdotool(clickat(f, "eventT", 5, 5), clickat(f, "recb", 5, 5), "key 1", "key 2", clickat(f, "OK_Button", 5, 5))
+        App.run(Sub() was = chain())
+        Assert.Matches("^block.sync:[\d.]+;block.timed_task:\d+,f,\d+;block.timed_task:\d+,g,1000$", was)
+        saveCloseOpen(fn)
+        b = Nothing
+        App.run(Sub()
+                    Assert.Equal(was, chain())
+                    App.form.doCmd("Close")
+                End Sub)
+        Dim s = was.Split(";"c).Select(Function(x) x.Split(":"c)(1).Split(","c)).ToArray
+        Assert.Contains(String.Format("  _sync := cnt 'sync {0}{1}  waitcnt(_sync + clkfreq / 1000 * {2}){1}  f 'at {2} ms for {3} ms{1}  waitcnt(_sync + clkfreq / 1000 * {4}){1}  g 'at {4} ms for 1000 ms",
+                                      s(0)(0), vbCrLf, s(1)(0), s(1)(2), s(2)(0)), IO.File.ReadAllText(fn))
     End Sub
 End Class
