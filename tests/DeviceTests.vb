@@ -50,6 +50,25 @@ Public Class DeviceTests
                 End Sub)
     End Sub
 
+    ' a new program of the stacks s, each "class=parameter;parameter,class=..." from its top block down (an empty
+    ' parameter keeps its default), the blocks made as when dropped from the palette
+    Private Shared Sub program(ParamArray s As String())
+        mm.doCmd("New")
+        For Each st In s
+            Dim prev As blockC = Nothing
+            For Each c In st.Split(","c)
+                drag.createfromlib(mlib.find(c.Split("="c)(0)), New Point(100, 100))
+                Dim b As blockC = drag.fgndItems(0), v = c.Split("="c).Skip(1).SelectMany(Function(x) x.Split(";"c)).ToArray
+                For i = 0 To v.Length - 1
+                    If v(i) > "" Then action.doparam(b.bParam(i), v(i), -1, True, True)
+                Next
+                If prev IsNot Nothing Then action.insertb(b, prev, 0)
+                prev = b
+            Next
+        Next
+        drag.fgndItems.Clear()
+    End Sub
+
     ' the mode as it was, the example closed
     Private Shared Sub done()
         curhw.runtype = rt0
@@ -427,6 +446,59 @@ Public Class DeviceTests
         App.pump(300)
         App.run(Sub()
                     Assert.Equal("Loaded file", status())
+                    done()
+                End Sub)
+    End Sub
+
+    ' on the NXT a start stack starts and runs a task of another stack; the program compiles and loads
+    <Fact>
+    Public Sub NxtStartStackStartsAndRunsATask()
+        App.run(Sub()
+                    openblink("Board", "Mindstorm", "beep.12b")
+                    program("block.task=task1,block.wait_time=10", "block.start,block.start_task=task1,block.call_task=task1")
+                End Sub)
+        runnxt()
+        App.run(Sub() done())
+    End Sub
+
+    ' on the Arduino a start stack runs a task and calls a function of other stacks; the program compiles and
+    ' starts on the board
+    <Fact>
+    Public Sub ArduinoStartStackRunsATaskAndCallsAFunction()
+        App.run(Sub()
+                    openblink("Board", "Nano")
+                    program("block.task=task1,terminal.str=""T""", "block.function=dbl;n,block.return=n * 2", "block.start,block.call_task=task1,terminal.dec=dbl(21)")
+                End Sub)
+        click("Run")
+        App.pumpUntil(Function() status() = "Running" OrElse drw.drawPausedParams.Count > 0, 60000)
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Contains("program started (", extd.getterminal(0))
+                    done()
+                End Sub)
+    End Sub
+
+    ' on the Propeller a text is an array of 32: the program runs in the simulator and loads on the board
+    <Fact>
+    Public Sub PropellerTextIsAnArray()
+        App.run(Sub()
+                    openblink("Board")
+                    program("block.start,string.set_str=;""ab"",string.concat=""cd"",terminal.str=s")
+                    curhw.runtype = runE.sim
+                End Sub)
+        App.clickmenu("View", "Code")
+        App.run(Sub() Assert.Contains("long s[32]", App.form.vs.txt))
+        App.clickmenu("View", "Blocks")
+        click("Run")
+        Assert.True(App.pumpUntil(Function() extd.getterminal(0).Contains("abcd"), 30000), extd.getterminal(0))
+        click("Stop")
+        App.run(Sub() curhw.runtype = runE.device)
+        click("Run")
+        App.pumpUntil(Function() status() = "Running", 30000)
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Equal("SPIN", Text.Encoding.ASCII.GetString(brd.ram, 0, 4))
+                    mm.doCmd("Stop")
                     done()
                 End Sub)
     End Sub

@@ -11,6 +11,7 @@ Namespace vplib
         Public Sub New()
             name = text
             ext = ".spin"
+            id = 1
         End Sub
 
         ''' <summary>
@@ -66,14 +67,20 @@ Namespace vplib
             lresult.init()
             Dim dir As String = Path.GetDirectoryName(fn)
             Dim core As String = Path.Combine(coredir, "cores", "arduino")
+            Dim inc As String = idirs & String.Concat(vpwidget.globals.extd.ldir.Select(Function(x) String.Format(" -I""{0}""", x)))
+            ' The sketch gets its prototypes as the Arduino build makes them: arduino-builder (with arduino-ctags)
+            ' writes fn, copied as the sketch s/s.ino, with them into build/sketch/s.ino.cpp, which is compiled in
+            ' fn's place; its lines name s.ino, whose errors run shows in fn.
+            Directory.CreateDirectory(Path.Combine(dir, "build"))
+            File.Copy(fn, Path.Combine(Directory.CreateDirectory(Path.Combine(dir, "s")).FullName, "s.ino"), True)
+            If Not run("arduino-builder", String.Format("-preprocess -hardware /usr/share/arduino-builder -hardware ""{0}"" -tools /usr/bin -fqbn arduino:avr:nano -prefs build.mcu={1} -prefs build.f_cpu={2} -prefs build.variant={3} -prefs ""compiler.cpp.extra_flags={4}"" -build-path build s/s.ino",
+                Path.GetDirectoryName(Path.GetDirectoryName(coredir)), vars("mcu"), vars("f_cpu"), vars("variant"), inc.Replace("-I""", """-I").Replace("""", "\""")), dir) Then Return False
             Dim a As New List(Of String) From {"-mmcu=" & vars("mcu"), "-DF_CPU=" & vars("f_cpu"), "-DARDUINO=10807", "-DARDUINO_ARCH_AVR",
                 "-DDECIMAL_DIG=__DECIMAL_DIG__", "-Os -w -std=gnu++11 -fpermissive -fno-exceptions -fno-threadsafe-statics",
-                "-ffunction-sections -fdata-sections -Wl,--gc-sections", idirs}
-            For Each s As String In vpwidget.globals.extd.ldir
-                a.Add(String.Format("-I""{0}""", s))
-            Next
+                "-ffunction-sections -fdata-sections -Wl,--gc-sections", inc}
             a.Add(String.Format("-I""{0}"" -I""{1}""", core, Path.Combine(coredir, "variants", vars("variant"))))
-            For Each s As String In srcfiles
+            a.Add(String.Format("""{0}""", Path.Combine(dir, "build", "sketch", "s.ino.cpp")))
+            For Each s As String In srcfiles.Skip(1)
                 Dim f = vpwidget.globals.extd.ldir.Select(Function(x) Path.Combine(x, s)).FirstOrDefault(Function(x) File.Exists(x))
                 a.Add(String.Format("""{0}""", If(f, s)))
             Next
@@ -103,6 +110,7 @@ Namespace vplib
                 Return False
             End If
             Dim f As String = Path.GetFullPath(Path.Combine(dir, m.Groups(1).Value))
+            If f.EndsWith(".ino") Then f = fn
             seterr(File.ReadAllLines(f), CInt(m.Groups(2).Value), m.Groups(3).Value)
             lresult.Compile.Filename = f
             Return False
@@ -122,6 +130,7 @@ Namespace vplib
         Public Sub New()
             name = text
             ext = ".bs2"
+            id = 2
         End Sub
 
         ' Compiles the PBASIC file fn into image with the stand-in compiler.
@@ -136,6 +145,7 @@ Namespace vplib
         Public Sub New()
             name = text
             ext = ".nxc"
+            id = 16
         End Sub
 
         ''' <summary>
@@ -168,6 +178,7 @@ Namespace vplib
         Public Sub New()
             name = text
             ext = ".bas"
+            id = 4
         End Sub
 
         ' Compiles the PICAXE BASIC file fn into image with the stand-in compiler.

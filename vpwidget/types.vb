@@ -55,7 +55,7 @@ Namespace vpwidget
     End Enum
 
     Public Enum devcodes
-        ' the id of the Arduino device (vplib.arduinoC); 0 is the Propeller's
+        ' the id of the Arduino device (vplib.arduinoC); 1 is the Propeller's
         arduino = 8
         ' the id of the Raspberry Pi device (vplib.rpiC), whose pins the emulator sets
         piton = 32
