@@ -3,7 +3,7 @@
 set -e
 cd "$(dirname "$0")"
 need=""
-for p in mono-devel libmono-system-windows-forms4.0-cil xvfb xauth libopentk1.1-cil nbc xterm vim 7zip p7zip-full x11-utils xdg-utils gcc-avr avr-libc arduino-core-avr xdotool; do
+for p in mono-devel libmono-system-windows-forms4.0-cil xvfb xauth libopentk1.1-cil nbc xterm vim 7zip p7zip-full x11-utils xdg-utils gcc-avr avr-libc arduino-core-avr arduino-builder xdotool; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
