@@ -100,7 +100,7 @@ Public Class emulator
             If run Then
                 Dim cogloop As Boolean = False
                 Thread.Sleep(50)
-                For Each c As cogC In cogs
+                For Each c As cogC In cogs.ToArray
                     If Not c.t Is Nothing AndAlso c.t.IsAlive Then
                         cogloop = True
                         Exit For
@@ -134,14 +134,14 @@ Public Class emulator
         drw.drawPausedParams.Clear()
         sheet.dorefresh("clear paused", False)
         Dim tot As Integer = 0
-        For Each c As cogC In cogs
+        For Each c As cogC In cogs.ToArray
             If Not c.t Is Nothing Then tot = tot + 1
         Next
         Dim k As Integer = 0
         Dim l As Integer = 0
         For i As Integer = 0 To 10
             Dim more As Boolean = False
-            For Each c As cogC In cogs
+            For Each c As cogC In cogs.ToArray
                 If Not c.t Is Nothing AndAlso c.t.IsAlive Then
                     c.t.Abort()
                     k = k + 1
@@ -157,7 +157,7 @@ Public Class emulator
         Next
         trace("stopped emulator with " & tot & " after " & l.ToString & ", total kills=" & k.ToString)
         ' Thread references are cleared so the next stop counts none of these cogs.
-        For Each c As cogC In cogs
+        For Each c As cogC In cogs.ToArray
             If Not c.t Is Nothing Then
                 c.t = Nothing
             End If
@@ -243,7 +243,8 @@ Public Class emulator
             ii = ii + 1
         Next
         run = True
-        For Each cog As cogC In cogs
+        ' Walks over cogs go over a copy: a running cog adds the cog of each task it starts.
+        For Each cog As cogC In cogs.ToArray
             cog.start()
         Next
         eventThr = New Thread(AddressOf runevents)

@@ -186,6 +186,29 @@ Public Class SimTests
         End Try
     End Sub
 
+    ' a start stack that starts a task, a second start stack and a when block all run, Run after Run
+    <Fact>
+    Public Sub EveryStackRunsWhenAStartStackStartsATask()
+        Try
+            App.run(Sub()
+                        program("block.start_task|t")
+                        program("terminal.str|""S""")
+                        place("terminal.str", place("block.task", Nothing, 0, "t"), 0, """T""")
+                        place("terminal.str", place("vars.set_var", place("block.event", Nothing, 0, "w = 0"), 0, "w", "1"), 0, """W""")
+                    End Sub)
+            For i = 1 To 6
+                run("Run")
+                Assert.True(pumpUntil(Function() {"T", "S", "W"}.All(Function(x) term().Contains(x)) AndAlso term().Length = 3, 8000), i & ": " & term())
+                App.pump(300)
+                Assert.Equal(0, App.form.winStack.Count)
+                run("Stop")
+                Assert.True(pumpUntil(Function() status() = "Stopped" AndAlso Not emulator.run, 8000), status())
+            Next
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
     ' the move block as the palette gives it, then the turn that Control's Left writes and Insert puts on the sheet
     <Fact>
     Public Sub MoveGoesAheadAndControlsLeftTurnsLeft()
