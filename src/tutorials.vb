@@ -33,6 +33,9 @@ Public Class tutorials
         ' run, so tmode is always reset and the tab is refreshed.
         Try
             tmode = True
+            ' A "<stacks>" file is pasted into the current tab, so a new tab is made here unless the
+            ' current one is unnamed, unchanged and empty, as load12b does for the program's own form.
+            If curTab.named Or curTab.ischanged Or _blks.Count > 0 Then tabC.createNewTab()
             load12b(False, True, fn, IO.Path.GetDirectoryName(fn), False, False, False)
             tutor.parseblocks()
             _blks.Clear()

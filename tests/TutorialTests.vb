@@ -51,6 +51,34 @@ Public Class TutorialTests
                 End Sub)
     End Sub
 
+    <Fact>
+    Public Sub TutorialOverAChangedProgramOpensInATabOfItsOwn()
+        Dim t As tutorialp = Nothing, first As tabC = Nothing
+        App.run(Sub()
+                    ready()
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                    first = curTab
+                    Assert.True(first.ischanged)
+                    clickmenu("File", "Tutorials", "first.12b")
+                    t = panel()
+                    ' a new tab with the tutorial's own steps; the program stays in its tab, changed
+                    Assert.NotSame(first, curTab)
+                    Assert.Equal("block.start", tutor.show(0).addb.l.clas)
+                    Assert.Equal(1, first.__blks.Count)
+                    Assert.True(first.ischanged)
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    Assert.StartsWith("Attach a wait block", t.Controls("msg").Text)
+                    xdotool(clickat(t.Controls("moreB"), New Point(5, 5)))
+                    ready()
+                    curTab.doclose(DialogResult.No)
+                    ready()
+                    curTab.ischanged = False
+                End Sub)
+    End Sub
+
     ' the setting for File > Test's folder, pointed at a new one with its ui and files folders
     Private Shared Function autodir() As String
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "autotest" & Guid.NewGuid.ToString("N"))
