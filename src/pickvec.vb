@@ -26,11 +26,12 @@ Public Class pickVec
     End Sub
 
     ''' <summary>
-    ''' Runs on Leave, not on each keystroke. Reloading discards unsaved points, and edited ends
-    ''' true only when the file was found.
+    ''' Runs on Leave, not on each keystroke. Reloading discards unsaved points; a file that was
+    ''' read counts as edited, so OK writes it back, and a name with no file yet keeps what was drawn.
     ''' </summary>
     Private Sub filen_TextChanged(sender As Object, e As System.EventArgs) Handles filen.Leave
-        edited = didread(filen.Text)
+        Dim drawn As List(Of Integer) = vec.vec
+        If didread(filen.Text) Then edited = True Else vec.vec = drawn
         pic.Refresh()
     End Sub
     Private Function didsave(ByVal f As String) As Boolean

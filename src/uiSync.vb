@@ -54,7 +54,7 @@ Public Class uiSync
                 b = b.nB(0)
             Loop
             ' Every block after mb is detached and removed before the chain is rebuilt from evntL.
-            action.newAttach(mb.nB(0)).detach(True, True, old).finish(False, False)
+            action.newAttach(mb.nB(0)).detach(False, True, Nothing).finish(False, False)
             Dim a As New addblockAct
             a.rmb(old, Nothing, Nothing).finish(True, False)
         End If

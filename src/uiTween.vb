@@ -257,7 +257,7 @@ Public Class uiTween
                                 sl.Add(CStr(t.splpt(t.splpt.Length - 1).Y))
                             Else
                                 Try
-                                    Do While tl(lp) > t.splpt(a).X And a > 0
+                                    Do While tl(lp) < t.splpt(a).X And a > 0
                                         a -= 1
                                     Loop
                                     Do While tl(lp) > t.splpt(a + 1).X And a + 2 < t.splpt.Length

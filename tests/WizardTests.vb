@@ -169,12 +169,14 @@ Public Class WizardTests
     Public Sub TweenCurvesGiveTablesAndTheEndTest()
         App.run(Sub()
             Dim f = openw("ui.tween")
-            settext(f, "mst", "2000")
+            settext(f, "mst", "2500")
+            xdotool(clickat(f, "pic", 94, 19)) ' a waypoint on x, about 628,81
             press(f, "OK_Button")
-            Assert.StartsWith("+2000;", p.value)
+            Assert.StartsWith("+2500;", p.value)
             Dim x = saved()
             Dim ll() As String = x.GetAttribute("ocode").Split({vbCrLf}, StringSplitOptions.None)
             Dim times = ll.First(Function(l) l.StartsWith("_time")).Split(","c).Length
+            Assert.Equal({times, times}, ll.Where(Function(l) l.StartsWith("_val")).Select(Function(l) l.Split(","c).Length)) ' a value for each time
             Dim id = ctl(p.vp, "mt").id
             Assert.Contains(String.Format("      if _state{0}>{1}", id, times - 2), ll)
             Assert.StartsWith("_inittween" & id, x.GetAttribute("icode"))
@@ -358,6 +360,20 @@ Public Class WizardTests
                 End Sub)
     End Sub
 
+    ' the vector wizard: a new name typed, three points clicked, OK: the drawing is written, shown on its block and
+    ' in the dialog opened again
+    <Fact>
+    Public Sub VectorDrawnUnderANewNameIsSavedOnOK()
+        Dim f As Form = Nothing
+        App.run(Sub() f = openw("ui.vector"))
+        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "filen", 5, 5), "type star", clickat(f, "pic", 30, 30), clickat(f, "pic", 200, 40), clickat(f, "pic", 120, 200), clickat(f, "OK_Button", 5, 5))
+        App.run(Sub()
+                    Assert.Equal("star", p.value)
+                    Assert.Equal(4 * 4 + 2, IO.File.ReadAllBytes(IO.Path.Combine(mediadir, "star.vector")).Length)
+                    Assert.Equal({4, 4}, {CType(ctl(p.vp, "v"), pickVec.vecI).vec.Count, CType(ctl(clickp(p), "vec"), pickVec.vecI).vec.Count})
+                End Sub)
+    End Sub
+
     <Fact>
     Public Sub GcodePointsAreKeptAndBecomeTargets()
         App.run(Sub()
@@ -463,6 +479,10 @@ Public Class WizardTests
         b = Nothing
         App.run(Sub()
                     Assert.Equal(was, chain())
+                    For i = 1 To 2 ' the dialog opened again and OK: the same chain, and no old at-block left on the sheet
+                        press(clickp(_blks.Find(Function(x) x.l.clas = "block.sync").bParam.First(Function(q) q.vp IsNot Nothing)), "OK_Button")
+                    Next
+                    Assert.Equal({was, "2"}, {chain(), CStr(_blks.FindAll(Function(x) x.l.clas = "block.timed_task").Count)})
                     App.form.doCmd("Close")
                 End Sub)
         Dim s = was.Split(";"c).Select(Function(x) x.Split(":"c)(1).Split(","c)).ToArray
