@@ -478,7 +478,8 @@ Public Class DeviceTests
                 End Sub)
     End Sub
 
-    ' on the Propeller a text is an array of 32: the program runs in the simulator and loads on the board
+    ' on the Propeller a text is an array of 32, which the text blocks reach at its address: the program runs in the
+    ' simulator and loads on the board
     <Fact>
     Public Sub PropellerTextIsAnArray()
         App.run(Sub()
@@ -487,7 +488,11 @@ Public Class DeviceTests
                     curhw.runtype = runE.sim
                 End Sub)
         App.clickmenu("View", "Code")
-        App.run(Sub() Assert.Contains("long s[32]", App.form.vs.txt))
+        App.run(Sub()
+                    Assert.Contains("long s[32]", App.form.vs.txt)
+                    Assert.Contains("bytemove(@s, string(""ab""), ", App.form.vs.txt)
+                    Assert.Contains("bytemove(@s + strsize(@s), string(""cd""), ", App.form.vs.txt)
+                End Sub)
         App.clickmenu("View", "Blocks")
         click("Run")
         Assert.True(App.pumpUntil(Function() extd.getterminal(0).Contains("abcd"), 30000), extd.getterminal(0))
@@ -499,6 +504,29 @@ Public Class DeviceTests
                     Assert.Equal("", d.lresult.Compile.Error)
                     Assert.Equal("SPIN", Text.Encoding.ASCII.GetString(brd.ram, 0, 4))
                     mm.doCmd("Stop")
+                    done()
+                End Sub)
+    End Sub
+
+    ' on the BS2 a start stack runs a task of another stack: run task's GOSUB goes to the task's label, after the
+    ' main program's END, and the task returns; a terminal (Debug > Insert) is a comment; the program uploads
+    <Fact>
+    Public Sub Bs2StartStackRunsATask()
+        App.run(Sub()
+                    openblink("Board", "BOE")
+                    program("block.task=task1,block.wait_time=10", "block.start,block.call_task=task1")
+                End Sub)
+        App.xdotool(App.clickat(menu("Debug")))
+        App.xdotool(App.clickat(menu("Debug", "Insert Terminal")))
+        App.clickmenu("View", "Code")
+        App.run(Sub() Assert.Matches("main:'\*\(-?\d+,-?\d+\)\r?\n  GOSUB task1\r?\nEND\r?\ntask1:'\*\(-?\d+,-?\d+\)\r?\n  PAUSE 10\r?\nRETURN\r?\n'\{terminal:""Terminal"",200,120\}'\*\(", App.form.vs.txt))
+        App.clickmenu("View", "Blocks")
+        click("Run")
+        App.pumpUntil(Function() status() = "Running", 30000)
+        App.run(Sub()
+                    Assert.Equal("", d.lresult.Compile.Error)
+                    Assert.Contains("task1:", Text.Encoding.UTF8.GetString(brd.ram))
+                    curTab.doclose(DialogResult.No)
                     done()
                 End Sub)
     End Sub
