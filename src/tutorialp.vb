@@ -155,6 +155,7 @@ Public Class tutorialp
 
     Private Sub moreB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles moreB.Click
         sheet.Controls.Remove(Me)
+        Me.Timer1.Stop()
         vpwidget.Globals.extd.mainform.dothis(100)
 
     End Sub

@@ -79,6 +79,37 @@ Public Class TutorialTests
                 End Sub)
     End Sub
 
+    <Fact>
+    Public Sub MoreTutorialsStopsTheOldPanelFromChecking()
+        Dim progress = pcmb({vpwidget.globals.extd.userdir, "tutorials", "progress.xml"})
+        App.run(Sub()
+                    ready()
+                    IO.File.Delete(progress)
+                    clickmenu("File", "Tutorials", "first.12b")
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    ' at the second step, More tutorials loads the tutorial again, and its new panel is closed
+                    Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
+                    xdotool(clickat(panel().Controls("moreB"), New Point(5, 5)))
+                    xdotool(clickat(ctl(Of Button)(App.form, "loadB"), New Point(5, 5)))
+                    xdotool(clickat(panel().Controls("Button1"), New Point(5, 5)))
+                    Assert.Null(panel())
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                    Dim st As blocks.blockC = _blks(0)
+                    dragto(libpt("control", "block.wait_time"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    ' no panel checks the blocks, so the tutorial is not completed
+                    Assert.False(IO.File.Exists(progress) AndAlso IO.File.ReadAllText(progress).Contains("completed"))
+                    curTab.doclose(DialogResult.No)
+                    ready()
+                    curTab.ischanged = False
+                End Sub)
+    End Sub
+
     ' the setting for File > Test's folder, pointed at a new one with its ui and files folders
     Private Shared Function autodir() As String
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "autotest" & Guid.NewGuid.ToString("N"))
