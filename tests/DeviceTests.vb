@@ -579,4 +579,39 @@ Public Class DeviceTests
                     done()
                 End Sub)
     End Sub
+    ' Device Manager > Propeller > TBot > Update TBot firmware: without a .hex in the TBot's folder it says so; with
+    ' one, the board takes two uploads, the loader and then the .hex, and the status box tells it
+    <Fact>
+    Public Sub TBotFirmwareIsUpdatedThroughTheDeviceManager()
+        Dim answer = Function(title As String) As Integer
+                         Dim box As Form = Nothing, n = brd.loads
+                         Assert.True(App.pumpUntil(Function()
+                                                       box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = title)
+                                                       Return box IsNot Nothing
+                                                   End Function, 60000), title)
+                         App.xdotool(App.clickat(box.Controls.OfType(Of Button).Single, New Point(5, 5)))
+                         Return n
+                     End Function
+        App.run(Sub() openblink("Board"))
+        App.xdotool(App.clickat(ctl("liblink"), New Point(5, 5)))
+        Dim l = CType(ctl("pro_devL"), ListBox), up = ctl("Button3"), r As Rectangle, loads = brd.loads
+        App.run(Sub()
+                    Assert.Equal({"DemoBoard", "Scribbler", "TBot"}, l.Items.Cast(Of String))
+                    Assert.False(up.Visible)
+                    r = l.GetItemRectangle(2)
+                End Sub)
+        App.xdotool(App.clickat(l, New Point(r.X + 5, r.Y + r.Height \ 2)), App.clickat(up, New Point(5, 5)))
+        Assert.Equal(loads, answer("Error"))
+        Dim hex = IO.Path.Combine(hardwarec.gethw("Propeller.TBot").fulldir, "fw.hex")
+        IO.File.WriteAllText(hex, ":0400000001020304F2" & vbLf & ":00000001FF" & vbLf)
+        Try
+            App.xdotool(App.clickat(up, New Point(5, 5)))
+            Assert.Equal(loads + 2, answer("Firmware Update Status"))
+            Assert.Equal(IO.File.ReadAllBytes(hex), brd.eeprom)
+        Finally
+            IO.File.Delete(hex)
+        End Try
+        App.xdotool(App.clickat(ctl("Cancel_Button"), New Point(5, 5)))
+        App.run(Sub() done())
+    End Sub
 End Class
