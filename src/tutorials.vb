@@ -28,6 +28,11 @@ Public Class tutorials
 
     Shared Sub dof(ByVal fn As String)
         If Not IO.File.Exists(fn) Then Exit Sub
+        ' A panel already on the sheet stops checking and leaves it, as its close button does.
+        For Each p In sheet.Controls.OfType(Of tutorialp).ToList()
+            sheet.Controls.Remove(p)
+            p.Timer1.Stop()
+        Next
         tutor = New tutorC(fn)
         ' Any failure while loading or parsing is swallowed, and the steps after the Try still
         ' run, so tmode is always reset and the tab is refreshed.

@@ -110,6 +110,35 @@ Public Class TutorialTests
                 End Sub)
     End Sub
 
+    <Fact>
+    Public Sub TutorialOpenedOverAnotherShowsOnlyItsOwnPanel()
+        Dim progress = pcmb({vpwidget.globals.extd.userdir, "tutorials", "progress.xml"})
+        App.run(Sub()
+                    ready()
+                    IO.File.Delete(progress)
+                    clickmenu("File", "Tutorials", "first.12b")
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    ' at the second step, the tutorial is opened again from the File menu
+                    Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
+                    clickmenu("File", "Tutorials", "first.12b")
+                    Assert.Single(sheet.Controls.OfType(Of tutorialp))
+                    Assert.StartsWith("Drag the start block", panel().Controls("msg").Text)
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
+                    Assert.False(IO.File.Exists(progress) AndAlso IO.File.ReadAllText(progress).Contains("completed"))
+                    xdotool(clickat(panel().Controls("Button1"), New Point(5, 5)))
+                    curTab.doclose(DialogResult.No)
+                    ready()
+                    curTab.ischanged = False
+                End Sub)
+    End Sub
+
     ' the setting for File > Test's folder, pointed at a new one with its ui and files folders
     Private Shared Function autodir() As String
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "autotest" & Guid.NewGuid.ToString("N"))
