@@ -5,6 +5,7 @@ Imports vpwidget.globals
 Public Class hardware : Implements vpwidget.hform
     Public Event hclose() Implements vpwidget.hform.hclose
     Dim mhw, oldh As hardwarec
+    Dim oldrt As runE
     ''' <summary>
     ''' While true, the selection handlers return at once, so filling lists and combos from code
     ''' does not reload the device or overwrite stored settings.
@@ -22,6 +23,10 @@ Public Class hardware : Implements vpwidget.hform
     End Sub
     Private Sub cancelB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
         close()
+        ' Reading the devices looked at replaced the compiler, and loading set the current device's
+        ' mode to Device, so both are put back.
+        curhw.runtype = oldrt
+        curhw.switchhw()
     End Sub
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         close()
@@ -152,6 +157,7 @@ Public Class hardware : Implements vpwidget.hform
     
     Private Sub choosehw_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.mhw = curhw
+        oldrt = curhw.runtype
         ign = True
         Dim i As Integer = Array.IndexOf(hardwarec.getplatforms, mhw.platform)
         ' The tab change is suppressed here, so loaddevice gets the saved type rather than an

@@ -309,6 +309,26 @@ Public Class DeviceTests
                 End Sub)
     End Sub
 
+    ' Cancel after a look at another platform's tab leaves the current device's compiler and its mode
+    <Fact>
+    Public Sub DeviceManagerCancelKeepsTheCompilerAndTheMode()
+        App.run(Sub()
+                    openblink("Board", "Nano")
+                    curhw.runtype = runE.sim
+                    runM.upd()
+                End Sub)
+        App.clickmenu("Device", "Device Manager")
+        picktab(4, False)
+        App.run(Sub() Assert.Equal("PICAXE", CType(ctl("dev_tab"), TabControl).SelectedTab.Text))
+        App.xdotool(App.clickat(ctl("Cancel_Button"), New Point(5, 5)))
+        App.run(Sub()
+                    Assert.IsType(Of vplib.arduinoC)(d)
+                    Assert.Equal(runE.sim, curhw.runtype)
+                    Assert.Equal("Mode=Simulator", runM.portdrop.Text)
+                    done()
+                End Sub)
+    End Sub
+
     ' on the NXT, Stop compiles and loads the stop program (a task main without blocks) as Run loaded the program
     <Fact>
     Public Sub NxtStopLoadsTheStopProgram()
