@@ -80,6 +80,13 @@ Namespace VPEdit.TextEditor
             Invalidate(True)
         End Sub
 
+        ' The area fills the control, as the box fills the area: the docking can keep the size the
+        ' control had when its layout began (under Mono, the 200x100 of a new tab page).
+        Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
+            MyBase.OnLayout(e)
+            _areactl.Bounds = ClientRectangle
+        End Sub
+
         Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
             MyBase.OnGotFocus(e)
             _areactl.TextArea.box.Focus()
