@@ -133,6 +133,8 @@ Public Class TutorialTests
                     Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
                     Assert.False(IO.File.Exists(progress) AndAlso IO.File.ReadAllText(progress).Contains("completed"))
                     xdotool(clickat(panel().Controls("Button1"), New Point(5, 5)))
+                    ' both tutorial tabs closed, so no Delete leaves its block among the dragged ones
+                    curTab.doclose(DialogResult.No)
                     curTab.doclose(DialogResult.No)
                     ready()
                     curTab.ischanged = False
