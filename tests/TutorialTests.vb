@@ -79,8 +79,8 @@ Public Class TutorialTests
                 End Sub)
     End Sub
 
-    <Fact>
-    Public Sub MoreTutorialsStopsTheOldPanelFromChecking()
+    ' with no progress.xml, first.12b opened from the File menu and its first step (start) done; the file's path
+    Private Shared Function atSecondStep() As String
         Dim progress = pcmb({vpwidget.globals.extd.userdir, "tutorials", "progress.xml"})
         App.run(Sub()
                     ready()
@@ -89,6 +89,15 @@ Public Class TutorialTests
                     dragto(libpt("control", "block.start"), New Point(300, 300))
                 End Sub)
         App.pump(700)
+        Return progress
+    End Function
+    Private Shared Function completed(progress As String) As Boolean
+        Return IO.File.Exists(progress) AndAlso IO.File.ReadAllText(progress).Contains("completed")
+    End Function
+
+    <Fact>
+    Public Sub MoreTutorialsStopsTheOldPanelFromChecking()
+        Dim progress = atSecondStep()
         App.run(Sub()
                     ' at the second step, More tutorials loads the tutorial again, and its new panel is closed
                     Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
@@ -103,7 +112,7 @@ Public Class TutorialTests
         App.pump(700)
         App.run(Sub()
                     ' no panel checks the blocks, so the tutorial is not completed
-                    Assert.False(IO.File.Exists(progress) AndAlso IO.File.ReadAllText(progress).Contains("completed"))
+                    Assert.False(completed(progress))
                     curTab.doclose(DialogResult.No)
                     ready()
                     curTab.ischanged = False
@@ -112,14 +121,7 @@ Public Class TutorialTests
 
     <Fact>
     Public Sub TutorialOpenedOverAnotherShowsOnlyItsOwnPanel()
-        Dim progress = pcmb({vpwidget.globals.extd.userdir, "tutorials", "progress.xml"})
-        App.run(Sub()
-                    ready()
-                    IO.File.Delete(progress)
-                    clickmenu("File", "Tutorials", "first.12b")
-                    dragto(libpt("control", "block.start"), New Point(300, 300))
-                End Sub)
-        App.pump(700)
+        Dim progress = atSecondStep()
         App.run(Sub()
                     ' at the second step, the tutorial is opened again from the File menu
                     Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
@@ -131,7 +133,7 @@ Public Class TutorialTests
         App.pump(700)
         App.run(Sub()
                     Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
-                    Assert.False(IO.File.Exists(progress) AndAlso IO.File.ReadAllText(progress).Contains("completed"))
+                    Assert.False(completed(progress))
                     xdotool(clickat(panel().Controls("Button1"), New Point(5, 5)))
                     ' both tutorial tabs closed, so no Delete leaves its block among the dragged ones
                     curTab.doclose(DialogResult.No)
