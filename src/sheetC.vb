@@ -480,6 +480,8 @@ Partial Public Class sheetC
                                     Dim act As New addblockAct
                                     act.rmb(selected, Nothing, Nothing).finish(True)
                                     selclear()
+                                    ' the removed blocks leave the drag, as after a mouse release
+                                    drag.clear()
                                 End If
                             End If
                     End Select

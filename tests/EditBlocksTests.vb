@@ -325,4 +325,27 @@ Public Class EditBlocksTests
         xdotool("key ctrl+z")
         App.run(Sub() Assert.Equal(before.Count, _blks.Count))
     End Sub
+
+    ' Delete from the keyboard leaves none of the removed blocks in the drag: a wait from the palette then snaps
+    ' under start, and the program is changed again after a save
+    <Fact>
+    Public Sub KeyDeleteThenAPaletteDropSnapsAndChangesTheProgram()
+        Dim before As List(Of blocks.blockC) = Nothing, st As blocks.blockC = Nothing
+        App.run(Sub()
+                    before = ready()
+                    st = startwait()
+                    mouse("down", onsheet(st.nB(0), 3, 3))
+                    mouse("up", onsheet(st.nB(0), 3, 3))
+                End Sub)
+        xdotool("key Delete")
+        App.run(Sub()
+                    Assert.Null(st.nB(0))
+                    ' as a save leaves it
+                    curTab.ischanged = False
+                    dragto(libpt("control", "block.wait_time"), onsheet(st, 2, st.bLength + 2))
+                    Assert.Equal("wait $ ms", st.nB(0).nameArg)
+                    Assert.True(curTab.ischanged)
+                    cleanup(before)
+                End Sub)
+    End Sub
 End Class
