@@ -5,7 +5,7 @@ Imports vpwidget.globals
 Public Class hardware : Implements vpwidget.hform
     Public Event hclose() Implements vpwidget.hform.hclose
     Dim mhw, oldh As hardwarec
-    Dim oldrt As runE
+    Dim oldrt As runE, accepted As Boolean
     ''' <summary>
     ''' While true, the selection handlers return at once, so filling lists and combos from code
     ''' does not reload the device or overwrite stored settings.
@@ -17,18 +17,21 @@ Public Class hardware : Implements vpwidget.hform
     Public Sub close() Implements vpwidget.hform.close
         MyBase.Close()
         RaiseEvent hclose()
+        If accepted Then Return
+        ' Closed without OK (Cancel, Escape, the close box): reading the devices looked at
+        ' replaced the compiler, and loading set the current device's mode to Device, so both
+        ' are put back.
+        curhw.runtype = oldrt
+        curhw.switchhw()
     End Sub
     Public Sub load() Implements vpwidget.hform.load
         choosehw_Load(Nothing, Nothing)
     End Sub
     Private Sub cancelB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
         close()
-        ' Reading the devices looked at replaced the compiler, and loading set the current device's
-        ' mode to Device, so both are put back.
-        curhw.runtype = oldrt
-        curhw.switchhw()
     End Sub
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        accepted = True
         close()
         ' The configuration is saved onto mhw before mhw becomes the current hardware.
         saveCfg()

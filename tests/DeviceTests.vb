@@ -309,7 +309,8 @@ Public Class DeviceTests
                 End Sub)
     End Sub
 
-    ' Cancel after a look at another platform's tab leaves the current device's compiler and its mode
+    ' Cancel, and the dialog's close box, after a look at another platform's tab leave the current device's
+    ' compiler and its mode
     <Fact>
     Public Sub DeviceManagerCancelKeepsTheCompilerAndTheMode()
         App.run(Sub()
@@ -317,16 +318,18 @@ Public Class DeviceTests
                     curhw.runtype = runE.sim
                     runM.upd()
                 End Sub)
-        App.clickmenu("Device", "Device Manager")
-        picktab(4, False)
-        App.run(Sub() Assert.Equal("PICAXE", CType(ctl("dev_tab"), TabControl).SelectedTab.Text))
-        App.xdotool(App.clickat(ctl("Cancel_Button"), New Point(5, 5)))
-        App.run(Sub()
-                    Assert.IsType(Of vplib.arduinoC)(d)
-                    Assert.Equal(runE.sim, curhw.runtype)
-                    Assert.Equal("Mode=Simulator", runM.portdrop.Text)
-                    done()
-                End Sub)
+        For Each c In {"Cancel_Button", "closeb"}
+            App.clickmenu("Device", "Device Manager")
+            picktab(4, False)
+            App.run(Sub() Assert.Equal("PICAXE", CType(ctl("dev_tab"), TabControl).SelectedTab.Text))
+            App.xdotool(App.clickat(ctl(c), New Point(5, 5)))
+            App.run(Sub()
+                        Assert.IsType(Of vplib.arduinoC)(d)
+                        Assert.Equal(runE.sim, curhw.runtype)
+                        Assert.Equal("Mode=Simulator", runM.portdrop.Text)
+                    End Sub)
+        Next
+        App.run(Sub() done())
     End Sub
 
     ' on the NXT, Stop compiles and loads the stop program (a task main without blocks) as Run loaded the program
