@@ -7,7 +7,7 @@ Namespace VPEdit.TextEditor
     Public Class TextEditorControl
         Inherits UserControl
 
-        Dim _areactl As New TextAreaControl
+        Dim WithEvents _areactl As New TextAreaControl
         Dim doc As IDocument
         Dim props As ITextEditorProperties = New DefaultTextEditorProperties
 
@@ -81,10 +81,15 @@ Namespace VPEdit.TextEditor
         End Sub
 
         ' The area fills the control, as the box fills the area: the docking can keep the size the
-        ' control had when its layout began (under Mono, the 200x100 of a new tab page).
+        ' control had when its layout began (under Mono, the 200x100 of a new tab page), and a
+        ' window-position message handled after the last layout can give the area that size back.
         Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
             MyBase.OnLayout(e)
             _areactl.Bounds = ClientRectangle
+        End Sub
+
+        Private Sub areaResized() Handles _areactl.Resize
+            If _areactl.Bounds <> ClientRectangle Then _areactl.Bounds = ClientRectangle
         End Sub
 
         Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
