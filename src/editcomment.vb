@@ -388,6 +388,8 @@ Public Class editcomment
             End If
 
         End If
+        Dim dpassd As Boolean = True
+        If dokey(dpassd, FindForm(), msg, keyData) Then Return dpassd
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 End Class

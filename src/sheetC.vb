@@ -779,6 +779,12 @@ Partial Public Class sheetC
     ''' </summary>
     Protected Overrides Sub OnPaintBackground(ByVal e As PaintEventArgs)
     End Sub
+    ' A box on the sheet asks dokey first, as the main window does: the menus' shortcuts leave its keys to it.
+    Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        Dim dpassd As Boolean = True
+        If dokey(dpassd, FindForm(), msg, keyData) Then Return dpassd
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
     Private Sub hoverT_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Not extd.idem Then Exit Sub
         If Not drag.clickedParam Is Nothing Then

@@ -348,4 +348,22 @@ Public Class EditBlocksTests
                     cleanup(before)
                 End Sub)
     End Sub
+
+    ' Delete in an open value box edits its text: the block stays in its stack and takes the value typed
+    <Fact>
+    Public Sub KeyDeleteInAValueBoxKeepsTheBlockAndItsNewValue()
+        Dim before As List(Of blocks.blockC) = Nothing, st As blocks.blockC = Nothing, w As blocks.blockC = Nothing, p As Point
+        App.run(Sub()
+                    before = ready()
+                    st = startwait()
+                    w = st.nB(0)
+                    p = New Point(w.bParam(0).xv + sheet.X + 5, w.bParam(0).y + sheet.Y + 5)
+                End Sub)
+        xdotool(clickat(sheet, p), "key Delete", "type 7", "key Return")
+        App.run(Sub()
+                    Assert.Same(w, st.nB(0))
+                    Assert.Equal("7", w.bParam(0).value)
+                    cleanup(before)
+                End Sub)
+    End Sub
 End Class

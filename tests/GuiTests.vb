@@ -235,7 +235,7 @@ Public Class GuiTests
         App.run(Sub() ready())
     End Sub
 
-    ' repeat until a character waits: a key typed into the terminal block ends the loop
+    ' repeat until a character waits: a key typed into the terminal block ends the loop and is read
     <Fact>
     Public Sub RepeatUntilACharacterWaitsEndsWhenAKeyIsTyped()
         Dim t As blockC = Nothing
@@ -254,9 +254,11 @@ Public Class GuiTests
                 End Sub)
         App.pump(1000)
         App.run(Sub() Assert.Equal("", extd.getterminal(0)))
-        xdo(Function() sheet.PointToScreen(New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40)), "type k")
+        ' f, the File menu's letter, goes to the program too
+        xdo(Function() sheet.PointToScreen(New Point(t.cgui.rect.X + 20, t.cgui.rect.Y + 40)), "type f")
         Assert.True(App.pumpUntil(Function() extd.getterminal(0) = "got"), extd.getterminal(0))
         App.run(Sub()
+                    Assert.Equal(AscW("f"c), CType(d.com, simulateC).charin())
                     srv.dostop()
                     ready()
                 End Sub)

@@ -134,5 +134,8 @@ Namespace vplib
         Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
             Return True
         End Function
+        Protected Overrides Function IsInputChar(ByVal charCode As Char) As Boolean
+            Return True
+        End Function
     End Class
 End Namespace
