@@ -427,7 +427,7 @@ Public Class blibrary
         mm.libScroll.Value = 0
         Me.updatePos()
         sheet.resizescrollbars()
-        sheet.dorefresh("library", False)
+        sheet.doUrefresh("library")
     End Sub
 
     Function find(ByVal p As Point, ByRef b As blockC) As Boolean

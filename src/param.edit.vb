@@ -75,6 +75,7 @@ Partial Public Class param
       v = ival(editparidx)
       x = dxl(Math.Min(2 * editparidx, dxl.Count - 1))
     End If
+    oldv = v
     t.Text = v
     t.Left = x
     t.Top = y

@@ -366,4 +366,42 @@ Public Class EditBlocksTests
                     cleanup(before)
                 End Sub)
     End Sub
+
+    ' Escape in an open value box gives back the value from before the edit
+    <Fact>
+    Public Sub EscapeInAValueBoxKeepsTheOldValue()
+        Dim before As List(Of blocks.blockC) = Nothing, w As blocks.blockC = Nothing, p As Point
+        App.run(Sub()
+                    before = ready()
+                    w = startwait().nB(0)
+                    p = New Point(w.bParam(0).xv + sheet.X + 5, w.bParam(0).y + sheet.Y + 5)
+                End Sub)
+        xdotool(clickat(sheet, p), "type 99", "key Escape")
+        App.run(Sub()
+                    Assert.Equal("100", w.bParam(0).value)
+                    cleanup(before)
+                End Sub)
+    End Sub
+
+    ' Alt+2 picks the palette's first tab, and the screen shows its blocks with no other input
+    <Fact>
+    Public Sub AltDigitShowsTheChosenPaletteTabAtOnce()
+        App.run(Sub()
+                    ready()
+                    mlib.setmode("terminal")
+                    sheet.doUrefresh("palette")
+                End Sub)
+        xdotool(clickat(sheet, New Point(sheet.Width - 60, sheet.Height - 60)), "key alt+2")
+        App.run(Sub()
+                    Assert.Equal("control", mlib.curTab)
+                    Dim shown = Function()
+                                    Dim b As New Bitmap(120, 100)
+                                    Graphics.FromImage(b).CopyFromScreen(sheet.PointToScreen(New Point(mlib.curblocks(0).bx, mlib.curblocks(0).by + sheet.libScrollY)), Point.Empty, b.Size)
+                                    Return String.Join(",", Enumerable.Range(0, 12000).Select(Function(i) b.GetPixel(i Mod 120, i \ 120).ToArgb()))
+                                End Function
+                    Dim atonce = shown()
+                    sheet.doUrefresh("test")
+                    Assert.Equal(shown(), atonce)
+                End Sub)
+    End Sub
 End Class
