@@ -102,7 +102,6 @@ Public Module App
     ' the palette block of class c on palette tab tab, grabbed 2 px in from its top left corner
     Public Function libpt(tab As String, c As String) As Point
         mlib.setmode(tab)
-        sheet.doUrefresh("palette")
         For Each b As blocks.blockC In mlib.curblocks
             If b.l.clas = c Then Return New Point(b.bx + 2, b.by + sheet.libScrollY + 2)
         Next

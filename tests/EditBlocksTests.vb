@@ -389,6 +389,7 @@ Public Class EditBlocksTests
         App.run(Sub()
                     ready()
                     mlib.setmode("terminal")
+                    ' drawn here too, so the screen holds the terminal's blocks even where setmode would not redraw
                     sheet.doUrefresh("palette")
                 End Sub)
         xdotool(clickat(sheet, New Point(sheet.Width - 60, sheet.Height - 60)), "key alt+2")

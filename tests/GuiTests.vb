@@ -10,7 +10,6 @@ Public Class GuiTests
     ' the block of class cls dragged from the palette tab tab to the sheet point p
     Private Shared Function drop(tab As String, cls As String, p As Point) As blockC
         mlib.setmode(tab)
-        sheet.doUrefresh("tab")
         Dim lb As blockC = mlib.find(cls)
         Dim n0 = _blks.Count
         dragto(New Point(lb.bx + 4, lb.by + sheet.libScrollY + 4), p)
@@ -415,7 +414,6 @@ Public Class GuiTests
         App.run(Sub()
                     press(top(), "OK_Button")
                     mlib.setmode("functions")
-                    sheet.doUrefresh("palette")
                     Assert.Contains(mlib.curblocks.Cast(Of blockC), Function(b) b.l.clas.Contains("blink"))
                     sheet.Refresh()
                     Assert.Equal("lib1", shown("importT"))
