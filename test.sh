@@ -15,9 +15,9 @@ export MONO_IOMAP=all
 # Each test class runs in a program of its own, started afresh, as its jobs begin from the program's start.
 # A runner is stopped once it has printed its summary: a thread the program leaves running must not hang CI.
 total=0; failed=0
-# A class whose run Mono's runtime itself ends with a SIGSEGV or SIGABRT (not the program's fault) runs once more.
+# A class whose run Mono's runtime itself ends with a SIGSEGV or SIGABRT (not the program's fault) runs again, up to four runs.
 for cls in $(sed -nE 's/^Public Class ([A-Za-z]+Tests)$/\1/p' tests/*.vb); do
- for try in 1 2; do
+ for try in 1 2 3 4; do
   out=$(mktemp); export HOME="$(mktemp -d)"
   n=$((100 + RANDOM % 800)); Xvfb :$n -screen 0 1280x1024x24 >/dev/null 2>&1 & xpid=$!; sleep 1
   DISPLAY=:$n mono "$runner" tests/bin/Debug/blocks.tests.dll -noshadow -noappdomain -class "blocks.tests.$cls" >"$out" 2>&1 &
