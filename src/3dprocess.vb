@@ -124,12 +124,12 @@ Public Class scaramodC
 
     Sub rev()
         Dim v1, v2 As Double
-        ' This is the law of cosines. For a target out of reach the elbow gets 0; e.g. x 9, y 0
-        ' gives 1, which is straight.
+        ' This is the law of cosines. For a target beyond reach the elbow gets 0, and π when too
+        ' close; e.g. x 9, y 0 gives 1, which is straight.
         v1 = (x ^ 2 + y ^ 2 - l1 ^ 2 - l2 ^ 2) / (2 * l1 * l2)
-        elbowRad = If(v1 > 1 Or v1 < -1, 0, Math.Acos(v1))
+        elbowRad = If(v1 > 1, 0, If(v1 < -1, Math.PI, Math.Acos(v1)))
         v1 = (x ^ 2 + y ^ 2 + l1 ^ 2 - l2 ^ 2) / (2 * l1 * Math.Sqrt(x ^ 2 + y ^ 2))
-        v2 = If(v1 > 1 Or v1 < -1, 0, Math.Acos(v1))
+        v2 = If(v1 > 1, 0, If(v1 < -1, Math.PI, Math.Acos(v1)))
         ' The elbow is always 0..π, so the arm bends the same way every time.
         shoulderRad = Math.Atan2(y, x) - v2
     End Sub

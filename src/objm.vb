@@ -96,13 +96,13 @@ Public Class obj3dc
 	End Sub
 	Public Sub rev()
 		Dim alphaRad As Double
-		' Law of cosines; an unreachable point gives 0. With l1=4 and l2=5, the point (9,0) yields
+		' Law of cosines; a point beyond reach gives 0, one too close π. With l1=4 and l2=5, the point (9,0) yields
 		' both angles 0.
 		Dim cos_alpha As Double = (x ^ 2 + y ^ 2 - l1 ^ 2 - l2 ^ 2) / (2 * l1 * l2)
-		elbowRad = If((cos_alpha > 1 Or cos_alpha < -1), 0, Math.Acos(cos_alpha))
+		elbowRad = If(cos_alpha > 1, 0, If(cos_alpha < -1, Math.PI, Math.Acos(cos_alpha)))
 
 		cos_alpha = (x ^ 2 + y ^ 2 + l1 ^ 2 - l2 ^ 2) / (2 * l1 * Math.Sqrt(x ^ 2 + y ^ 2))
-		alphaRad = If((cos_alpha > 1 Or cos_alpha < -1), 0, Math.Acos(cos_alpha))
+		alphaRad = If(cos_alpha > 1, 0, If(cos_alpha < -1, Math.PI, Math.Acos(cos_alpha)))
 
 		shoulderRad = Math.Atan2(y, x) - alphaRad
     End Sub
