@@ -24,7 +24,10 @@ Public NotInheritable Class About
         Me.TextBoxDescription.Text = My.Application.Info.Description
         ' FromFile throws if the image file is missing and keeps the file open until the image is
         ' disposed.
-        Me.LogoPictureBox.Image = System.Drawing.Image.FromFile(globals.pcmb({extd.visdir, "AboutScreen.png"}))
+        Dim oldLogo As System.Drawing.Image = logo
+        logo = System.Drawing.Image.FromFile(globals.pcmb({extd.visdir, "AboutScreen.png"}))
+        Me.LogoPictureBox.Image = logo
+        If oldLogo IsNot Nothing Then oldLogo.Dispose()
     End Sub
 
     Private Sub OKButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OKButton.Click
@@ -35,6 +38,8 @@ Public NotInheritable Class About
         MyBase.Close()
         ' Raised after the form has closed, so handlers never see it open.
         RaiseEvent hclose()
+        Me.LogoPictureBox.Image = Nothing
+        If logo IsNot Nothing Then logo.Dispose()
     End Sub
 
     Public Event hclose() Implements hform.hclose
