@@ -153,7 +153,7 @@ Public Class InteractC : Implements hform
             addsc("cs" & s2)
             spd = s2
         End If
-        addsc(t & vali(time.Text) / vali(timemm.Text))
+        addsc(t & vali(time.Text) \ If(vali(timemm.Text) = 0, 1, vali(timemm.Text)))
     End Sub
     Private Sub docmd(ByVal sender As Object, ByVal e As EventArgs)
         Try
