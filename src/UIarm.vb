@@ -198,6 +198,7 @@ Public Class UIarm
             End If
             ign = False
         Catch
+            ign = False
         End Try
 
 
@@ -391,7 +392,7 @@ Public Class UIarm
         drag.mode = -1
     End Sub
     Private Sub Panel1_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles timePanel.MouseMove, Panel2.MouseMove
-        Select Case drag.mode
+        Select Case If(sender Is Panel2 AndAlso drag.mode > -1, 3, drag.mode)
             Case 2
                 'add or move time scrubber
                 If e.X < 0 Or e.X > uiarmm.view(1).r.Width Then Exit Sub
