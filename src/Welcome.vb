@@ -87,9 +87,17 @@ Public Class Welcome
         Next
         For Each c As Control In grouper
             moder.Controls.Remove(c)
+            c.Dispose()
         Next
 
+        Dim oldlinks As New List(Of Control)
+        For Each c As Control In recentG.Controls
+            oldlinks.Add(c)
+        Next
         recentG.Controls.Clear()
+        For Each c As Control In oldlinks
+            If c IsNot LinkLabel13 Then c.Dispose()
+        Next
         ' LinkLabel13 is cleared above, but its location still marks the first row.
         Dim p As Point = LinkLabel13.Location
         Dim i As Integer
@@ -162,6 +170,7 @@ Public Class Welcome
                 clicked.cfg = str
                 clicked.file = f
                 clicked.dir = ""
+                clicked.samp = False
                 Select Case f
                     Case "New"
                         l.Top -= 4
