@@ -234,6 +234,7 @@ Public Class asebC
         ' jumps to this new test state.
         If curtest.lastpc > 0 Then
             ptrL.change(curtest.lastpc, "_pc=" & loopIdx)
+            curtest.lastpc = 0
         End If
         addLoop2("next test")
         If v Is Nothing Then
@@ -255,6 +256,9 @@ Public Class asebC
                 ptrL.change(.lastpc, "_pc=" & loopIdx)
             End If
             ptrL.tab -= 2
+            If .inif Then
+                ptrL.add("end")
+            End If
             For Each i In .pcs
                 ptrL.change(i, "_pc=" & loopIdx)
             Next
@@ -347,6 +351,8 @@ Public Class asebC
             fctr = 0
             loopL.Clear()
             funcL.Clear()
+            testL.Clear()
+            curtest = Nothing
             ptrL.add("_mc=500")
             ptrL.add("_t1=0")
             ' Each timer tick first does _pc+=1 and then runs the state whose number matches, so

@@ -110,6 +110,31 @@ Public Class FileTests
         End Using
     End Sub
 
+    ' on the Aseba, an if whose branch waits (a move) and is not taken goes on to the elseif's test
+    <Fact>
+    Public Sub AsebaElseifIsTestedAfterAFalseIf()
+        Dim d = tmpdir(), f = IO.Path.Combine(d, "ifs.12b"), o = IO.Path.Combine(d, "ifs.aesl")
+        IO.File.WriteAllText(f, String.Join(vbCrLf, {"'**hardware=Aseba.Thymio:0**'", "CON", "VAR", "OBJ", "PUB main'*(240,40)", "  _init", "  if 1", "    _motor.move_mm(100,50)", "  elseif 2", "    _motor.cruise(300)", "  _motor.turn_deg(90,50)", ""}), Text.Encoding.Unicode)
+        App.run(Sub()
+                    ready()
+                    globals.parseCommandLine({"blocks.exe", "blocks:" & f}, True)
+                    clickmenu("File")
+                End Sub)
+        Try
+            filedialog(clickat(menu("File", "Save As")), o)
+        Finally
+            App.run(Sub()
+                        tabC.doCmd("Close me")
+                        device("Propeller.DemoBoard")
+                    End Sub)
+        End Try
+        ' each timer tick adds 1 to _pc before it runs the state of that number
+        Dim ll = IO.File.ReadAllLines(o).Select(Function(l) l.Trim).ToList()
+        Dim jump = ll(ll.IndexOf("else", ll.IndexOf("if (1) then")) + 1)
+        Dim test = ll.FindIndex(Function(l) l.StartsWith(String.Format("elseif(_pc=={0})then", CInt(jump.Substring(4)) + 1)))
+        Assert.Equal("if (2) then", ll(test + 1))
+    End Sub
+
     <Fact>
     Public Sub ArduinoCodeOfMoreThanNineBlocksNeedsALicence()
         Dim f = IO.Path.Combine(tmpdir(), "big.cpp")
