@@ -144,7 +144,9 @@ Public Class blibrary
     End Function
     Sub drawbutton(ByVal g As Graphics, ByVal b As tabc, ByVal sel As Integer)
         If sel > 0 Then
-            g.FillRectangle(New SolidBrush(b.col), b.rect)
+            Using sb As New SolidBrush(b.col)
+                g.FillRectangle(sb, b.rect)
+            End Using
             Dim ba As Brush() = New Brush() {Brushes.LightBlue, Brushes.White, Brushes.LightBlue, Brushes.LightBlue}
 
             ' sel indexes ba, so a positive sel must be 1 to 3. 1 draws white text, and the others
@@ -152,11 +154,14 @@ Public Class blibrary
             g.DrawString(b.name, bfont, ba(sel), b.rect.X + b.rect.Width \ 2, b.rect.Y, extd.centeredtext)
         Else
             Dim bb As Brush = New SolidBrush(b.col)
-            g.DrawRectangle(New Pen(b.col), b.rect)
-            g.DrawRectangle(New Pen(b.col), b.rect.X, b.rect.Bottom - 2, b.rect.Width, 1)
+            Using pn As New Pen(b.col)
+                g.DrawRectangle(pn, b.rect)
+                g.DrawRectangle(pn, b.rect.X, b.rect.Bottom - 2, b.rect.Width, 1)
+            End Using
             g.FillRectangle(bb, b.rect.X, b.rect.Y, 5, b.rect.Height)
             g.FillRectangle(bb, b.rect.Right - 5, b.rect.Y, 5, b.rect.Height)
             g.DrawString(b.name, bfont, Brushes.Black, b.rect.X + b.rect.Width \ 2, b.rect.Y, extd.centeredtext)
+            bb.Dispose()
 
         End If
     End Sub
@@ -664,11 +669,12 @@ Public Class blibrary
                         Dim nlev As Integer = vali(node.GetAttribute("level"))
                         If nlev <= ulevel And nlev > lastlev Then
                             'this is a higher level so remove the last one
-                            bl.hideFromLib = True
+                            Dim oldbl As blockC = bl
                             bl = New blockC(-1)
                             ' makeBlock returns True when it fails (a required object is missing).
                             ' The block is added only when it returns False.
                             If Not makeBlock(bl, b, cs, node, Me.dom) Then
+                                oldbl.hideFromLib = True
                                 'make up new block
                                 GoTo add
                             Else
