@@ -102,6 +102,7 @@ Partial Public Class blockC
         If shape = shapeE.start Then g.FillRectangle(br, x, y - 4, w \ 2, 4)
         Dim pen As Pen = If(sel OrElse selected IsNot Nothing AndAlso selected.Contains(Me), New Pen(Color.Blue, 2), New Pen(If(l IsNot Nothing, l.bcolor2, Color.DarkRed)))
         g.DrawPolygon(pen, poly.ToArray)
+        pen.Dispose()
         If breakpoint Then g.FillEllipse(Brushes.Red, x - 6, y + 2, 8, 8)
         ' the text pieces and the parameters between them
         Dim ym As Integer = y + top \ 2

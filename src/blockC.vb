@@ -209,8 +209,10 @@ Partial Public Class blockC
                     End If
                 Case ")"c
                     If depth = 1 Then
-                        pl.Add("$")
-                        bParam.Add(New param(Me, sb.ToString))
+                        If pl.Count > 0 OrElse sb.ToString.Trim > "" Then
+                            pl.Add("$")
+                            bParam.Add(New param(Me, sb.ToString))
+                        End If
                         sb = New Text.StringBuilder
                         Continue For
                     End If
@@ -1110,6 +1112,7 @@ Partial Public Class blockC
         pn = New Pen(Color.Gray, 2)
         g.DrawLine(pn, pt.X + 5, pt.Y + sz.Height + 1, pt.X + sz.Width + 2, pt.Y + sz.Height + 1)
         g.DrawLine(pn, pt.X + sz.Width + 1, pt.Y + 2, pt.X + sz.Width + 1, pt.Y + sz.Height + 2)
+        pn.Dispose()
         g.DrawString(lbl, globals.mm.hovfont, Brushes.Black, r1)
         g.DrawString(detail, globals.mm.hovfont, Brushes.Gray, r2)
         g.DrawLine(Pens.Black, pt.X, pt.Y + globals.mm.hovfont.Height, pt.X + sz.Width + 1, pt.Y + globals.mm.hovfont.Height)
@@ -1376,7 +1379,7 @@ Partial Public Class blockC
     Public Function issamefamily(b As blockC) As Boolean
         If code = b.code Then Return True
         If l.family > "" Then
-            For Each c In globals.mlib.families.Item(l.family)
+            For Each c In globals.mlib.families.Item(gfamily())
                 If c.code = b.code Then Return True
             Next
         End If
@@ -1505,7 +1508,9 @@ Partial Public Class blockC
 
         Try
             ' The outline is blue on a red block and red on any other.
-            g.DrawPolygon(New Pen(If(l.bcolor = Color.Red, Color.Blue, Color.Red), 5), pts)
+            Using pn As New Pen(If(l.bcolor = Color.Red, Color.Blue, Color.Red), 5)
+                g.DrawPolygon(pn, pts)
+            End Using
         Catch ex As Exception
 
         End Try
