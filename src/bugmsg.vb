@@ -49,7 +49,7 @@ Public Class bugmsg
             gfx.FillRectangle(Brushes.LightCoral, 1, Me.Height - 34 - Me.Font.Height, Me.Width - 2, Me.Font.Height)
         End If
         gfx.DrawString(mm.title, bfont, Brushes.Black, 0, 0)
-        gfx.DrawString(mm.msg, Me.Font, Brushes.Blue, 0, 20)
+        gfx.DrawString(mm.msg, Me.Font, Brushes.Blue, New RectangleF(0, 20, 600, 300))
         gfx.FillRectangle(Brushes.DarkRed, Me.Width - 12, 3, 10, 10)
         gfx.DrawString("x", bcfont, Brushes.White, Me.Width - 12, 0)
         gfx.FillRectangle(Brushes.DarkBlue, cc)
