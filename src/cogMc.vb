@@ -58,12 +58,8 @@ Public Class cogMc
     End Sub
 
     Public Overrides Sub setmotor2(ByVal a As Integer, ByVal b As Integer, ByVal c As Integer)
-        Try
-            comm.RotateMotor(CByte(a), b, c)
-        Catch ex As Exception
-            ' Failures are ignored, including CByte throwing when a is outside 0–255.
-            ex = ex
-        End Try
+        ' Failures are passed on to the caller, including CByte throwing when a is outside 0–255.
+        comm.RotateMotor(CByte(a), b, c)
     End Sub
 
     Public Overrides Function getval(ByVal pt As Integer, ByVal tp As Integer, ByVal op As Integer) As Integer
@@ -86,10 +82,13 @@ Public Class cogMc
             If m.Success Then
                 comm = New cogprogC(m.Groups(1).Value, vali(m.Groups(2).Value), m.Groups(3).Value, vali(m.Groups(4).Value), Me)
                 what = "execute"
-                comm.Exec()
-                what = "dispose"
-                ' Dispose runs only after Exec returns, and an exception from Exec skips it.
-                comm.Dispose()
+                Try
+                    comm.Exec()
+                    what = "dispose"
+                Finally
+                    ' Dispose runs after Exec returns or throws.
+                    comm.Dispose()
+                End Try
             Else
                 Throw New Exception("RobotSim address not in the right format.  It resemble: 127.0.0.1:13000,127.0.0.1:13001")
             End If
