@@ -69,6 +69,7 @@ Public Class dsoUI : Implements hform
                     If dc = "" Then Continue For
                     vL.Add(dc)
                     If dd Is Nothing Then Continue For
+                    info = New chI
                     info.auto = True
                     If dd.ContainsKey("min") Then info.auto = False : info.min = val(dd.Item("min"))
                     If dd.ContainsKey("max") Then info.auto = False : info.max = val(dd.Item("max"))
