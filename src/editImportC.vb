@@ -91,11 +91,16 @@ Public Class editImportC
 
         Dim l As List(Of importedFileC) = CType(varV.Tag, List(Of importedFileC))
         ' CellEndEdit edits the file captured here; a row past the end of the list gives Nothing.
-        oldf = If(l.Count > r, l(r), Nothing)
+        ' A row of the table is found there, as the grid may be sorted; the new row, not yet in the
+        ' table, keeps its place at the end.
+        Dim i As Integer = r
+        Dim drv As DataRowView = TryCast(varV.Rows.Item(r).DataBoundItem, DataRowView)
+        If drv IsNot Nothing AndAlso drv.Row.RowState <> DataRowState.Detached Then i = importTable.Rows.IndexOf(drv.Row)
+        oldf = If(l.Count > i, l(i), Nothing)
         l = Nothing
     End Sub
     Private Sub editImport_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles varV.CellEndEdit
-        ' Any exception ends the edit silently, and importL.update is then skipped.
+        ' Any exception ends the edit with a message, and importL.update is then skipped.
         Try
             With varV
                 If .SelectedCells.Count = 0 Then Return
@@ -119,14 +124,14 @@ Public Class editImportC
 
             importL.update(True, curTab.dir)
         Catch ex As Exception
-
+            extd.errmsg(ex, "Problem editing import")
         End Try
     End Sub
 
     Private Sub removeB_Click(sender As Object, e As EventArgs) Handles removeB.Click
         With varV
             If .SelectedCells.Count = 0 OrElse .SelectedCells.Item(0).RowIndex = nr Then Return
-            Dim row As Integer = .SelectedCells.Item(0).RowIndex
+            Dim row As Integer = importTable.Rows.IndexOf(CType(.Rows.Item(.SelectedCells.Item(0).RowIndex).DataBoundItem, DataRowView).Row)
             ' The file is read before RemoveAt shifts the list.
             oldf = CType(varV.Tag, List(Of importedFileC)).Item(row)
             importTable.Rows.RemoveAt(row)
