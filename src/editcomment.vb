@@ -64,7 +64,7 @@ Public Class editcomment
     Public Sub init(ByVal t As String, ByVal dir As String)
         If t.StartsWith("<schematic") Then
 
-            Dim ma As Match = Regex.Match(t, "<schematic caption=\""(.*)\"">")
+            Dim ma As Match = Regex.Match(t, "<schematic caption=\""(.*?)\"">")
             tabs.SelectedIndex = 1
             scaption.Text = ma.Groups(1).Value
             txtb.Text = t.Substring(ma.Length).Replace(vpwidget.globals.vbCr, vpwidget.globals.vbCrLF)
@@ -144,7 +144,9 @@ Public Class editcomment
 
         ' Cell size is the typographic width of "W" plus 3 percent, and the font height less one
         ' pixel.
-        DX = 1.03 * Graphics.FromImage(New Bitmap(1, 1)).MeasureString("W", fnt, New SizeF(50, 50), StringFormat.GenericTypographic).Width
+        Using bmp As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bmp)
+            DX = 1.03 * g.MeasureString("W", fnt, New SizeF(50, 50), StringFormat.GenericTypographic).Width
+        End Using
         dy = fnt.Height - 1
 
     End Sub
@@ -259,7 +261,6 @@ Public Class editcomment
                 Next
                 txtb.Visible = False
             End If
-            indrag = True
             downp = hover
             dragc = tile(hover.X, hover.Y)
             ' Symbols taken from the palette rows stay there, so dragging from the palette copies
@@ -269,6 +270,7 @@ Public Class editcomment
             ' keeps its place under the cursor.
             ox = hover.X * DX - mp.X
             oy = hover.Y * dy - mp.Y
+            indrag = True
         Catch ex As Exception
             ex = ex
         End Try
@@ -286,10 +288,11 @@ Public Class editcomment
     Private Sub charB_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles charB.MouseUp
         Try
             findtile(mp, hover)
+            Dim dropping As Boolean = indrag
             indrag = False
             ' Drops onto the palette rows are discarded. Releasing on the same cell that was
             ' pressed opens the text editor at that cell.
-            If hover.Y > 1 Then
+            If dropping AndAlso hover.Y > 1 Then
                 tile(hover.X, hover.Y) = dragc
                 If hover.Equals(downp) Then switchtxt()
             End If
