@@ -454,9 +454,9 @@ Module files
                     xj = dom.CreateElement("child1")
                     b.getXmlforkids(xj, Nothing, dom, True, livedit)
                     xl.AppendChild(xj)
-                    xl.SetAttribute("pos", DirectCast(xj.ChildNodes(0), XmlElement).GetAttribute("pos"))
                     xk.AppendChild(xl)
                     If xj.HasChildNodes Then
+                        xl.SetAttribute("pos", DirectCast(xj.ChildNodes(0), XmlElement).GetAttribute("pos"))
                         xe.AppendChild(xk)
                     End If
             End Select
@@ -501,6 +501,7 @@ Module files
             ' could block the child process and this wait forever.
             out = myProcess1.StandardOutput.ReadToEnd
             myProcess1.WaitForExit()
+            myProcess1.Dispose()
 
         End If
         ' The name is returned whatever the archiver's exit result.
@@ -548,22 +549,27 @@ Module files
             End If
         End If
         rc3 = New Rectangle(0, 0, rb.Width, rb.Height)
-        cy = 0
         For Each ig As gui In New blksgui
             drw.drawGuiBlocks(g, ig)
         Next
         For Each c As Control In sheet.Controls
             If TypeOf (c) Is TextEditorControl Then
+                Dim gs = g.Save()
                 g.TranslateTransform(c.Location.X, c.Location.Y)
+                cy = 0
                 DirectCast(c, TextEditorControl).PrintToGraph(g, rc3, cy, True)
+                g.Restore(gs)
             End If
         Next
 
+        g.Dispose()
         g = Graphics.FromImage(sb)
         ' Drawing rb shifted by the scaled left/top edge puts that corner at 0,0 in sb, so the
         ' empty margin above and left of the code is cropped away. In the example above, the shift
         ' is -200.
         g.DrawImage(rb, -rc.Width * scale, -rc.Height * scale)
+        g.Dispose()
+        rb.Dispose()
         sheet.doscroll()
         Return sb
 
@@ -685,9 +691,9 @@ Module files
             End If
         Next
         Try
-            Dim bw As New BinaryWriter(New FileStream(newfn, FileMode.Create))
-            bw.Write(bl.ToArray)
-            bw.Close()
+            Using bw As New BinaryWriter(New FileStream(newfn, FileMode.Create))
+                bw.Write(bl.ToArray)
+            End Using
         Catch ex As Exception
             MessageBox2.Show("Problem saving file:" & newfn)
         End Try
