@@ -64,14 +64,17 @@ Public Class findC
 
                 g.DrawImage(ci, 0, 0, w, h)
 
-                For Each m In newmatch.match
-                    ' Centres the circle on the block's horizontal middle and on the middle of its
-                    ' top bar.
-                    Dim pp As New Point(CInt((m.bx + m.bWidth \ 2 - newmatch.rect.Left) / sx), CInt((m.by + m.bTopHeight \ 2 - newmatch.rect.Top + 5) / sy))
-                    g.DrawEllipse(New Pen(Color.Red, 4), pp.X - 6, pp.Y - 6, 12, 12)
-                Next
+                Using redPen As New Pen(Color.Red, 4)
+                    For Each m In newmatch.match
+                        ' Centres the circle on the block's horizontal middle and on the middle of its
+                        ' top bar.
+                        Dim pp As New Point(CInt((m.bx + m.bWidth \ 2 - newmatch.rect.Left) / sx), CInt((m.by + m.bTopHeight \ 2 - newmatch.rect.Top + 5) / sy))
+                        g.DrawEllipse(redPen, pp.X - 6, pp.Y - 6, 12, 12)
+                    Next
+                End Using
             End If
         End With
+        ci.Dispose()
     End Sub
     Public Sub init()
         Me.ActiveControl = keywordT
