@@ -30,8 +30,9 @@ Public Class fbs2C
         ' This drops only the local reference; the list stays in cg.cgd for fillTemplate.
         vars = Nothing
         ' False overwrites any existing file, and ASCII writes non-ASCII characters as "?".
+        Dim code As String = cg.fillTemplate()
         Dim s As New StreamWriter(fn, False, System.Text.Encoding.ASCII)
-        s.Write(cg.fillTemplate)
+        s.Write(code)
         s.Close()
         ' Only the _t and _l slots add to ctr; named variables and _r are not counted.
         d.compileinfo = String.Format(" Using {0} words", ctr)
@@ -65,8 +66,9 @@ Public Class fbasC
         End If
 
         vars = Nothing
+        Dim code As String = cg.fillTemplate()
         Dim s As New StreamWriter(fn, False, System.Text.Encoding.ASCII)
-        s.Write(cg.fillTemplate)
+        s.Write(code)
         s.Close()
         ' offset is not advanced for _r, so the example above reports 4 words.
         d.compileinfo = String.Format(" Using {0} words", offset)
@@ -116,8 +118,9 @@ Public Class fnxcC
 
         vars = Nothing
 
+        Dim code As String = cg.fillTemplate()
         Dim s As New StreamWriter(fn, False, System.Text.Encoding.ASCII)
-        s.Write(cg.fillTemplate)
+        s.Write(code)
         s.Close()
     End Sub
 End Class

@@ -32,8 +32,9 @@ Public Class frobotC
         End With
 
         ' ASCII encoding turns any non-ASCII character in the generated source into '?'.
+        Dim code As String = cg.fillTemplate()
         t = New StreamWriter(fn, False, System.Text.Encoding.ASCII)
-        t.Write(cg.fillTemplate())
+        t.Write(code)
         t.Close()
     End Sub
 End Class
@@ -143,8 +144,9 @@ Public Class fpdeC
             End If
         Next
 
+        Dim code As String = cg.fillTemplate()
         t = New StreamWriter(fn, False, System.Text.Encoding.ASCII)
-        t.Write(cg.fillTemplate())
+        t.Write(code)
         t.Close()
     End Sub
 End Class
