@@ -536,7 +536,9 @@ Public Module globals
         fnvc.Add(New vpwidget.Extdata.fileitem("12B", curTab.file))
 
         s = vpwidget.Extdata.gettemp(".png")
-        files.getCodeImg(1.0, Nothing).Save(s)
+        Using img As Image = files.getCodeImg(1.0, Nothing)
+            img.Save(s)
+        End Using
         fnvc.Add(New vpwidget.Extdata.fileitem("Code", s))
         IO.File.Delete(s)
         curTab.ischanged = False
@@ -679,10 +681,10 @@ Public Module globals
                         mlib.goPreviousTab()
                         Return True
                     Case Keys.D1, Keys.D2, Keys.D3, Keys.D4, Keys.D5, Keys.D6, Keys.D7, Keys.D8, Keys.D9
-                        ' kn starts at key minus D1 and drops before each test, so Alt+2 picks the
-                        ' first tab and Alt+3 the second. Alt+1 never reaches 0 and leaves tabName
+                        ' kn starts at key minus D0 and drops before each test, so Alt+1 picks the
+                        ' first tab and Alt+2 the second. A digit past the tab count leaves tabName
                         ' on the last tab, or "" when there are none.
-                        Dim kn As Integer = (keyData And Keys.KeyCode) - Keys.D1
+                        Dim kn As Integer = (keyData And Keys.KeyCode) - Keys.D0
                         Dim tabName As String = ""
                         For Each tabName In mlib.tabL.Keys
                             kn = kn - 1

@@ -392,7 +392,7 @@ Public Class EditBlocksTests
                     ' drawn here too, so the screen holds the terminal's blocks even where setmode would not redraw
                     sheet.doUrefresh("palette")
                 End Sub)
-        xdotool(clickat(sheet, New Point(sheet.Width - 60, sheet.Height - 60)), "key alt+2")
+        xdotool(clickat(sheet, New Point(sheet.Width - 60, sheet.Height - 60)), "key alt+1")
         App.run(Sub()
                     Assert.Equal("control", mlib.curTab)
                     Dim shown = Function()
