@@ -63,6 +63,7 @@ Public Class uiDance
             c += 1
             r.X += r.Width
         Next
+        f.Dispose()
     End Sub
 
     Private Sub uiLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
