@@ -84,6 +84,8 @@ Public Class gpSim
         yr = yt
         r.X = xr
         r.Y = yr
+        r.Width = 15
+        r.Height = 15
         dr = dt
         goodr = True
     End Sub
