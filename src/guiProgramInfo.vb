@@ -101,7 +101,9 @@ Public Class guiProgramInfo
         g.SetClip(New Rectangle(rect.X, rect.Y, rect.Width + 1, rect.Height + 1), CombineMode.Intersect)
         sprites.fillRectangle(g, 0, rect)
         If sprites.fileS(0) <= "" Then
-            g.DrawRectangle(New Pen(sprites.colorS(1)), rect)
+            Using pn As New Pen(sprites.colorS(1))
+                g.DrawRectangle(pn, rect)
+            End Using
         End If
         Dim sl As New List(Of String)
         For Each v In globals.UIcodeGen.varsAll
