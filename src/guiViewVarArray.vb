@@ -148,6 +148,11 @@ Public Class guiViewVarArray : Implements hform
                     ' Add under the new key before removing the old one, or the object is lost.
                     ' Skip this when the name is unchanged.
                     If c = 0 And oldv <> nam Then
+                        If definedArrays.ContainsKey(nam) Then
+                            .Rows(r).Cells(0).Value = oldv
+                            MessageBox2.Show("An array with that name already exists, can't rename")
+                            Exit Sub
+                        End If
                         definedArrays(nam) = definedArrays(oldv)
                         definedArrays(nam).name = nam
                         definedArrays.Remove(oldv)
@@ -170,6 +175,11 @@ Public Class guiViewVarArray : Implements hform
                             Exit Sub
 
 
+                        End If
+                        If newval <> oldv AndAlso definedVars.ContainsKey(newval) Then
+                            .Rows(r).Cells(0).Value = oldv
+                            MessageBox2.Show("A variable with that name already exists, can't rename")
+                            Exit Sub
                         End If
                         definedVars(newval) = definedVars(oldv)
                         definedVars(newval).name = newval

@@ -401,6 +401,13 @@ Public Class GuiTests
         xdo(Function() cell(g, 0, Function(x) x.IsNewRow), "type tmp")
         xdo(Function() cell(g, 1, Function(x) x.Index = 0))
         xdo(Function() cell(g, 0, Function(x) "tmp".Equals(x.Cells(0).Value)))
+        App.run(Sub()
+                    ' renamed to the name of the other array: refused with a message, both stay
+                    edit(g, g.CurrentCell.RowIndex, 0, "buf")
+                    Assert.True(definedArrays.ContainsKey("tmp") AndAlso definedArrays.ContainsKey("buf"))
+                    Assert.IsType(Of MessageBox2)(top())
+                    CType(top(), MessageBox2).close()
+                End Sub)
         xdo(Function() rb.PointToScreen(New Point(rb.Width \ 2, rb.Height \ 2)))
         App.run(Sub()
                     press(top(), "OK_Button")
