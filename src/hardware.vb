@@ -20,7 +20,8 @@ Public Class hardware : Implements vpwidget.hform
         If accepted Then Return
         ' Closed without OK (Cancel, Escape, the close box): reading the devices looked at
         ' replaced the compiler, and loading set the current device's mode to Device, so both
-        ' are put back.
+        ' are put back, and so is the device named in the settings.
+        vplib.Globals.setMy("hwfile", curhw.name)
         curhw.runtype = oldrt
         curhw.switchhw()
     End Sub
@@ -138,6 +139,7 @@ Public Class hardware : Implements vpwidget.hform
             For Each c As Control In nxtbox.Controls
                 If TypeOf (c) Is ComboBox Then
                     Dim j As Integer = 0
+                    i = 0
                     Dim cb As ComboBox = CType(c, ComboBox)
                     cb.Items.Clear()
                     Dim l1() As String = vpwidget.globals.split("None,Touch,Ultrasound,Red Light,Green Light,Blue Light,Light,Color,Hitechnic Red Light,Hitechnic Green Light,Hitechnic Blue Light,Hitechnic Color,Hitechnic X Acceleration,Hitechnic Y Accleration,Hitechnic Z Acceleration,Hitechnic Compass,Hitechnic Gyro", ",")
@@ -237,6 +239,7 @@ Public Class hardware : Implements vpwidget.hform
         saveCfg()
         Using hw As New hardware_editall
             hw.TextBox1.Text = customL.str
+            hw.ShowDialog()
             customL.str = hw.TextBox1.Text
             loaddevice(mhw.platform, mhw.typ)
         End Using
@@ -281,6 +284,7 @@ Public Class hardware : Implements vpwidget.hform
                 out.Write(hdr)
                 out.WriteLine(getmenu(i, tl, hl))
                 mlib.writehelp(out, tl(i))
+                out.Close()
             Next
             out = IO.File.CreateText(fn)
             out.Write(hdr)

@@ -327,6 +327,8 @@ Public Class DeviceTests
                         Assert.IsType(Of vplib.arduinoC)(d)
                         Assert.Equal(runE.sim, curhw.runtype)
                         Assert.Equal("Mode=Simulator", runM.portdrop.Text)
+                        ' the device of the next start stays the one in use
+                        Assert.Equal(curhw.name, vplib.Globals.getstr("hwfile"))
                     End Sub)
         Next
         App.run(Sub() done())
