@@ -43,6 +43,7 @@ Public Class hardwarec
   End Sub
   Public Shared Function gethw(ByVal s As String, ByVal m As Integer) As hardwarec
     'if there isn't a period with platform, find default platform from device
+    Dim fellBack As Boolean = False
     Do
       Try
         ' A bare device name takes the first platform whose device map holds it.
@@ -62,6 +63,8 @@ Public Class hardwarec
         t.runtype = CType(m, runE)
         Return t
       Catch ex As Exception
+        If fellBack Then Throw
+        fellBack = True
         s = "DemoBoard"
       End Try
     Loop
