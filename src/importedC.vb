@@ -50,6 +50,7 @@ Public Class importedC
 
         For Each bc As blockC In _blks
             If bc.iscaller Then
+                ob = Nothing
                 bc.l.setcolor(callercolor(bc.nameArg, ob))
                 If ob IsNot Nothing Then
                     bc.l.req = ob.l.req
