@@ -57,6 +57,8 @@ Public Class objC
         r.SetAttribute("file", file)
         r.SetAttribute("category", categ)
         If pubinit > "" Then r.SetAttribute("pub", pubinit)
+        If cogs <> 0 Then r.SetAttribute("cogs", cogs.ToString())
+        If stack <> 0 Then r.SetAttribute("stack", stack.ToString())
         If main > "" Then r.SetAttribute("main", main)
         If must > "" Then r.SetAttribute("must", must)
         If inline > "" Then r.SetAttribute("inline", inline)
