@@ -319,7 +319,7 @@ Partial Public Class param
             End If
           End If
         Case "array"
-          If Not definedArrays.ContainsKey(value) AndAlso definedVars.ContainsKey(value) AndAlso Not currentLocals.contains(value) AndAlso value > "" Then definedArrays(value) = New arrayC(value, "32", "", False)
+          If Not definedArrays.ContainsKey(value) AndAlso Not definedVars.ContainsKey(value) AndAlso Not currentLocals.contains(value) AndAlso value > "" AndAlso Not value.StartsWith("""") Then definedArrays(value) = New arrayC(value, "32", "", False)
 
         Case "var"
           cg.trackvar(value)
@@ -379,7 +379,7 @@ Partial Public Class param
       Next
       If type = "var" AndAlso (Not b Or vs.Length <> 1) Then Throw New compileex("Must specify a variable", Nothing, Me)
       Return b
-    Catch
+    Catch ex As Exception When Not TypeOf ex Is compileex
     End Try
   End Function
   Public Function addnewiblock(ByVal pp As parse, ByVal hasparen As Boolean, ByVal cmd As String, ByVal fp As String, ByRef v As String, ByVal vl As List(Of String)) As Boolean
@@ -496,7 +496,7 @@ Partial Public Class param
   ''' Nothing type becomes "" first.
   ''' </summary>
   Function candock() As Boolean
-    If type Is Nothing Then type = "" : Return False
+    If type Is Nothing Then type = ""
     If paramh.ContainsKey(type) Then Return False
     Select Case type
       Case "code", "char", "constant", "comment", "value", "functionname", "locallist", "arglist", "size", "array", "string", "position", "wav", "mid", "speech", "msg", "var", "var+", "hsfx", "hmus", "receivevars", "broadcastvars"
@@ -730,8 +730,9 @@ Partial Public Class param
       g.DrawRectangle(Pens.Black, drag.help)
       g.DrawString(ht, mm.hovfont, Brushes.Black, .help.X, .help.Y + 1)
       g.DrawString(t, mm.hovfont, Brushes.Black, .help.X, .help.Y + 1 + CInt(sz1.Height))
-      Dim p1 As New Pen(Color.Gray, 2)
-      g.DrawLine(p1, .help.X + 5, .help.Y + s.Height + 1, .help.X + s.Width + 2, .help.Y + s.Height + 1)
+      Using p1 As New Pen(Color.Gray, 2)
+        g.DrawLine(p1, .help.X + 5, .help.Y + s.Height + 1, .help.X + s.Width + 2, .help.Y + s.Height + 1)
+      End Using
     End With
   End Sub
   Function getContainer() As blockC
