@@ -308,7 +308,7 @@ Public Class parse
                             sidx += 1
                             ' The line after {code} starts the code. Lines up to {/code} are
                             ' joined with vbCr, minus the block indent.
-                            iscode = sA(sidx).Substring(indent)
+                            iscode = nextParamFile(sidx, sA, indent)
                             For sidx = sidx + 1 To sA.Length - 1
                                 nested = sA(sidx).TrimEnd()
                                 If nested.Trim = "{/code}" Then Exit For
@@ -346,7 +346,7 @@ Public Class parse
                                             ' drops the trailing vbCr. A line ending in it keeps
                                             ' the text before the token.
                                             If nested = endtok Then
-                                                iscode = iscode.Substring(0, iscode.Length - 1)
+                                                If iscode.Length > 0 Then iscode = iscode.Substring(0, iscode.Length - 1)
                                                 Exit For
                                             End If
                                             If nested.EndsWith(endtok) Then

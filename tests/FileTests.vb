@@ -110,6 +110,20 @@ Public Class FileTests
         End Using
     End Sub
 
+    ' a file's code block whose code starts with an empty line, and one at the end of the file, open with their code
+    <Fact>
+    Public Sub CodeBlocksWithAnEmptyFirstLineOpen()
+        Dim f = IO.Path.Combine(tmpdir(), "code.12b")
+        IO.File.WriteAllText(f, String.Join(vbCrLf, {"'**hardware=Propeller.DemoBoard:0**'", "CON", "VAR", "OBJ", "PUB main'*(78,298)", "  _init", "  {code}", "", "  x := 1", "  {/code}", "  {code}"}), Text.Encoding.Unicode)
+        App.run(Sub()
+                    ready()
+                    globals.parseCommandLine({"blocks.exe", "blocks:" & f}, True)
+                    Dim code = _blks.Where(Function(b) b.l.clas = "block.code").Select(Function(b) b.bParam(0).value).ToList()
+                    tabC.doCmd("Close me")
+                    Assert.Equal({"x := 1", ""}, code)
+                End Sub)
+    End Sub
+
     ' on the Aseba, an if whose branch waits (a move) and is not taken goes on to the elseif's test
     <Fact>
     Public Sub AsebaElseifIsTestedAfterAFalseIf()
