@@ -83,25 +83,25 @@ Public Class pickSprite
 
     Private Function didsave(ByVal f As String) As Boolean
         Try
-            Dim f2 As New BinaryWriter(New FileStream(pcmb({mediadir, f}) & ".sprite", FileMode.Create))
-            ' Width is stored divided by 8 so it fits in one byte; updatesize keeps it a multiple
-            ' of 8 no larger than 96, so at most 12 here.
-            f2.Write(CByte(pxx.sx \ 8))
-            f2.Write(CByte(pxx.sy))
-            f2.Write(CByte(xo))
-            f2.Write(CByte(yo))
-            Dim i, j As Integer
-            For i = 0 To pxx.sy * pxx.sx - 1 Step 8
-                Dim val As UShort = 0
-                For j = 0 To 7
-                    ' Each 8 pixels pack into one UShort, 2 bits per pixel, first pixel in the
-                    ' high bits: values 1,0,0,0,0,0,0,3 give 1*4^7+3 = 16387. BinaryWriter stores
-                    ' it low byte first.
-                    val = CType(val * 4 + pxx.pix(i + j), UShort)
+            Using f2 As New BinaryWriter(New FileStream(pcmb({mediadir, f}) & ".sprite", FileMode.Create))
+                ' Width is stored divided by 8 so it fits in one byte; updatesize keeps it a multiple
+                ' of 8 no larger than 96, so at most 12 here.
+                f2.Write(CByte(pxx.sx \ 8))
+                f2.Write(CByte(pxx.sy))
+                f2.Write(CByte(xo))
+                f2.Write(CByte(yo))
+                Dim i, j As Integer
+                For i = 0 To pxx.sy * pxx.sx - 1 Step 8
+                    Dim val As UShort = 0
+                    For j = 0 To 7
+                        ' Each 8 pixels pack into one UShort, 2 bits per pixel, first pixel in the
+                        ' high bits: values 1,0,0,0,0,0,0,3 give 1*4^7+3 = 16387. BinaryWriter stores
+                        ' it low byte first.
+                        val = CType(val * 4 + pxx.pix(i + j), UShort)
+                    Next
+                    f2.Write(val)
                 Next
-                f2.Write(val)
-            Next
-            f2.Close()
+            End Using
             Return True
         Catch ex As Exception
             MessageBox2.Show("Problem saving file:" & f) : Return False
