@@ -48,7 +48,9 @@ Public Class skypeGUI : Inherits gui
 
     Public Overrides Function drawDynamic(ByVal g As Graphics) As Boolean
         sprites.fillRectangle(g, 0, rect)
-        g.DrawString(vm, myFont, New SolidBrush(sprites.colorS(1)), tx, ty)
+        Using b As New SolidBrush(sprites.colorS(1))
+            g.DrawString(vm, myFont, b, tx, ty)
+        End Using
     End Function
 
     Public Overrides Sub updateParameter(ByVal item As String, ByVal value As Object)
