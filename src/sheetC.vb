@@ -567,11 +567,11 @@ Partial Public Class sheetC
                 Dim dx As Integer
                 Dim dy As Integer
                 If pt.X > sheet.Right - 10 Then
-                    dx = 20
+                    dx = Math.Min(mm.scrollH.Maximum - mm.scrollH.Value, 20)
                 ElseIf pt.X < sheet.Left Then
                     dx = Math.Max(-mm.scrollH.Value, -20)
                 ElseIf pt.Y > sheet.Bottom - 10 Then
-                    dy = 20
+                    dy = Math.Min(mm.scrollV.Maximum - mm.scrollV.Value, 20)
                 ElseIf pt.Y < sheet.Top + 10 Then
                     dy = Math.Max(-mm.scrollV.Value, -20)
                 Else
@@ -610,7 +610,7 @@ Partial Public Class sheetC
 
     Sub updcurs(ByVal c As Cursor, ByVal s As String)
         Cursor = c
-        Dim sct(110) As String
+        Dim sct(gettop().Count + 2) As String
         sct(0) = String.Format("nblk={0}", _blks.Count)
         Dim i As Integer
         Dim j As Integer
