@@ -47,6 +47,7 @@ Public Class dsoUI : Implements hform
             ' Restores the values captured in load, undoing the live preview edits.
             .cfgs = oc
             .title = ot
+            .cfg()
         End With
 
     End Sub

@@ -45,6 +45,7 @@ Partial Public Class guiLSA
             ' Undoes the live preview changes made through upd, using the values saved in load().
             .cfgs = oc
             .title = ot
+            .cfg()
 
         End With
     End Sub
