@@ -34,17 +34,22 @@ Public Class tutorials
             p.Timer1.Stop()
         Next
         tutor = New tutorC(fn)
-        ' Any failure while loading or parsing is swallowed, and the steps after the Try still
-        ' run, so tmode is always reset and the tab is refreshed.
+        ' Any failure while loading or parsing is reported; the tab is still reset and repointed as
+        ' below, but no panel is added over the broken exercise.
+        Dim failed As Boolean
         Try
             tmode = True
             ' A "<stacks>" file is pasted into the current tab, so a new tab is made here unless the
             ' current one is unnamed, unchanged and empty, as load12b does for the program's own form.
             If curTab.named Or curTab.ischanged Or _blks.Count > 0 Then tabC.createNewTab()
             load12b(False, True, fn, IO.Path.GetDirectoryName(fn), False, False, False)
+            ' load12b reports no read error for a file in another folder; it only clears fromfile.
+            If Not fromfile Then Throw New IO.IOException("the file could not be read")
             tutor.parseblocks()
             _blks.Clear()
-        Catch
+        Catch ex As Exception
+            failed = True
+            MessageBox2.Show("Problem reading tutorial:" & ex.Message)
         End Try
 
         tmode = False
@@ -56,6 +61,7 @@ Public Class tutorials
         curTab.file = pcmb({vpwidget.globals.extd.userdir, IO.Path.GetFileName(fn)})
         curTab.dir = vpwidget.globals.extd.userdir
         curTab.named = False
+        If failed Then Exit Sub
 
         Dim t As New tutorialp
         sheet.Controls.Add(t)
