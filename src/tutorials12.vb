@@ -62,7 +62,9 @@ Public Class tAction
         Dim x2 As blockC() = New blockC(4) {}
         Dim x3 As blockC() = Me.addb.nB
         Me.addb.nB = x2
-        Me.addb.draw(Drawing.Graphics.FromImage(img), 0, 0, Nothing)
+        Using g As Drawing.Graphics = Drawing.Graphics.FromImage(img)
+            Me.addb.draw(g, 0, 0, Nothing)
+        End Using
         Me.addb.nB = x3
     End Sub
 End Class
