@@ -18,21 +18,24 @@ Public Class ui3DObj
     Public Sub New(fn As String)
         Dim objLoaderFactory As New ObjLoaderFactory
         Dim obj As IObjLoader = objLoaderFactory.Create(New MaterialStreamProvider())
-        Dim fileStream As New FileStream(fn, FileMode.Open, FileAccess.Read)
-        io = obj.Load(fileStream)
+        Using fileStream As New FileStream(fn, FileMode.Open, FileAccess.Read)
+            io = obj.Load(fileStream)
+        End Using
 
         For Each g In io.Groups
             Dim msh As New meshc
             msh.name = g.Name
             For Each f In g.Faces
-                ' Only the first three vertices of each face are read, so tri always holds whole
-                ' triangles.
-                For pt = 0 To 2
-                    Dim fv = f(pt)
-                    ' OBJ vertex indices start at 1, so subtract one to index the zero-based
-                    ' Vertices list.
-                    Dim vtx = io.Vertices(fv.VertexIndex - 1)
-                    msh.tri.Add(New OpenTK.Vector3(vtx.X, vtx.Y, vtx.Z))
+                ' Each face is split into a fan of triangles from its first vertex, so tri always
+                ' holds whole triangles.
+                For t = 1 To f.Count - 2
+                    For Each pt In {0, t, t + 1}
+                        Dim fv = f(pt)
+                        ' OBJ vertex indices start at 1, so subtract one to index the zero-based
+                        ' Vertices list.
+                        Dim vtx = io.Vertices(fv.VertexIndex - 1)
+                        msh.tri.Add(New OpenTK.Vector3(vtx.X, vtx.Y, vtx.Z))
+                    Next
                 Next
             Next
             Dim n As OpenTK.Vector3
