@@ -24,8 +24,9 @@ Public Class uiMenu
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        ' Save runs first so the fields on screen reach chI before tostr writes it out.
-        save()
+        ' Save runs first so the fields on screen reach chI before tostr writes it out; with no
+        ' entry shown there is nothing to save.
+        If CStr(choosev.Tag) > "" Then save()
         tostr()
         Me.close()
     End Sub
@@ -51,9 +52,9 @@ Public Class uiMenu
         For Each s As String In chI.cc.Keys
             choosev.Items.Add(s)
         Next
-        ' This raises SelectedIndexChanged, which fills the fields. It throws if decode found no
+        ' This raises SelectedIndexChanged, which fills the fields. It is skipped if decode found no
         ' entries.
-        choosev.SelectedIndex = 0
+        If choosev.Items.Count > 0 Then choosev.SelectedIndex = 0
     End Sub
 
     Private Sub choosev_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles choosev.SelectedIndexChanged
@@ -94,6 +95,7 @@ Public Class uiMenu
         If options.Text.Trim > "" Then
             cc("options") = options.Text
         Else
+            cc.Remove("options")
             cc("min") = min.Text
             cc("max") = max.Text
             cc("step") = stept.Text

@@ -104,6 +104,11 @@ Public Class WizardTests
     Public Sub MenuWizardAddsAChoice()
         App.run(Sub()
             Dim f = openw("ui.menu")
+            ' OK with no choice yet closes and leaves the menu empty
+            press(f, "OK_Button")
+            Assert.Empty(App.form.winStack)
+            Assert.Equal("", p.value)
+            f = clickp(p)
             settext(f, "newvar", "speed")
             press(f, "addv")
             settext(f, "button", "1") : settext(f, "max", "20")
