@@ -59,6 +59,8 @@ Public Class uiSwarm
                 g.DrawLine(If(v.upd > 0, penr, penb), s.x + s.dist - 5, y + 10, x, y + 10)
             Next
         Next
+        penb.Dispose()
+        penr.Dispose()
 
     End Sub
     Private Sub uiSwarm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
