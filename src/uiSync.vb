@@ -108,6 +108,7 @@ Public Class uiSync
         ' Recording restarts the clock at zero and discards the previous events.
         sw.Start()
         evntL.Clear()
+        upd()
     End Sub
 
     Private Sub stop_Click(sender As Object, e As EventArgs) Handles stopb.Click
