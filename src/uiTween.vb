@@ -9,7 +9,7 @@ Public Class uiTween
         Public splpt As Point()
         Public mn As Int32 = 0
         Public mx As Int32 = 100
-        Private rang As Int32
+        Private rang As Int32 = 100
         ''' <summary>
         ''' Format is "mn..mx x,y x,y ...". Only the first token is tried as a range. A point token
         ''' without a comma throws.
@@ -273,6 +273,7 @@ Public Class uiTween
                                     sl.Add(CStr(CInt(t.splpt(a).Y + p * dy)))
                                 Catch ex As Exception
                                     ex = ex
+                                    sl.Add(CStr(t.splpt(a).Y))
                                 End Try
                             End If
                         End If
@@ -496,6 +497,8 @@ Public Class uiTween
                         If mtl.vars(lp) = mch.Groups(1).Value Then
                             t.mn = vali(mch.Groups(2).Value)
                             t.mx = vali(mch.Groups(3).Value)
+                            ' Writing the text back makes the scale follow the new range.
+                            t.waytxt = t.waytxt
                         End If
                         lp += 1
                     Next
