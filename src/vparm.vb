@@ -102,7 +102,7 @@ Public Class segmentC
                     ' up to 151 tries (about 0.15 rad), and keep the first pose that solves.
                     For j = 0 To 150
                         pangleoffset = pangleoffset + 0.001
-                        If doinv(_x, _z, pangle + pangleoffset) Or doinv(_x, _z, pangle - pangleoffset) Then Exit For
+                        If doinv(_x, _z, pangle + pangleoffset) OrElse doinv(_x, _z, pangle - pangleoffset) Then Exit For
                     Next j
                 End If
             Else
