@@ -42,7 +42,9 @@ Public Class xmlrpcGUI : Inherits gui
 
         sprites.fillRectangle(g, 0, rect)
 
-        g.DrawString(vm, myFont, New SolidBrush(sprites.colorS(1)), tx, ty)
+        Using br As New SolidBrush(sprites.colorS(1))
+            g.DrawString(vm, myFont, br, tx, ty)
+        End Using
     End Function
 
 
