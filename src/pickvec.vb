@@ -36,22 +36,22 @@ Public Class pickVec
     End Sub
     Private Function didsave(ByVal f As String) As Boolean
         Try
-            Using br = New System.IO.BinaryWriter(New System.IO.FileStream(pcmb({mediadir, f}) & ".vector", IO.FileMode.Create))
+            Using bw = New System.IO.BinaryWriter(New System.IO.FileStream(pcmb({mediadir, f}) & ".vector", IO.FileMode.Create))
                 Dim i As Int16 = 0
                 Dim l As Integer = &H4000
                 ' A file always starts with a pen-up entry of length 0, so drawing begins at the
                 ' centre. A list read back already starts with that entry, whose pen-down bit is
                 ' clear, so it is never added twice.
                 If vec.vec.Count = 0 OrElse (vec.vec.Item(0) And &H8000) Then
-                    br.Write(l)
+                    bw.Write(l)
                 End If
                 For Each ii In vec.vec
                     l = ii
-                    br.Write(l)
+                    bw.Write(l)
                 Next
                 ' Every entry has 0x8000 or 0x4000 in its low half, so this 16-bit zero cannot belong
                 ' to one and marks the end for didread.
-                br.Write(i)
+                bw.Write(i)
             End Using
             Return True
         Catch ex As Exception
@@ -68,14 +68,14 @@ Public Class pickVec
             vec.vec = New List(Of Integer)
             Dim fx = pcmb({mediadir, f}) & ".vector"
             If Not IO.File.Exists(fx) Then Return False
-            Using bw = New System.IO.BinaryReader(New System.IO.FileStream(fx, IO.FileMode.Open, IO.FileAccess.Read))
+            Using br = New System.IO.BinaryReader(New System.IO.FileStream(fx, IO.FileMode.Open, IO.FileAccess.Read))
                 Dim i, i2 As Integer
                 While True
-                    i = bw.ReadUInt16
+                    i = br.ReadUInt16
                     If i = 0 Then
                         Exit While
                     End If
-                    i2 = bw.ReadUInt16
+                    i2 = br.ReadUInt16
                     i += (i2 << 16)
                     vec.vec.Add(i)
                 End While

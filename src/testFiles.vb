@@ -134,7 +134,8 @@ Public Class testFiles
             End If
             n2 += 1
         Next
-        ' Regenerated lines left over once the saved file is exhausted fail the test.
+        ' Regenerated lines left over once the saved file is exhausted fail the test, all but one:
+        ' the regenerated file ends with an empty line that the saved one lacks.
         If f2.Length - 1 > n2 Then
             Throw New Exception("New file too short")
         End If
