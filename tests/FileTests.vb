@@ -30,6 +30,21 @@ Public Class FileTests
         curhw.switchhw()
     End Sub
 
+    ' File > Save As to each file in turn; then the tab is closed and the device is the DemoBoard again
+    Private Shared Sub saveAsAndClose(ParamArray files As String())
+        Try
+            For Each f In files
+                App.run(Sub() clickmenu("File"))
+                filedialog(clickat(menu("File", "Save As")), f)
+            Next
+        Finally
+            App.run(Sub()
+                        tabC.doCmd("Close me")
+                        device("Propeller.DemoBoard")
+                    End Sub)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SavedProgramClosedAndOpenedFromRecentFilesHasTheSameBlocks()
         Dim f = example("DemoBoard", "blink.12b")
@@ -89,17 +104,7 @@ Public Class FileTests
                     Assert.False(curTab.named)
                 End Sub)
         App.pump()
-        Try
-            For Each e In {ext, ".xml", ".png"}
-                App.run(Sub() clickmenu("File"))
-                filedialog(clickat(menu("File", "Save As")), IO.Path.Combine(d, "out" & e))
-            Next
-        Finally
-            App.run(Sub()
-                        tabC.doCmd("Close me")
-                        device("Propeller.DemoBoard")
-                    End Sub)
-        End Try
+        saveAsAndClose({ext, ".xml", ".png"}.Select(Function(e) IO.Path.Combine(d, "out" & e)).ToArray)
         Assert.Contains(line, IO.File.ReadAllText(IO.Path.Combine(d, "out" & ext)))
         Dim x As New Xml.XmlDocument
         x.Load(IO.Path.Combine(d, "out.xml"))
@@ -132,16 +137,8 @@ Public Class FileTests
         App.run(Sub()
                     ready()
                     globals.parseCommandLine({"blocks.exe", "blocks:" & f}, True)
-                    clickmenu("File")
                 End Sub)
-        Try
-            filedialog(clickat(menu("File", "Save As")), o)
-        Finally
-            App.run(Sub()
-                        tabC.doCmd("Close me")
-                        device("Propeller.DemoBoard")
-                    End Sub)
-        End Try
+        saveAsAndClose(o)
         ' each timer tick adds 1 to _pc before it runs the state of that number
         Dim ll = IO.File.ReadAllLines(o).Select(Function(l) l.Trim).ToList()
         Dim jump = ll(ll.IndexOf("else", ll.IndexOf("if (1) then")) + 1)
