@@ -40,18 +40,19 @@ Public Class Dialog1
     End Sub
 
     Private Sub linkB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles linkB.Click
-
+        ' Until the list is filled and a device picked, SelectedIndex is -1.
+        If ListBox1.SelectedIndex < 0 Then Return
         MsgBox("Linked" & DirectCast(ListBox1.Tag, List(Of compilerC))(ListBox1.SelectedIndex).nick)
     End Sub
 
     Private Sub removeB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles removeB.Click
-        ' Throws if nothing is selected (index -1) or if the list was never filled.
+        If ListBox1.SelectedIndex < 0 Then Return
         vpwidget.globals.extd.devices.Remove(DirectCast(ListBox1.Tag, List(Of compilerC))(ListBox1.SelectedIndex).nick)
         ' Refill so the items and Tag match the remaining devices.
         Button1_Click(Nothing, Nothing)
     End Sub
     Private Sub makeactiveB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles makeactiveB.Click
-
+        If ListBox1.SelectedIndex < 0 Then Return
         vpwidget.globals.d = DirectCast(ListBox1.Tag, List(Of compilerC))(ListBox1.SelectedIndex)
         Button1_Click(Nothing, Nothing)
     End Sub

@@ -477,7 +477,7 @@ Public Class emulator
                             Case &H680 : v = 0
                             Case Else : v = 1
                         End Select
-                        c.result = bot.getval(eval(c, b.bParam(0)), 8, v)
+                        c.result = bot.getval(eval(c, b.bParam(1)), 8, v)
                     Case "sense.color.all"
                         c.result = bot.getval(eval(c, b.bParam(0)), 2, 0)
                     Case "sense.motor.tach"
@@ -727,12 +727,12 @@ Public Class emulator
                     Case "string.find_char"
                         Dim str As String = evalstr(c, b.bParam(1))
                         Dim srch As String = b.bParam(0).value
-                        srch = srch.Substring(eval(c, b.bParam(2)))
+                        str = str.Substring(eval(c, b.bParam(2)))
                         c.result = str.IndexOf(srch)
                     Case "string.rfind_char"
                         Dim str As String = evalstr(c, b.bParam(1))
                         Dim srch As String = b.bParam(0).value
-                        srch = srch.Substring(eval(c, b.bParam(2)))
+                        str = str.Substring(eval(c, b.bParam(2)))
                         c.result = str.LastIndexOf(srch)
                     Case "string.length"
                         c.result = evalstr(c, b.bParam(0)).Length
@@ -818,7 +818,9 @@ Public Class emulator
                                 End If
                                 c.pop()
                                 ' The return state is consumed here so it stops at the call
-                                ' site; c.result keeps the returned value.
+                                ' site; c.result keeps the returned value. A stop goes on up,
+                                ' as from a called task.
+                                If c.state = ctxC.breakE.stopE Then Exit Sub
                                 c.state = ctxC.breakE.noneE
                             ElseIf b.l.clas.StartsWith("functions::") Then
                                 Select Case b.nameArg

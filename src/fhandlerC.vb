@@ -57,9 +57,9 @@ Public Class fhandlerC
                     l2 = sA(sidx)
                     sidx += 1
                     If l2.Trim = "{/data}" Then Exit While
-                    ' Lines are cut by the header's indentation, so each data line must be at
-                    ' least that long; a missing "{/data}" collects to the end of the file.
-                    cd &= l2.Substring(lidx) & vpwidget.globals.vbCr
+                    ' Lines are cut by the header's indentation (a shorter line, such as a blank
+                    ' one, gives ""); a missing "{/data}" collects to the end of the file.
+                    cd &= l2.Substring(Math.Min(lidx, l2.Length)) & vpwidget.globals.vbCr
                 End While
                 ' With a repeated data name, the later section wins.
                 tmpD(fname) = cd
@@ -233,9 +233,9 @@ next1:
                         Dim al As List(Of String) = New List(Of String)
                         For Each s As String In v.Split(CChar(","))
                             If s.Trim = "" Then Continue For
-                            Dim aA() As String = s.Split(CChar(" "))
+                            Dim aA() As String = s.Trim.Split(CChar(" "))
                             If aA.Length = 1 Then
-                                al.Add("int " & s)
+                                al.Add("int " & s.Trim)
                             Else
                                 al.Add(s)
                             End If
@@ -434,7 +434,7 @@ next1:
                     Next
                 End If
             ElseIf istop IsNot Nothing Then
-                l.Add(indent & fillparam(mpCtr, t, xparam, preA) & istop & bn2)
+                l.Add(indent & fillparam(mpCtr, t, xparam, preA) & If(instantDelim, delim, "") & istop & bn2)
                 ' Only the first emitted line carries the position marker.
                 istop = Nothing
             ElseIf (t = "$1" Or t = "{$}") AndAlso xparam.Count > 0 AndAlso xparam(0).Contains(vpwidget.globals.vbCr) Then

@@ -101,9 +101,10 @@ Public Class uiColor
             End If
             Return t
         Else
-            Dim n As Integer = vpwidget.globals.vali(t)
+            Dim n As Integer = vpwidget.globals.vali(t) And &HFFFFFF
             ' The number packs red, green and blue as (R*256+G)*256+B, so 16711680 gives
-            ' (255,0,0). Mod 256 keeps each part in 0..255.
+            ' (255,0,0). Only its low 24 bits are read, so each part stays in 0..255, a negative
+            ' number too.
             c = Color.FromArgb((n \ 65536) Mod 256, (n \ 256) Mod 256, n Mod 256)
             ' Returns the number rebuilt from c, so the stored text is normalized.
             Return ((c.R * 256 + c.G) * 256 + c.B).ToString

@@ -75,13 +75,14 @@ Public Class tuirows
             Return joinc(l, ";")
         End Get
         Set(ByVal value As String)
-            Dim p As String
-            all.Clear()
-            ' A part that fails the pattern (an empty string, a trailing ';') gives no row.
+            Dim p As String, l As New List(Of tuirow)
+            ' A part that fails the pattern (an empty string, a trailing ';') gives no row. The rows
+            ' are built apart and then swapped in, as the poller may be walking the old list.
             For Each p In value.Split(";"c)
-                all.Add(New tuirow(p))
+                l.Add(New tuirow(p))
             Next
-            all.RemoveAll(Function(r) r.s(0) Is Nothing)
+            l.RemoveAll(Function(r) r.s(0) Is Nothing)
+            all = l
         End Set
     End Property
 End Class

@@ -173,6 +173,7 @@ Public Class main
 
         If doload Then
             render(True)
+            Me.mainedit.ResumeLayout()
             Return
         End If
 

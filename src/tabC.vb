@@ -164,7 +164,7 @@ Main:
         ' overridden later.
         If Not showcur Or s Or ind = -1 Then
         Else
-            globals.startt += If(ind <= 0, -1, 1)
+            globals.startt += If(ind < globals.startt, -1, 1)
             GoTo Main
         End If
         showcur = False

@@ -67,15 +67,15 @@ Public Class tutorialp
 
     Private Sub doB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles doB.Click
         If disen(False) Then Return
-        doshow(True)
+        Dim done As Boolean = doshow(True)
         ' indemo keeps Timer1_Tick from checking while the step advances; the buttons come back
-        ' only if another step exists.
+        ' only if another step exists, or if nothing was attached and the step stays.
         indemo = True
-        If (nexts()) Then disen(True)
+        If (Not done OrElse nexts()) Then disen(True)
         indemo = False
     End Sub
 
-    Private Sub doshow(ByVal r As Boolean)
+    Private Function doshow(ByVal r As Boolean) As Boolean
         indemo = True
         Dim ta As tAction = tutor.show(cur - 1)
         Dim child As blockC = Nothing
@@ -90,7 +90,7 @@ Public Class tutorialp
                 If (c.issamefamily(ta.newattachb)) Then child = c : Exit For
             Next
             ' With no matching block on the sheet, nothing is attached.
-            If (child Is Nothing) Then Return
+            If (child Is Nothing) Then indemo = False : Return False
             np = New Point(child.bx + 5, child.by + 20)
         Else
             np = ta.endpos
@@ -110,7 +110,8 @@ Public Class tutorialp
         indemo = False
         ta = Nothing
         sheet.doUrefresh("animate start")
-    End Sub
+        Return True
+    End Function
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         If (indemo Or cur = 0) Then Return

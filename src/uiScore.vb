@@ -341,7 +341,9 @@ End Sub
             Dim arr() as noteC=notes.ToArray
             For Each t As noteC In arr
                 If Not vpwidget.globals.extd.running Then Exit Sub
-                If t.freq = -1 Then
+                ' A note whose length divided down to 0 (as "88c" gives) is not sounded, as Beep
+                ' takes no 0 ms.
+                If t.freq = -1 OrElse t.ms() = 0 Then
                     Threading.Thread.Sleep(t.ms())
                     Continue For
                 End If

@@ -50,11 +50,14 @@ Public Class uiSync
         If Not mb.nB(0) Is Nothing Then
             b = mb.nB(0)
             Do While Not b Is Nothing
-                old.Add(b)
+                If b.l.clas = "block.timed_task" Then old.Add(b)
                 b = b.nB(0)
             Loop
-            ' Every block after mb is detached and removed before the chain is rebuilt from evntL.
-            action.newAttach(mb.nB(0)).detach(False, True, Nothing).finish(False, False)
+            ' Each timed task after mb is detached alone and removed before the chain is rebuilt
+            ' from evntL; the other blocks, which evntL does not hold, stay and follow the new ones.
+            For Each b In old
+                action.newAttach(b).detach(True, True, Nothing).finish(False, False)
+            Next
             Dim a As New addblockAct
             a.rmb(old, Nothing, Nothing).finish(True, False)
         End If
@@ -66,8 +69,7 @@ Public Class uiSync
             drag.createfromlib(mlib.find("block.timed_task"), New Point(100, 100))
             ' This relies on createfromlib putting the new block at fgndItems(0).
             bn = drag.fgndItems(0)
-            bn.prevB = b
-            b.nB(0) = bn
+            action.insertb(bn, b, 0)
             bn.bParam(0).value = evntL(i).time.ToString
             bn.bParam(1).value = evntL(i).what
             ' The duration is the gap to the next event, and the last event gets 1000. Events at 0

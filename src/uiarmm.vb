@@ -374,7 +374,7 @@ Public Class statec
     End Function
 
     Function str() As String
-        Return String.Format("{0:F2} {1} {2} {3} {4} {5} {6}", t, trns(0), trns(1), trns(2), trns(3), trns(4), vbCrLf)
+        Return String.Format(Globalization.CultureInfo.InvariantCulture, "{0:F2} {1} {2} {3} {4} {5} {6}", t, trns(0), trns(1), trns(2), trns(3), trns(4), vbCrLf)
     End Function
 
     Sub remove()
@@ -550,7 +550,7 @@ Public Class armC
         ' One step every 50 ms, and the final setj lands exactly on newv. If emulator.run goes
         ' false, the arm stays at the last step.
         For i As Integer = 0 To msec \ 50
-            alpha = i / (msec / 50)
+            alpha = If(msec = 0, 1, i / (msec / 50))
             Select Case alpha
                 Case Is < 0.5
                     alpha = alpha ^ 1.3

@@ -234,13 +234,13 @@ Public Class vsrc0
     End Sub
 
     Public Function getfilter() As String
-        Dim ase As String = ".c,.cpp,.side,.h,.spin,.12b,.pbas,.bs2"
+        Dim ase As String = ".c,.h,.side,.spin,.12b,.pbas,.bs2"
         Dim la As String() = ase.Split(New Char() {","c})
         ' The entries are separated by ":" because "|" already appears inside each filter.
         Dim aa As String() = "C Source(*.c;*.cpp)|*.c;*.cpp:Header(*.h)|*.h:Project(*.side)|*.side:Spin Source(*.spin)|*.spin:12Block Source(*.12b)|*.12b:PropBasic Source(*.pbas)|*.pbas:BS2 Source(*.bs2)|*.bs2".Split(New Char() {":"c})
         Dim as2 As New List(Of String)
-        ' IndexOf returns -1 for an unknown extension, and Math.Max turns that into 0. The
-        ' matching filter is listed first so the dialog opens on it.
+        ' IndexOf returns -1 for an unknown extension (and .cpp, which shares the C filter), and
+        ' Math.Max turns that into 0. The matching filter is listed first so the dialog opens on it.
         Dim idx As Integer = Math.Max(0, Array.IndexOf(la, curdoc.ext))
         Dim xs As Integer
         as2.Add(aa(idx))

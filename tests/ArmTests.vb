@@ -238,14 +238,15 @@ Public Class ArmTests
     End Sub
 
     ' a simulated run: the hexapod's legs, the arm's joints and the SCARA move as the blocks say (the SCARA counting
-    ' from where its zero was set), the arm block plays its motion, and the 3-D block shows the arm moved
+    ' from where its zero was set; a sweep of 0 ms, its time from a variable, lands at once), the arm block plays its
+    ' motion, and the 3-D block shows the arm moved
     <Fact>
     Public Sub SimulatedRunMovesTheModels()
         Dim before As String = Nothing, t0 = Now, rt = curhw.runtype
         App.run(Sub()
             program("motion.tbug.set|63|1|20", "motion.tbug.move|200", "motion.tscara.speed|20",
                     "motion.tscara.move|50|0|100", "motion.tscara.target|20|30|100", "motion.tscara.zero",
-                    "motion.tscara.move|10|0|0", "motion.tarm.sweep|30|20|10|5|50|200", "block.wait_time|1500",
+                    "motion.tscara.move|10|0|0", "motion.tarm.sweep|30|20|10|5|50|200", "vars.set_var|z|0", "motion.tarm.sweep|30|20|10|5|50|z", "block.wait_time|1500",
                     "ui.arm|frame=0.1 10 20 30 40 1;0.3 50 60 70 80 1 length=3 4.75 4.75 5.75 1.0 name=_a_ servo=0 -90 90;1 -90 90;2 -90 90;3 -90 90;4 -90 90")
             drag.createfromlib(mlib.find("gui.sim2"), New Point(400, 100))
             Dim g As blockC = drag.fgndItems(0)

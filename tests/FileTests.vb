@@ -119,13 +119,46 @@ Public Class FileTests
     <Fact>
     Public Sub CodeBlocksWithAnEmptyFirstLineOpen()
         Dim f = IO.Path.Combine(tmpdir(), "code.12b")
-        IO.File.WriteAllText(f, String.Join(vbCrLf, {"'**hardware=Propeller.DemoBoard:0**'", "CON", "VAR", "OBJ", "PUB main'*(78,298)", "  _init", "  {code}", "", "  x := 1", "  {/code}", "  {code}"}), Text.Encoding.Unicode)
+        ' an indented data section with a blank line opens too
+        IO.File.WriteAllText(f, String.Join(vbCrLf, {"'**hardware=Propeller.DemoBoard:0**'", "CON", "VAR", "OBJ", "  {data d}", "  1", "", "  {/data}", "PUB main'*(78,298)", "  _init", "  {code}", "", "  x := 1", "  {/code}", "  {code}"}), Text.Encoding.Unicode)
         App.run(Sub()
                     ready()
                     globals.parseCommandLine({"blocks.exe", "blocks:" & f}, True)
                     Dim code = _blks.Where(Function(b) b.l.clas = "block.code").Select(Function(b) b.bParam(0).value).ToList()
                     tabC.doCmd("Close me")
                     Assert.Equal({"x := 1", ""}, code)
+                End Sub)
+    End Sub
+
+    ' more tabs than the strip shows, the strip scrolled on twice and the first tab shown closed from its menu: the
+    ' tab to its left becomes current, and the strip scrolls back to show it
+    <Fact>
+    Public Sub ClosingTheFirstTabShownScrollsTheStripBackToTheNewCurrentTab()
+        Dim scroll, first As Point, shown As Boolean
+        App.run(Sub()
+                    ready()
+                    While Not showts
+                        tabC.doCmd("New")
+                        sheet.Refresh()
+                    End While
+                    scroll = New Point(drw.drawr.Right - 5, drw.drawr.Y \ 2)
+                End Sub)
+        xdotool(clickat(sheet, scroll), clickat(sheet, scroll))
+        App.run(Sub() first = New Point(libx + 8 + tabL(startt).dx \ 2, drw.drawr.Y \ 2))
+        mouse("down", first, MouseButtons.Right)
+        Process.Start("sh", "-c ""sleep 1; xdotool key Down Down; sleep 0.5; xdotool key Return""")
+        Process.Start("xdotool", "mouseup 3").WaitForExit()
+        Threading.Thread.Sleep(3000)
+        Dim r = App.form.BeginInvoke(Sub()
+                                         sheet.Refresh()
+                                         shown = tabL.IndexOf(curTab) = 1 AndAlso startt = 1
+                                     End Sub)
+        Assert.True(r.AsyncWaitHandle.WaitOne(10000), "the window stopped answering")
+        Assert.True(shown)
+        App.run(Sub()
+                    While tabL.Count > 1
+                        tabC.doCmd("Close me")
+                    End While
                 End Sub)
     End Sub
 
@@ -144,6 +177,19 @@ Public Class FileTests
         Dim jump = ll(ll.IndexOf("else", ll.IndexOf("if (1) then")) + 1)
         Dim test = ll.FindIndex(Function(l) l.StartsWith(String.Format("elseif(_pc=={0})then", CInt(jump.Substring(4)) + 1)))
         Assert.Equal("if (2) then", ll(test + 1))
+    End Sub
+
+    ' Arduino code: a function's arguments written with a space after each comma are each an int
+    <Fact>
+    Public Sub ArduinoArgumentsWithSpacesAreEachAnInt()
+        Dim d = tmpdir(), f = IO.Path.Combine(d, "args.12b"), o = IO.Path.Combine(d, "args.cpp")
+        IO.File.WriteAllText(f, String.Join(vbCrLf, {"'**hardware=Arduino.Nano:0**'", "CON", "VAR", "OBJ", "PUB f(a, b)'*(240,40)", "  _low(13)", ""}), Text.Encoding.Unicode)
+        App.run(Sub()
+                    ready()
+                    globals.parseCommandLine({"blocks.exe", "blocks:" & f}, True)
+                End Sub)
+        saveAsAndClose(o)
+        Assert.Contains("int f(int a,int b) {", IO.File.ReadAllText(o))
     End Sub
 
     <Fact>

@@ -110,6 +110,28 @@ Public Class SimTests
         End Try
     End Sub
 
+    ' a stop block in a function that a start stack calls ends the run: what follows the call does not run
+    <Fact>
+    Public Sub StopInACalledFunctionEndsTheRun()
+        Try
+            App.run(Sub()
+                        App.ready()
+                        place("block.stop", place("block.function", Nothing, 0, "halt"), 0)
+                        mlib.setmode("functions") ' the palette offers the function's call block
+                    End Sub)
+            App.pump(300)
+            App.run(Sub()
+                        program("terminal.str|""a""", "functions::halt", "terminal.str|""b""")
+                    End Sub)
+            run("Run")
+            Assert.True(pumpUntil(Function() term() > "" AndAlso Not emulator.run, 8000), term())
+            App.pump(500)
+            Assert.Equal("a", term())
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DebugStopsAtABreakpointStepsResumesAndStops()
         Try

@@ -95,6 +95,31 @@ Public Class TutorialTests
         Return IO.File.Exists(progress) AndAlso IO.File.ReadAllText(progress).Contains("completed")
     End Function
 
+    ' at the second step with the start block deleted, Do it for me and Show me find nowhere to attach the wait
+    ' block: the step stays, and the panel goes on checking until the user does it
+    <Fact>
+    Public Sub DoItAndShowMeWithNowhereToAttachKeepTheStep()
+        Dim progress = atSecondStep()
+        App.run(Sub()
+                    App.form.doCmd("Select All")
+                    App.form.doCmd("Delete")
+                    xdotool(clickat(panel().Controls("doB"), New Point(5, 5)), clickat(panel().Controls("showme"), New Point(5, 5)))
+                    Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
+                    Assert.False(completed(progress))
+                    dragto(libpt("control", "block.start"), New Point(300, 300))
+                    Dim st As blocks.blockC = _blks(0)
+                    dragto(libpt("control", "block.wait_time"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
+                End Sub)
+        App.pump(700)
+        App.run(Sub()
+                    Assert.True(completed(progress))
+                    xdotool(clickat(panel().Controls("Button1"), New Point(5, 5)))
+                    curTab.doclose(DialogResult.No)
+                    ready()
+                    curTab.ischanged = False
+                End Sub)
+    End Sub
+
     <Fact>
     Public Sub MoreTutorialsStopsTheOldPanelFromChecking()
         Dim progress = atSecondStep()

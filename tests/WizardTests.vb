@@ -155,16 +155,31 @@ Public Class WizardTests
                 End Sub)
     End Sub
 
+    ' a tune whose note's length divides down to 0 ("88c"), played: the wizard stays open and keeps it
+    <Fact>
+    Public Sub ScoreWithANoteOfNoLengthPlays()
+        Dim f As Form = Nothing
+        App.run(Sub() f = openw("sound.play_score"))
+        App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, "scoreT", 400, 40), "key ctrl+a", "type 88c", clickat(f, "Button1", 5, 5))
+        Threading.Thread.Sleep(1000)
+        App.run(Sub()
+                    Assert.Contains(App.form.winStack, Function(x) x.cc Is f)
+                    Assert.Equal("""88c""", p.value)
+                    press(f, "OK_Button")
+                End Sub)
+    End Sub
+
     ' the move, vision and colour wizards: a number typed into the box and Enter press OK, the block keeps it
     <Fact>
     Public Sub MoveVisionAndColourWizardsTakeANumberAndEnter()
-        For Each w In {({"motion.motor.turn", "valueT"}), ({"ui.opencv", "valueT"}), ({"create.color", "colorT"})}
+        ' a negative colour number: its low 24 bits give the colour, white
+        For Each w In {({"motion.motor.turn", "valueT", "45", "45"}), ({"ui.opencv", "valueT", "45", "45"}), ({"create.color", "colorT", "45", "45"}), ({"create.color", "colorT", "-1", "16777215"})}
             Dim f As Form = Nothing
             App.run(Sub() f = openw(w(0)))
-            App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, w(1), 5, 5), "key ctrl+a", "type 45", "key Return")
+            App.xdotool("windowfocus " & App.form.Handle.ToString, clickat(f, w(1), 5, 5), "key ctrl+a", "type -- " & w(2), "key Return")
             App.run(Sub()
                         Assert.DoesNotContain(App.form.winStack, Function(x) x.cc Is f)
-                        Assert.Equal("45", p.value)
+                        Assert.Equal(w(3), p.value)
                         remove(b)
                     End Sub)
         Next
@@ -484,10 +499,15 @@ Public Class WizardTests
         b = Nothing
         App.run(Sub()
                     Assert.Equal(was, chain())
+                    ' a block joined after the timed tasks
+                    drag.createfromlib(mlib.find("terminal.str"), New Point(100, 100))
+                    Dim k = drag.fgndItems(0)
+                    drag.fgndItems.Clear()
+                    action.insertb(k, _blks.Find(Function(x) x.l.clas = "block.sync").tail, 0)
                     For i = 1 To 2 ' the dialog opened again and OK: the same chain, and no old at-block left on the sheet
                         press(clickp(_blks.Find(Function(x) x.l.clas = "block.sync").bParam.First(Function(q) q.vp IsNot Nothing)), "OK_Button")
                     Next
-                    Assert.Equal({was, "2"}, {chain(), CStr(_blks.FindAll(Function(x) x.l.clas = "block.timed_task").Count)})
+                    Assert.Equal({was & ";terminal.str:" & k.bParam(0).value, "2"}, {chain(), CStr(_blks.FindAll(Function(x) x.l.clas = "block.timed_task").Count)})
                     App.form.doCmd("Close")
                 End Sub)
         Dim s = was.Split(";"c).Select(Function(x) x.Split(":"c)(1).Split(","c)).ToArray
