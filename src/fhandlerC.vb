@@ -235,7 +235,7 @@ next1:
                             If s.Trim = "" Then Continue For
                             Dim aA() As String = s.Trim.Split(CChar(" "))
                             If aA.Length = 1 Then
-                                al.Add("int " & s.Trim)
+                                al.Add("int " & s)
                             Else
                                 al.Add(s)
                             End If

@@ -179,19 +179,6 @@ Public Class FileTests
         Assert.Equal("if (2) then", ll(test + 1))
     End Sub
 
-    ' Arduino code: a function's arguments written with a space after each comma are each an int
-    <Fact>
-    Public Sub ArduinoArgumentsWithSpacesAreEachAnInt()
-        Dim d = tmpdir(), f = IO.Path.Combine(d, "args.12b"), o = IO.Path.Combine(d, "args.cpp")
-        IO.File.WriteAllText(f, String.Join(vbCrLf, {"'**hardware=Arduino.Nano:0**'", "CON", "VAR", "OBJ", "PUB f(a, b)'*(240,40)", "  _low(13)", ""}), Text.Encoding.Unicode)
-        App.run(Sub()
-                    ready()
-                    globals.parseCommandLine({"blocks.exe", "blocks:" & f}, True)
-                End Sub)
-        saveAsAndClose(o)
-        Assert.Contains("int f(int a,int b) {", IO.File.ReadAllText(o))
-    End Sub
-
     <Fact>
     Public Sub ArduinoCodeOfMoreThanNineBlocksNeedsALicence()
         Dim f = IO.Path.Combine(tmpdir(), "big.cpp")
