@@ -310,19 +310,11 @@ Public Class FileTests
     Public Sub ArduinoFunctionArgumentsWithoutATypeAreDeclaredInt()
         Dim f = IO.Path.Combine(tmpdir(), "fn.12b")
         IO.File.WriteAllLines(f, {"'**hardware=Arduino.Nano:0**'", "VAR", "PUB main'*(240,40)", "  _init", "PUB twice(x, y)'*(240,200)", "  return x", "DAT"}, Text.Encoding.Unicode)
-        Try
-            App.run(Sub()
-                        device("Arduino.Nano")
-                        globals.parseCommandLine({"blocks.exe", f}, True)
-                        clickmenu("File")
-                    End Sub)
-            filedialog(clickat(menu("File", "Save As")), f & ".cpp")
-        Finally
-            App.run(Sub()
-                        tabC.doCmd("Close me")
-                        device("Propeller.DemoBoard")
-                    End Sub)
-        End Try
+        App.run(Sub()
+                    device("Arduino.Nano")
+                    globals.parseCommandLine({"blocks.exe", f}, True)
+                End Sub)
+        saveAsAndClose(f & ".cpp")
         Assert.Matches("int twice\(int x, *int +y\)", IO.File.ReadAllText(f & ".cpp"))
     End Sub
 

@@ -5,6 +5,13 @@ Public Class TutorialTests
         Return sheet.Controls.OfType(Of tutorialp).FirstOrDefault()
     End Function
 
+    ' a user's wait block dropped under the start block on the sheet; the start block
+    Private Shared Function waitUnderStart() As blocks.blockC
+        Dim st As blocks.blockC = _blks(0)
+        dragto(libpt("control", "block.wait_time"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
+        Return st
+    End Function
+
     <Fact>
     Public Sub TutorialFromMenuAdvancesWhenTheRightBlocksArePlacedAndRecordsProgress()
         Dim t As tutorialp = Nothing
@@ -34,9 +41,7 @@ Public Class TutorialTests
         App.pump(700)
         App.run(Sub()
                     Assert.StartsWith("Attach a wait block", t.Controls("msg").Text)
-                    Dim st As blocks.blockC = _blks(0)
-                    dragto(libpt("control", "block.wait_time"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
-                    Assert.Equal("wait $ ms", st.nB(0).nameArg)
+                    Assert.Equal("wait $ ms", waitUnderStart().nB(0).nameArg)
                 End Sub)
         App.pump(700)
         App.run(Sub()
@@ -107,8 +112,7 @@ Public Class TutorialTests
                     Assert.StartsWith("Attach a wait block", panel().Controls("msg").Text)
                     Assert.False(completed(progress))
                     dragto(libpt("control", "block.start"), New Point(300, 300))
-                    Dim st As blocks.blockC = _blks(0)
-                    dragto(libpt("control", "block.wait_time"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
+                    waitUnderStart()
                 End Sub)
         App.pump(700)
         App.run(Sub()
@@ -131,8 +135,7 @@ Public Class TutorialTests
                     xdotool(clickat(panel().Controls("Button1"), New Point(5, 5)))
                     Assert.Null(panel())
                     dragto(libpt("control", "block.start"), New Point(300, 300))
-                    Dim st As blocks.blockC = _blks(0)
-                    dragto(libpt("control", "block.wait_time"), New Point(st.bx + sheet.X + 2, st.by + sheet.Y + st.bLength + 2))
+                    waitUnderStart()
                 End Sub)
         App.pump(700)
         App.run(Sub()
