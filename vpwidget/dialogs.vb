@@ -102,7 +102,9 @@ Namespace vpwidget
                                   p.lbl.Text = msg
                                   p.bar.Value = Math.Max(0, Math.Min(100, pct))
                               End Sub
-            If p.InvokeRequired Then p.BeginInvoke(a) Else a()
+            ' The label is asked, not the form: shown in the window, the dialog's controls live on the main
+            ' form's panel, and the form itself may have no handle to say it is on another thread.
+            If p.lbl.InvokeRequired Then p.lbl.BeginInvoke(a) Else a()
         End Sub
 
         Public Shadows Sub close() Implements hform.close
