@@ -513,6 +513,7 @@ Public Class emulator
                             ' stopE reaches the caller.
                             If c.state = ctxC.breakE.stopE Then Exit Sub
                             c.pop()
+                            c.state = ctxC.breakE.noneE
                         End If
                     ' For container blocks, child 0 is their body, and they exit here so the
                     ' trailing dobl does not run the body a second time.
@@ -523,13 +524,14 @@ Public Class emulator
                         c.stateV(0) = eval(c, b.bParam(0))
                     Case "block.call_task"
                         Dim s As String = b.bParam(0).value
-                        ' A called task runs synchronously in its own local frame; stop still
-                        ' propagates to the caller.
+                        ' A called task runs synchronously in its own local frame; a return
+                        ' ends only the task, and stop still propagates to the caller.
                         If tasks.ContainsKey(s) Then
                             c.push(New blockC.localC)
                             dob(tasks(s), c)
                             c.pop()
                             If c.state = ctxC.breakE.stopE Then Exit Sub
+                            c.state = ctxC.breakE.noneE
                         End If
                     Case "block.start_task"
                         Dim s As String = b.bParam(0).value

@@ -132,6 +132,26 @@ Public Class SimTests
         End Try
     End Sub
 
+    ' a return ends only the task or state that a loop calls, and the loop goes on
+    <Fact>
+    Public Sub ReturnInACalledTaskOrStateEndsOnlyIt()
+        Try
+            App.run(Sub()
+                        Dim s = program("block.repeat_count|2", "block.repeat_count|2")
+                        place("block.call_task", s(0), 1, "t")
+                        place("block.call_state", s(1), 1, "st")
+                        place("block.return", place("terminal.str", place("block.task", Nothing, 0, "t"), 0, """t"""), 0)
+                        place("block.return", place("terminal.str", place("block.state", Nothing, 0, "idle"), 0, """s"""), 0)
+                    End Sub)
+            run("Run")
+            Assert.True(pumpUntil(Function() term() > "" AndAlso Not emulator.run, 8000), term())
+            App.pump(500)
+            Assert.Equal("ttss", term())
+        Finally
+            cleanup()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DebugStopsAtABreakpointStepsResumesAndStops()
         Try
