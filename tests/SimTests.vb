@@ -52,6 +52,14 @@ Public Class SimTests
         If bt IsNot Nothing Then xdotool(clickat(bt)) Else clickmenu("Debug", If(cmd = "Debug", "Start Debugging", cmd))
     End Sub
 
+    ' Run clicked, and what the terminal holds once the run has printed and ended by itself
+    Private Function printedByARun() As String
+        run("Run")
+        Assert.True(pumpUntil(Function() term() > "" AndAlso Not emulator.run, 8000), term())
+        App.pump(500)
+        Return term()
+    End Function
+
     Private Sub cleanup()
         App.run(Sub()
                     mm.doCmd("Stop")
@@ -123,10 +131,7 @@ Public Class SimTests
             App.run(Sub()
                         program("terminal.str|""a""", "functions::halt", "terminal.str|""b""")
                     End Sub)
-            run("Run")
-            Assert.True(pumpUntil(Function() term() > "" AndAlso Not emulator.run, 8000), term())
-            App.pump(500)
-            Assert.Equal("a", term())
+            Assert.Equal("a", printedByARun())
         Finally
             cleanup()
         End Try
@@ -143,10 +148,7 @@ Public Class SimTests
                         place("block.return", place("terminal.str", place("block.task", Nothing, 0, "t"), 0, """t"""), 0)
                         place("block.return", place("terminal.str", place("block.state", Nothing, 0, "idle"), 0, """s"""), 0)
                     End Sub)
-            run("Run")
-            Assert.True(pumpUntil(Function() term() > "" AndAlso Not emulator.run, 8000), term())
-            App.pump(500)
-            Assert.Equal("ttss", term())
+            Assert.Equal("ttss", printedByARun())
         Finally
             cleanup()
         End Try
